@@ -1,0 +1,8 @@
+namespace evrilix.Reporting.DataProviders
+{
+    public enum GraphQLElementType
+    {
+        Object = 0,
+        Query = 1,
+    }
+}

@@ -1,0 +1,7 @@
+namespace evrilix.Reporting.DataProviders
+{
+    public interface IAdvancedFilteringWithTemporaryFilterSupport : IAdvancedFiltering
+    {
+        void SetFilterIsTemporary(bool filterIsTemporary);
+    }
+}

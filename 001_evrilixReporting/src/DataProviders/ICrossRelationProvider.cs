@@ -1,0 +1,8 @@
+namespace evrilix.Reporting.DataProviders
+{
+    public interface ICrossRelationProvider
+    {
+        bool IsCrossRelationIdentifier(string identifier);
+        void NotifyTableUsedIdentifiersChanged(string tableName);
+    }
+}

@@ -1,0 +1,7 @@
+namespace evrilix.Reporting.DataProviders
+{
+    public interface ISqlTableColumn : ITableColumn
+    {
+        string OriginalDataType { get; }
+    }
+}

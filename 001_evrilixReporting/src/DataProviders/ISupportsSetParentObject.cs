@@ -1,0 +1,7 @@
+namespace evrilix.Reporting.DataProviders
+{
+    public interface ISupportsSetParentObject
+    {
+        void SetParentObject(object parent);
+    }
+}

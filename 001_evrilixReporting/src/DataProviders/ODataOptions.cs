@@ -1,0 +1,7 @@
+namespace evrilix.Reporting.DataProviders
+{
+    internal enum ODataOptions
+    {
+        NoApply = 0,
+    }
+}

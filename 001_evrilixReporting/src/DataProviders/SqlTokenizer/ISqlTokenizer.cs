@@ -1,0 +1,7 @@
+namespace evrilix.Reporting.DataProviders.SqlTokenizer
+{
+    internal interface ISqlTokenizer
+    {
+        ITokenizedSqlQuery GetTokenizedQuery();
+    }
+}

@@ -1,0 +1,12 @@
+using evrilix.Reporting;
+// Note that you should not create new DOM wrapper classes to directly derive from these base classes, since in general the parent
+// determines whether a child-object is allowed to exist. Instead, extend the parent class.
+namespace evrilix.Reporting.Dom
+{
+	public class PropertyTitleRow: DomItem
+	{
+		internal PropertyTitleRow(DomItem item): base(item){}
+		public PropertyFillingExt Background{get{ return new PropertyFillingExt(GetObject("Background"));}}
+		public PropertyFontExt Font{get{ return new PropertyFontExt(GetObject("Font"));}}
+	}
+}

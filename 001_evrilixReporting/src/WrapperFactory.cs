@@ -1,0 +1,4 @@
+namespace evrilix.Reporting
+{
+    internal delegate IJsonWrapper WrapperFactory();
+}

@@ -1,0 +1,56 @@
+Partial Class frm_TALNOTIX_Account
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents utc_Form As Infragistics.Win.UltraWinTabControl.UltraTabControl
+    Friend WithEvents UltraTabSharedControlsPage1 As Infragistics.Win.UltraWinTabControl.UltraTabSharedControlsPage
+    Friend WithEvents utpc_Account As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents ul_live_url As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents ul_www_url As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents ute_www_url As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents ute_live_url As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents uce_Emulator As Infragistics.Win.UltraWinEditors.UltraComboEditor
+    Friend WithEvents ul_GPS_Account As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents ul_Passwort As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents ute_GPS_Account As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents ute_Passwort As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents ute_Pfad As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents utpc_Files As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents upa_Form_Top As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents UltraLabel1 As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents upa_Form_Bottom As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents upb_save As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents upb_Abbrechen As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents udg_Data As Infragistics.Win.UltraWinGrid.UltraGrid
+    Friend WithEvents iml_Form_Small As System.Windows.Forms.ImageList
+    Friend WithEvents ul_Path As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents upb_EmuLogo As Infragistics.Win.UltraWinEditors.UltraPictureBox
+    Friend WithEvents fbd_folder As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents upb_new As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents UltraTabPageControl1 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents uce_file_copy_move As Infragistics.Win.UltraWinEditors.UltraComboEditor
+    Friend WithEvents iml_Form_Large As ImageList
+    Friend WithEvents upb_delete As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents uch_devicename As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents ute_path As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents uttm_form As Infragistics.Win.UltraWinToolTip.UltraToolTipManager
+    Friend WithEvents upa_account_bottom As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents ucb_emulation As Infragistics.Win.UltraWinGrid.UltraCombo
+    Friend WithEvents ul_version As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents ute_key2 As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents upb_test As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents utp_system As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents upb_gateway_connectiontest As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents upb_reset_www_url As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents upb_reset_live_url As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents upb_reset_user As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents ul_state As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents utp_talnotix_config As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents uch_ignore_nfc_data As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents uch_talnotix_debug As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents uch_master_talnotix As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents upb_convert_path_to_unc As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents upb_test_talnotix As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents uch_device_groups As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents ul_maxfilesize As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents utb_maxfilesize As Infragistics.Win.UltraWinEditors.UltraTrackBar
+End Class

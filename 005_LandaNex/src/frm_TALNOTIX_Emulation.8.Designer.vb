@@ -1,0 +1,55 @@
+Partial Class frm_TALNOTIX_Emulation
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents udg_individual_texteditor As Infragistics.Win.UltraWinGrid.UltraGrid
+    Friend WithEvents upa_texteditor As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents upa_texteditor_button As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents upb_texteditor_apply As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents uttm_form As Infragistics.Win.UltraWinToolTip.UltraToolTipManager
+    Friend WithEvents ute_type As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents ul_Koordinatenformat As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents uce_Koordinatenformat As Infragistics.Win.UltraWinEditors.UltraComboEditor
+    Friend WithEvents ute_Coordinate_Delimiter As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents UltraLabel5 As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents une_statuswatcher As Infragistics.Win.UltraWinEditors.UltraNumericEditor
+    Friend WithEvents ul_DefaultStatusWatcherMin As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents ul_DefaultStatusWatcher As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents ul_typ3 As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents ute_typ3 As Infragistics.Win.UltraWinEditors.UltraNumericEditor
+    Friend WithEvents ute_typ2 As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents ul_typ2 As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents uch_delete_jobs As Infragistics.Win.UltraWinEditors.UltraCheckEditor
+    Friend WithEvents AutomaticJobDeleteTime As Infragistics.Win.UltraWinEditors.UltraComboEditor
+    Friend WithEvents une_ftp_port As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents ute_ftp_Version As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents ul_ftp_version As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents UltraTabPageControl1 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents uce_Devices As Infragistics.Win.UltraWinEditors.UltraComboEditor
+    Friend WithEvents ute_Emu_Koordinatenformat_Trennzeichen As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents lbl_Emu_Koordinatenformat_Trennzeichen As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents lbl_Emu_Koordinatenformat As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents uce_Emu_Koordinatenformat As Infragistics.Win.UltraWinEditors.UltraComboEditor
+    Friend WithEvents TpcTexte As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents TcTexte As Infragistics.Win.UltraWinTabControl.UltraTabControl
+    Friend WithEvents UltraTabSharedControlsPage2 As Infragistics.Win.UltraWinTabControl.UltraTabSharedControlsPage
+    Friend WithEvents UltraTabPageControl3 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents UltraTabPageControl4 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents UltraPanel3 As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents TxePositionen As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents UltraPanel4 As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents UltraLabel7 As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents PanTour As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents TxeTour As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents PanTourTop As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents UltraLabel4 As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents BtnDAKOTest As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents TxtResultMessage As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents UltraTabPageControl2 As Infragistics.Win.UltraWinTabControl.UltraTabPageControl
+    Friend WithEvents UltraPanel1 As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents TxeTourPosition As Infragistics.Win.UltraWinEditors.UltraTextEditor
+    Friend WithEvents UltraPanel2 As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents UltraLabel6 As Infragistics.Win.Misc.UltraLabel
+    Friend WithEvents UltraSplitter5 As Infragistics.Win.Misc.UltraSplitter
+    Friend WithEvents PanSharedProperties As Infragistics.Win.Misc.UltraPanel
+    Friend WithEvents LisSharedProperties As System.Windows.Forms.ListView
+End Class
