@@ -482,7 +482,7 @@ Public Class Dako
         Public Function puf_Load_IndividualAssignList() As Boolean Implements IEmulation.puf_Load_IndividualAssignList
             Return True
         End Function
-        Public Property filename_unitTranslation As String
+        Public Property filename_unitTranslation As String Implements IEmulation.filename_unitTranslation
         Public Property cls_UnitTranslationList As New UnitTranslationList Implements IEmulation.cls_UnitTranslationList
         Public Property cls_FMSStatuslist As New FMSStatuslist Implements IEmulation.cls_FMSStatuslist
 

@@ -2246,7 +2246,7 @@ Public Class GlobalFunctions
             If Not result Is Nothing Then
                 o = Newtonsoft.Json.Linq.JObject.Parse(result)
                 With Talnotix1
-                    For Each val In o
+                    For Each val As KeyValuePair(Of String, Newtonsoft.Json.Linq.JToken) In o
                         If val.Key = "version" Then .ftp_version = val.Value
                         If val.Key = "art" Then .ftp_art = val.Value
                         If val.Key = "url" Then .ftp_url = val.Value
@@ -2820,7 +2820,7 @@ Public Class GlobalFunctions
             Dim picpath As String = System.IO.Path.Combine(user.dir_config, "icon")
             If System.IO.File.Exists(pfad) Then
                 Daten = pusf_default_Deserialisieren(pfad, Daten)
-                For Each val In Daten
+                For Each val As Emulationtypelist.Emulationtype In Daten
                     With val
                         If .name = "Telematik Lite" Then
                             .name = "ErdProfi"
@@ -2882,7 +2882,7 @@ Public Class GlobalFunctions
             Dim text As String = ""
             For Each values In list_name_values
                 text = String.Copy(templateText)
-                For Each val In values
+                For Each val As cls_name_value In values
                     text = text.Replace("{" & val.name & "}", val.value)
                 Next
                 AllText = AllText & text & vbNewLine & vbNewLine
@@ -2902,7 +2902,7 @@ Public Class GlobalFunctions
         Try
             Dim AllText As String = ""
             Dim text As String = templateText
-            For Each val In list_name_values
+            For Each val As cls_name_value In list_name_values
                 If val.value.TrimEnd = "" Then
                     Dim con = 0
                     val.value = vbCr

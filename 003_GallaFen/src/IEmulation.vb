@@ -32,6 +32,7 @@ Public Interface IEmulation
     Property filename_individualAssignListStation As String
     Property filename_individualAssignListTask As String
     Property filename_status As String
+    Property filename_unitTranslation As String
     Property name As String
     ''' <summary>
     ''' Tour, station and task assignments share one type, so only the property name keeps them

@@ -93,7 +93,7 @@ Public Class NorviFen
 
         Public Property filename_individualAssignListTask As String Implements IEmulation.filename_individualAssignListTask
 
-        Public Property filename_unitTranslation As String
+        Public Property filename_unitTranslation As String Implements IEmulation.filename_unitTranslation
 
         Public Property cls_UnitTranslationList As UnitTranslationList = New UnitTranslationList Implements IEmulation.cls_UnitTranslationList
 

@@ -54,7 +54,7 @@ Public Class PTV
 #Region " Deklarationen Datenaustausch "
 
         ' Material ID
-        Public Property filename_unitTranslation As String
+        Public Property filename_unitTranslation As String Implements IEmulation.filename_unitTranslation
         Public Property cls_UnitTranslationList As New UnitTranslationList Implements IEmulation.cls_UnitTranslationList
 
         ' FMS-Status ID

@@ -192,7 +192,7 @@ Public Class TachoPlus
         Public Property filename_individualAssignListStation As String Implements IEmulation.filename_individualAssignListStation
         Public Property filename_individualAssignListTask As String Implements IEmulation.filename_individualAssignListTask
 
-        Public Property filename_unitTranslation As String
+        Public Property filename_unitTranslation As String Implements IEmulation.filename_unitTranslation
         Public Property cls_UnitTranslationList As UnitTranslationList = New UnitTranslationList Implements IEmulation.cls_UnitTranslationList
         Public Property cls_FMSStatuslist As FMSStatuslist = New FMSStatuslist Implements IEmulation.cls_FMSStatuslist
 

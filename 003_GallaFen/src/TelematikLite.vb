@@ -76,7 +76,7 @@ Public Class TelematikLite
         Property filename_individualAssignListStation As String Implements IEmulation.filename_individualAssignListStation
         Property filename_individualAssignListTask As String Implements IEmulation.filename_individualAssignListTask
 
-        Property filename_unitTranslation As String
+        Property filename_unitTranslation As String Implements IEmulation.filename_unitTranslation
 
         Public Property cls_UnitTranslationList As New UnitTranslationList Implements IEmulation.cls_UnitTranslationList
         Public Property cls_FMSStatuslist As New FMSStatuslist Implements IEmulation.cls_FMSStatuslist

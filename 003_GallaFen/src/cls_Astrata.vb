@@ -47,7 +47,7 @@ Imports System.Threading
         Public Property filename_individualAssignListTour As String Implements IEmulation.filename_individualAssignListTour
         Public Property filename_individualAssignListStation As String Implements IEmulation.filename_individualAssignListStation
         Public Property filename_individualAssignListTask As String Implements IEmulation.filename_individualAssignListTask
-        Public Property filename_unitTranslation As String
+        Public Property filename_unitTranslation As String Implements IEmulation.filename_unitTranslation
         Public Property cls_UnitTranslationList As New UnitTranslationList Implements IEmulation.cls_UnitTranslationList
         Public Property cls_FMSStatuslist As New FMSStatuslist Implements IEmulation.cls_FMSStatuslist
         Public Property Coordinate_format As String Implements IEmulation.Coordinate_format

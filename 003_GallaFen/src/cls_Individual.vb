@@ -46,7 +46,7 @@ Public Class Individual
         ''' Not part of IEmulation; it is set in the constructor and read by
         ''' puf_Load_UnitTranslationList.
         ''' </summary>
-        Public Property filename_unitTranslation As String
+        Public Property filename_unitTranslation As String Implements IEmulation.filename_unitTranslation
         Public Property cls_UnitTranslationList As UnitTranslationList = New UnitTranslationList Implements IEmulation.cls_UnitTranslationList
         Public Property cls_FMSStatuslist As FMSStatuslist = New FMSStatuslist Implements IEmulation.cls_FMSStatuslist
         Public Property Coordinate_format As String Implements IEmulation.Coordinate_format
@@ -281,7 +281,7 @@ Public Class Individual
                         For Each col In row
 
                             Dim lst_mapping = prf_get_assigned_worth(individual_type, col.name)
-                            For Each xml In lst_mapping
+                            For Each xml As String In lst_mapping
 
 
                                 Select Case xml
@@ -477,7 +477,7 @@ Public Class Individual
 
                         For Each col In lst_fill.Item(0)
                             Dim lst_mapping = prf_get_assigned_worth(individual_type, col.name)
-                            For Each xml In lst_mapping
+                            For Each xml As String In lst_mapping
                                 Select Case xml
                                     ' Left empty on purpose in this loop: the tour name is taken
                                     ' from TourID instead.

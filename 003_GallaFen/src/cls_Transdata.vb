@@ -50,7 +50,7 @@ Imports Newtonsoft.Json
         Property filename_individualAssignListTour As String Implements IEmulation.filename_individualAssignListTour
         Property filename_individualAssignListStation As String Implements IEmulation.filename_individualAssignListStation
         Property filename_individualAssignListTask As String Implements IEmulation.filename_individualAssignListTask
-        Property filename_unitTranslation As String
+        Property filename_unitTranslation As String Implements IEmulation.filename_unitTranslation
 
         Property cls_UnitTranslationList As New UnitTranslationList Implements IEmulation.cls_UnitTranslationList
         Property cls_FMSStatuslist As New FMSStatuslist Implements IEmulation.cls_FMSStatuslist
