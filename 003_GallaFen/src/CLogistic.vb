@@ -72,7 +72,7 @@ Imports System.Windows.Forms
 
         Public Sub New(user As Account, fileexceptions As FileExceptionList, applianceList As List(Of Appliance))
             Try
-                pus_New(user, fileexception, applianceList)
+                pus_New(user, fileexceptions, applianceList)
                 filename_vehicle = "TALNOTIX_EMU_CLogistic_Devices.xml"
                 filename_stationstate = "TALNOTIX_EMU_CLogistic_Stationsstatus.xml"
                 filename_tourstate = "TALNOTIX_EMU_CLogistic_Tourstatus.xml"
@@ -326,7 +326,7 @@ Imports System.Windows.Forms
             Try
                 Me.user = user
                 Me.fileexception = fileexceptions
-                Appliancelist = applianceList
+                Me.Appliancelist = applianceList
             Catch ex As Exception
                 Throw ex
             End Try

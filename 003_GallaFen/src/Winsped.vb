@@ -42,7 +42,7 @@ Public Class Winsped
         ''' </summary>
         Public Sub New(ByVal user As Account, ByVal fileexceptions As FileExceptionList, ByVal applianceList As List(Of Appliance))
             Try
-                pus_New(user, fileexception, applianceList)
+                pus_New(user, fileexceptions, applianceList)
                 filename_vehicle = "TALNOTIX_EMU_Winsped_Devices.xml"
                 filename_stationstate = "TALNOTIX_EMU_Winsped_Stationsstatus.xml"
                 filename_tourstate = "TALNOTIX_EMU_Winsped_Tourstatus.xml"
