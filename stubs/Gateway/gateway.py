@@ -26,7 +26,7 @@ from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 from urllib.parse import urlsplit, parse_qsl
 
 NEW_STATE = {"account": "1234", "key": "geheim", "fail": None,
-             "devices": [],      # {"id","name","catid","lat","lon","pos"}
+             "devices": [],      # {"id","name","catid","lat","lon","pos","timesheet","fms"}
              "categories": [],   # {"catid": int, "name"}
              "files": [],        # {"id","deviceid","filename","data","read"} waiting on the gateway
              "uploads": [],      # dataoverip/send: {"deviceid","serv","filename","data"}
@@ -183,6 +183,42 @@ def h_job_readstatus(st, f, b):
         if s.get("extensions", {}).get("jobstatusid") == f.get("jobstatusid"):
             s["extensions"]["read"] = "1"
     return text(**{"return": -1})
+
+
+def gpx_ext(job):
+    """Top-level <extensions> of a job's GPX package as a dict (TourID, StationID, uniqueid, ...)."""
+    import xml.etree.ElementTree as ET
+    try:
+        e = ET.fromstring(job.get("gpxpackage", "")).find("extensions")
+        return {c.tag: c.text or "" for c in e} if e is not None else {}
+    except ET.ParseError:
+        return {}
+
+
+def h_job_get(st, f, b):
+    j = next((j for j in st["jobs"] if j["jobid"] == f.get("jobid")), None)
+    if j is None:
+        return {"return": "0", "reason": "Auftrag unbekannt"}
+    if f.get("mode") == "extensions":
+        return {"return": "-1", "extensions": dict(gpx_ext(j), jobid=j["jobid"])}
+    return dict({k: str(v) for k, v in j.items() if k != "gpxpackage"},
+                gpx=base64.b64encode(j.get("gpxpackage", "").encode()).decode())
+
+
+def h_timesheet_get(st, f, b):
+    # device "timesheet": [{work,drive,rest,pause,date}]; the reader takes entries 1..count+1
+    days = (dev(st, f.get("deviceid")) or {}).get("timesheet", [])
+    r = {"return": "-1"}
+    r.update(("d%d" % i, d) for i, d in enumerate(days))
+    r["count"] = str(len(days) - 1)
+    return r
+
+
+def h_fms_getlive(st, f, b):
+    # device "fms": {field: value}; the reader takes the first value of the reply
+    want = [x for x in (f.get("fields") or "").replace("|", ",").split(",") if x]
+    fms = (dev(st, f.get("deviceid")) or {}).get("fms", {})
+    return {"fms": {k: v for k, v in fms.items() if not want or k in want}, "return": "-1"}
 
 
 # ---- non-form endpoints, chosen by the URL path ----
