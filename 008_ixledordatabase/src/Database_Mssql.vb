@@ -34,7 +34,7 @@ Public Class Database_Mssql
 
     Public Property conn_str As String Implements IDatabase.conn_str
 
-    Public Property conn As SqlConnection
+    Public Property conn As SqlConnection Implements IDatabase.conn
 
     Public Const tbl_sys_changelog As String = "tbl_sys_changelog"
     Public Property id_user As Guid Implements IDatabase.id_user
@@ -271,7 +271,7 @@ Public Class Database_Mssql
         End Try
     End Sub
 
-    Public Sub pus_fill_list(Of T As {New})(ByRef lst As List(Of T), table As String, Optional IgnoreList As List(Of String) = Nothing, Optional IDList As List(Of cls_item_value) = Nothing, Optional Orderlist As List(Of cls_item_value) = Nothing, Optional ORList As List(Of List(Of cls_item_value)) = Nothing, Optional clearList As Boolean = True)
+    Public Sub pus_fill_list(Of T As {New})(ByRef lst As List(Of T), table As String, Optional IgnoreList As List(Of String) = Nothing, Optional IDList As List(Of cls_item_value) = Nothing, Optional Orderlist As List(Of cls_item_value) = Nothing, Optional ORList As List(Of List(Of cls_item_value)) = Nothing, Optional clearList As Boolean = True) Implements IDatabase.pus_fill_list
         Try
             If clearList Then lst.Clear()
 
@@ -322,7 +322,7 @@ Public Class Database_Mssql
                 ParamValue = ParamValue + 1
             Next
 
-            param = param.Trim(" ").Trim("D").Trim("N").Trim("A")
+            param = param.TrimEnd(" ").TrimEnd("D").TrimEnd("N").TrimEnd("A")
             commandStr += param
 
             cmd = New SqlCommand(commandStr, _conn)
@@ -396,7 +396,7 @@ Public Class Database_Mssql
                 ParamValue = ParamValue + 1
             Next
 
-            param = param.Trim(" ").Trim("D").Trim("N").Trim("A")
+            param = param.TrimEnd(" ").TrimEnd("D").TrimEnd("N").TrimEnd("A")
             commandStr += param
 
             Using _conn As New SqlConnection(conn_str)
@@ -810,7 +810,7 @@ Public Class Database_Mssql
     ''' New objects are inserted; otherwise an UPDATE runs even when nothing changed. Flags are
     ''' reset after the save. Failures are returned in the Response instead of being thrown.
     ''' </summary>
-    Public Function SaveClass(Of T As {cls_functions})(ByRef _Cls As T, _Table As String, Optional _PKList As List(Of cls_item_value) = Nothing, Optional _IgnoreList As List(Of String) = Nothing, Optional logChanges As Boolean = False, Optional _IdendityInsert As Boolean = False) As Response
+    Public Function SaveClass(Of T As {cls_functions})(ByRef _Cls As T, _Table As String, Optional _PKList As List(Of cls_item_value) = Nothing, Optional _IgnoreList As List(Of String) = Nothing, Optional logChanges As Boolean = False, Optional _IdendityInsert As Boolean = False) As Response Implements IDatabase.SaveClass
         Dim re As New Response
         Try
             Using _conn As New SqlConnection(conn_str)
@@ -840,7 +840,7 @@ Public Class Database_Mssql
     ''' Same insert-or-update choice as SaveClass, but it throws on failure and leaves the change
     ''' flags as they are.
     ''' </summary>
-    Public Sub pus_save_class(Of T As {cls_functions})(ByRef obj As T, table As String, IgnoreList As List(Of String), IDList As List(Of cls_item_value), Optional logChanges As Boolean = False)
+    Public Sub pus_save_class(Of T As {cls_functions})(ByRef obj As T, table As String, IgnoreList As List(Of String), IDList As List(Of cls_item_value), Optional logChanges As Boolean = False) Implements IDatabase.pus_save_class
         Try
             Using _conn As New SqlConnection(conn_str)
                 _conn.Open()
@@ -1565,6 +1565,7 @@ Public Class Database_Mssql
             ' set_where False because " WHERE " is already present. IDList conditions continue
             ' after the join conditions' trailing " AND ".
             param += prf_create_where(IDList, cmd, ORList, False)
+            If param.EndsWith(" AND ") Then param = param.Remove(param.Length - 5)
 
             command += columns + " " + tables + " " + param
 
@@ -1640,7 +1641,7 @@ Public Class Database_Mssql
             'OR PARAMS
             If ORList IsNot Nothing Then
                 For Each lst As List(Of cls_item_value) In ORList
-                    param += " OR "
+                    param += If(lst Is ORList(0), "((", ") OR (")
                     For Each item As cls_item_value In lst
 
                         If item.Function = False Then
@@ -1671,6 +1672,8 @@ Public Class Database_Mssql
                                 param += " <= "
                             Case cls_item_value.Operator_Type.Not_Equal
                                 param += " != "
+                            Case cls_item_value.Operator_Type.Like
+                                param += " LIKE "
                         End Select
 
                         param += " @Param" + counter.ToString + " AND "
@@ -1678,8 +1681,9 @@ Public Class Database_Mssql
 
                         counter = counter + 1
                     Next
-
+                    If param.EndsWith(" AND ") Then param = param.Remove(param.Length - 5)
                 Next
+                If ORList.Count > 0 Then param += "))"
 
             End If
 
@@ -1903,7 +1907,7 @@ Public Class Database_Mssql
     ''' Logs by the object's "id" property, matched case-insensitively. Returns False without
     ''' writing when there is none, and throws when its value is not a GUID.
     ''' </summary>
-    Public Function puf_log_changes(Of T)(obj As T, table As String, action As IDatabase.action_type) As Boolean
+    Public Function puf_log_changes(Of T)(obj As T, table As String, action As IDatabase.action_type) As Boolean Implements IDatabase.puf_log_changes
         Try
 
             Dim pInfo_id = obj.GetType.GetProperty("id", System.Reflection.BindingFlags.IgnoreCase Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Instance)

@@ -36,7 +36,7 @@ Public Class cls_item_value
                 ' When _value is Nothing, the assignment is skipped and the item keeps its default
                 ' Nothing value.
                 If Not _value Is Nothing Then .value = _value
-                If _ascending Then .value = _ascending
+                If _ascending Then .Ascending = _ascending
             End With
             lst.Add(cls)
         Catch ex As Exception

@@ -11,6 +11,18 @@ Public Class Global_Functions
         End Try
     End Function
 
+    Public Shared Function pusf_check_Nothing(ByVal obj As Object) As Object
+        Try
+            If obj Is Nothing Then
+                Return DBNull.Value
+            Else
+                Return obj
+            End If
+        Catch ex As Exception
+            Return DBNull.Value
+        End Try
+    End Function
+
     Public Shared Function pusf_check_valid_dbtyp(t As Type) As Boolean
         Try
             ' check nullable generic
