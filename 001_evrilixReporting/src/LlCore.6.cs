@@ -8,7 +8,6 @@ using System.Text;
 using evrilix.Reporting;
 using evrilix.Reporting.Dom;
 using evrilix.Reporting.Preview;
-using evrilix.Reporting.Utility;
 using Microsoft.Win32;
 
 namespace evrilix.Reporting {

@@ -2,9 +2,7 @@ namespace evrilix.Reporting
 {
     using evrilix.Reporting.DataProviders;
     using evrilix.Reporting.Dom;
-    using evrilix.Reporting.Drawing.Image;
     using evrilix.Reporting.Repository;
-    using evrilix.Reporting.Tools;
     using Microsoft.Win32;
     using System;
     using System.Collections;

@@ -1,5 +1,4 @@
 using System;
-using evrilix.Reporting.Tracing;
 
 namespace evrilix.Reporting.DataProviders;
 

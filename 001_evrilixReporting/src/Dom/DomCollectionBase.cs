@@ -81,6 +81,11 @@ namespace evrilix.Reporting.Dom
             base.RemoveItem(index);
         }
 
+        internal DomItem NewItem(int index)
+        {
+            return NewItem(index, typeof(T).Name);
+        }
+
         internal DomItem NewItem(int index, string objectType)
         {
             DomItem item = DomItem.CreateSubobject(index, objectType);

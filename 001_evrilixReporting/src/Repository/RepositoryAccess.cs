@@ -592,7 +592,7 @@ namespace evrilix.Reporting.Repository
             }
 
 
-            if (e.ItemType == LlItemPathReplaceFileType.Image)
+            if (e.ItemType == LlItemPathReplaceFileType.Drawing)
             {
                 e.FilepathOrRepositoryId = _importContext.RepositoryImportUtil.ImportImageFile((ListLabel)sender, filepath, null, "");
             }

@@ -1,0 +1,323 @@
+// Stand-in for the native reporting engine (the engine DLLs and the Win32 calls that NativeMethods bound by DllImport).
+// Plain managed code, no DllImport. It keeps jobs with their options, defined fields, variables, tables and relations,
+// a DOM tree per project (objects, sub-objects, properties), saves and opens project files in a plain text format of
+// its own, and runs a print loop that records every printed record and writes the export target as plain text.
+// It answers "unlicensed" where the code asks about a licence (option 184 stays 0). Other calls: NativeMethods.Calls.cs.
+namespace evrilix.Reporting
+{
+    using System;
+    using System.Collections.Generic;
+    using System.IO;
+    using System.Linq;
+    using System.Runtime.InteropServices;
+    using System.Text;
+
+    internal static partial class NativeMethods
+    {
+        internal const int Unavailable = (int)LlError.LL_ERR_BAD_DLLS;
+
+        /// <summary>One DOM node: its type, properties, named child objects and indexed sub-objects.</summary>
+        internal sealed class Node
+        {
+            public string Type = "";
+            public readonly Dictionary<string, string> Props = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+            public readonly Dictionary<string, Node> Objects = new Dictionary<string, Node>(StringComparer.OrdinalIgnoreCase);
+            public readonly List<Node> Subs = new List<Node>();
+        }
+
+        /// <summary>One engine job.</summary>
+        internal sealed class Job
+        {
+            public readonly Dictionary<int, IntPtr> Options = new Dictionary<int, IntPtr>();
+            public readonly Dictionary<string, string> Strings = new Dictionary<string, string>();
+            public readonly Dictionary<string, KeyValuePair<string, int>> Fields = new Dictionary<string, KeyValuePair<string, int>>();
+            public readonly Dictionary<string, KeyValuePair<string, int>> Variables = new Dictionary<string, KeyValuePair<string, int>>();
+            public readonly List<string> Tables = new List<string>();
+            public readonly List<string> Relations = new List<string>();
+            public Node Project;
+            public string ProjectFile;
+            public bool Printing;
+            public int Page;
+            public readonly List<string> Printed = new List<string>();
+            public LlCallbackHandler Callback;
+        }
+
+        private static readonly object Sync = new object();
+        private static readonly Dictionary<int, Job> Jobs = new Dictionary<int, Job>();
+        private static readonly Dictionary<IntPtr, Node> Handles = new Dictionary<IntPtr, Node>();
+        private static readonly Dictionary<Node, IntPtr> HandleOf = new Dictionary<Node, IntPtr>();
+        private static readonly Dictionary<IntPtr, int> HGlobalSizes = new Dictionary<IntPtr, int>();
+        private static int _nextJob = 1;
+        private static long _nextHandle = 0x1000;
+
+        /// <summary>The records printed by a job (for the export and for callers that look at the print).</summary>
+        internal static IList<string> PrintedRecords(int hJob) { lock (Sync) return Jobs.TryGetValue(hJob, out var j) ? j.Printed.ToList() : new List<string>(); }
+
+        private static int With(int hJob, Func<Job, int> f)
+        {
+            lock (Sync)
+            {
+                return Jobs.TryGetValue(hJob, out var job) ? f(job) : (int)LlError.LL_ERR_BAD_JOBHANDLE;
+            }
+        }
+
+        private static IntPtr HandleFor(Node n)
+        {
+            if (!HandleOf.TryGetValue(n, out var h)) { h = new IntPtr(++_nextHandle); HandleOf[n] = h; Handles[h] = n; }
+            return h;
+        }
+
+        private static int WithNode(IntPtr h, Func<Node, int> f)
+        {
+            lock (Sync) return Handles.TryGetValue(h, out var n) ? f(n) : (int)LlError.LL_ERR_PARAMETER;
+        }
+
+        /// <summary>Copies a string into a caller's buffer; answers the needed size when the buffer is missing or too small.</summary>
+        private static int ToBuffer(string s, StringBuilder sb, int len)
+        {
+            s = s ?? "";
+            if (sb == null || len <= s.Length) return sb == null ? s.Length + 1 : (int)LlError.LL_ERR_BUFFERTOOSMALL;
+            sb.Clear().Append(s);
+            return 0;
+        }
+
+        // ---- jobs and options ----
+        internal static int LlJobOpen64(int language) { lock (Sync) { Jobs[_nextJob] = new Job(); return _nextJob++; } }
+        internal static int LlJobOpenLCID64(int lcid) => LlJobOpen64(lcid);
+        internal static int LlJobOpenCopyEx64(int hJob, int flags) => With(hJob, src =>
+        {
+            int id = LlJobOpen64(0);
+            foreach (var o in src.Options) Jobs[id].Options[o.Key] = o.Value;
+            foreach (var o in src.Strings) Jobs[id].Strings[o.Key] = o.Value;
+            return id;
+        });
+        internal static int LlJobClose64(int hJob) { lock (Sync) return Jobs.Remove(hJob) ? 0 : (int)LlError.LL_ERR_BAD_JOBHANDLE; }
+        internal static int LlSetOption64(int hJob, int option, IntPtr value) => With(hJob, j => { j.Options[option] = value; return 0; });
+        internal static IntPtr LlGetOption64(int hJob, int option)
+        {
+            lock (Sync) return Jobs.TryGetValue(hJob, out var j) && j.Options.TryGetValue(option, out var v) ? v : IntPtr.Zero;
+        }
+        internal static int LlSetOptionString64(int hJob, int option, string value) => With(hJob, j => { j.Strings["O" + option] = value; return 0; });
+        internal static int LlGetOptionString64(int hJob, int option, StringBuilder sb, int len) =>
+            With(hJob, j => ToBuffer(j.Strings.TryGetValue("O" + option, out var v) ? v : "", sb, len));
+        internal static int LlPrintSetOption64(int hJob, int option, int value) => LlSetOption64(hJob, 100000 + option, new IntPtr(value));
+        internal static int LlPrintGetOption64(int hJob, int option) => (int)LlGetOption64(hJob, 100000 + option);
+        internal static int LlPrintSetOptionString64(int hJob, int option, string value) => With(hJob, j => { j.Strings["P" + option] = value; return 0; });
+        internal static int LlPrintGetOptionString64(int hJob, int option, StringBuilder sb, int len) =>
+            With(hJob, j => ToBuffer(j.Strings.TryGetValue("P" + option, out var v) ? v : "", sb, len));
+        internal static int LlXSetParameter64(int hJob, int type, string ext, string name, string value) => With(hJob, j => { j.Strings["X" + ext + "|" + name] = value; return 0; });
+        internal static int LlXGetParameter64(int hJob, int type, string ext, string name, StringBuilder sb, int len) =>
+            With(hJob, j => ToBuffer(j.Strings.TryGetValue("X" + ext + "|" + name, out var v) ? v : "", sb, len));
+        internal static int LlSetNotificationCallback64(int hJob, LlCallbackHandler cb) => With(hJob, j => { j.Callback = cb; return 0; });
+        internal static int LlGetVersion64(int cmd) => cmd == 1 ? 28 : 0;
+        internal static int LlGetErrortext64(int error, StringBuilder sb, int len) => ToBuffer(((LlError)error).ToString(), sb, len);
+
+        // ---- data definition ----
+        private static int Define(int hJob, bool field, string name, string contents, int type) => With(hJob, j =>
+        {
+            if (string.IsNullOrEmpty(name)) return (int)LlError.LL_ERR_PARAMETER;
+            (field ? j.Fields : j.Variables)[name] = new KeyValuePair<string, int>(contents ?? "", type);
+            return 0;
+        });
+        internal static int LlDefineFieldStart64(int hJob) => With(hJob, j => { j.Fields.Clear(); return 0; });
+        internal static int LlDefineVariableStart64(int hJob) => With(hJob, j => { j.Variables.Clear(); return 0; });
+        internal static int LlDefineChartFieldStart64(int hJob) => With(hJob, j => 0);
+        internal static int LlDefineField64(int hJob, string name, string contents) => Define(hJob, true, name, contents, 1);
+        internal static int LlDefineFieldExt64(int hJob, string name, string contents, int type, IntPtr p) => Define(hJob, true, name, contents, type);
+        internal static int LlDefineFieldExtHandle64(int hJob, string name, IntPtr h, int type, IntPtr p) => Define(hJob, true, name, h.ToString(), type);
+        internal static int LlDefineVariable64(int hJob, string name, string contents) => Define(hJob, false, name, contents, 1);
+        internal static int LlDefineVariableExt64(int hJob, string name, string contents, int type, IntPtr p) => Define(hJob, false, name, contents, type);
+        internal static int LlDefineVariableExtHandle64(int hJob, string name, IntPtr h, int type, IntPtr p) => Define(hJob, false, name, h.ToString(), type);
+        internal static int LlDefineSumVariable64(int hJob, string name, string contents) => Define(hJob, false, name, contents, 1);
+        private static int Contents(int hJob, bool field, string name, StringBuilder sb, int len) => With(hJob, j =>
+            (field ? j.Fields : j.Variables).TryGetValue(name, out var v) ? ToBuffer(v.Key, sb, len) : (int)(field ? LlError.LL_ERR_UNKNOWNFIELD : LlError.LL_ERR_UNKNOWNVARIABLE));
+        internal static int LlGetFieldContents64(int hJob, string name, StringBuilder sb, int len) => Contents(hJob, true, name, sb, len);
+        internal static int LlGetVariableContents64(int hJob, string name, StringBuilder sb, int len) => Contents(hJob, false, name, sb, len);
+        internal static int LlGetFieldType64(int hJob, string name) => With(hJob, j => j.Fields.TryGetValue(name, out var v) ? v.Value : (int)LlError.LL_ERR_UNKNOWNFIELD);
+        internal static int LlGetVariableType64(int hJob, string name) => With(hJob, j => j.Variables.TryGetValue(name, out var v) ? v.Value : (int)LlError.LL_ERR_UNKNOWNVARIABLE);
+        internal static int LlPrintIsFieldUsed64(int hJob, string name) => With(hJob, j => 1);
+        internal static int LlPrintIsVariableUsed64(int hJob, string name) => With(hJob, j => 1);
+        internal static int LlPrintIsChartFieldUsed64(int hJob, string name) => With(hJob, j => 1);
+        internal static int LlDbAddTableEx64(int hJob, string table, string display, int options) => With(hJob, j =>
+        {
+            if (string.IsNullOrEmpty(table)) j.Tables.Clear(); else if (!j.Tables.Contains(table)) j.Tables.Add(table);
+            return 0;
+        });
+        internal static int LlDbAddTableRelationEx64(int hJob, string table, string parent, string relation, string display, string key, string parentKey) =>
+            With(hJob, j => { if (!j.Relations.Contains(relation)) j.Relations.Add(relation); return 0; });
+        internal static int LlDbAddTableSortOrderEx64(int hJob, string table, string sortOrder, string display, string field) => With(hJob, j => 0);
+        internal static int LlDbSetMasterTable64(int hJob, string table) => With(hJob, j => { j.Strings["MasterTable"] = table; return 0; });
+
+        // ---- projects and DOM ----
+        internal static int LlProjectOpen64(int hJob, int projectType, string file, int flags) => With(hJob, j =>
+        {
+            if (File.Exists(file)) j.Project = ReadProject(file);
+            else if ((flags & 0x1) != 0) j.Project = new Node { Type = projectType.ToString() };   // LlDomFileMode: create
+            else return (int)LlError.LL_ERR_CFGNOTFOUND;
+            j.ProjectFile = file;
+            return 0;
+        });
+        internal static int LlProjectSave64(int hJob, string file) => With(hJob, j =>
+        {
+            if (j.Project == null) return (int)LlError.LL_ERR_NO_PROJECT;
+            var w = new StringBuilder("LLSTANDIN-PROJECT 1\n");
+            WriteNode(w, j.Project, "");
+            File.WriteAllText(file ?? j.ProjectFile, w.ToString());
+            return 0;
+        });
+        internal static int LlProjectSaveCopyAs64(int hJob, string file) => LlProjectSave64(hJob, file);
+        internal static int LlProjectClose64(int hJob) => With(hJob, j => { j.Project = null; j.ProjectFile = null; return 0; });
+
+        private static string Esc(string s) => s.Replace("\\", "\\\\").Replace("\n", "\\n").Replace("\r", "\\r");
+        private static string Unesc(string s) => System.Text.RegularExpressions.Regex.Replace(s, @"\\(.)", m => m.Groups[1].Value == "n" ? "\n" : m.Groups[1].Value == "r" ? "\r" : m.Groups[1].Value);
+
+        private static void WriteNode(StringBuilder w, Node n, string ind)
+        {
+            w.Append(ind).Append("{ ").Append(Esc(n.Type)).Append('\n');
+            foreach (var p in n.Props) w.Append(ind).Append("  ").Append(Esc(p.Key)).Append('=').Append(Esc(p.Value)).Append('\n');
+            foreach (var o in n.Objects) { w.Append(ind).Append("  @").Append(Esc(o.Key)).Append('\n'); WriteNode(w, o.Value, ind + "  "); }
+            foreach (var s in n.Subs) WriteNode(w, s, ind + "  ");
+            w.Append(ind).Append("}\n");
+        }
+
+        private static Node ReadProject(string file)
+        {
+            var lines = File.ReadAllLines(file);
+            if (lines.Length == 0 || lines[0] != "LLSTANDIN-PROJECT 1") throw new InvalidDataException(file);
+            var stack = new Stack<Node>(); Node root = null; string pendingName = null;
+            foreach (var raw in lines.Skip(1))
+            {
+                var l = raw.TrimStart();
+                if (l.StartsWith("{ "))
+                {
+                    var n = new Node { Type = Unesc(l.Substring(2)) };
+                    if (stack.Count == 0) root = n;
+                    else if (pendingName != null) stack.Peek().Objects[pendingName] = n;
+                    else stack.Peek().Subs.Add(n);
+                    pendingName = null; stack.Push(n);
+                }
+                else if (l == "}") stack.Pop();
+                else if (l.StartsWith("@")) pendingName = Unesc(l.Substring(1));
+                else if (l.Length > 0) { int i = l.IndexOf('='); stack.Peek().Props[Unesc(l.Substring(0, i))] = Unesc(l.Substring(i + 1)); }
+            }
+            return root;
+        }
+
+        internal static int LlDomGetProject64(int hJob, ref IntPtr h)
+        {
+            IntPtr r = IntPtr.Zero;
+            int rc = With(hJob, j => { if (j.Project == null) return (int)LlError.LL_ERR_NO_PROJECT; r = HandleFor(j.Project); return 0; });
+            h = r; return rc;
+        }
+        internal static int LlDomGetCurrentObject64(int hJob, int level, ref IntPtr h) => LlDomGetProject64(hJob, ref h);
+        internal static int LlDomGetObject64(IntPtr hObj, string name, ref IntPtr h)
+        {
+            IntPtr r = IntPtr.Zero;
+            int rc = WithNode(hObj, n =>
+            {
+                if (!n.Objects.TryGetValue(name, out var c)) n.Objects[name] = c = new Node { Type = name };
+                r = HandleFor(c); return 0;
+            });
+            h = r; return rc;
+        }
+        internal static int LlDomGetSubObjectCount64(IntPtr hObj, ref int count) { int c = 0; int rc = WithNode(hObj, n => { c = n.Subs.Count; return 0; }); count = c; return rc; }
+        internal static int LlDomGetSubObject64(IntPtr hObj, int index, ref IntPtr h)
+        {
+            IntPtr r = IntPtr.Zero;
+            int rc = WithNode(hObj, n => { if (index < 0 || index >= n.Subs.Count) return (int)LlError.LL_ERR_PARAMETER; r = HandleFor(n.Subs[index]); return 0; });
+            h = r; return rc;
+        }
+        internal static int LlDomCreateSubObject64(IntPtr hObj, int index, string type, ref IntPtr h)
+        {
+            IntPtr r = IntPtr.Zero;
+            int rc = WithNode(hObj, n =>
+            {
+                var c = new Node { Type = type ?? "" };
+                n.Subs.Insert(Math.Max(0, Math.Min(index, n.Subs.Count)), c);
+                r = HandleFor(c); return 0;
+            });
+            h = r; return rc;
+        }
+        internal static int LlDomDeleteSubObject64(IntPtr hObj, int index) =>
+            WithNode(hObj, n => { if (index < 0 || index >= n.Subs.Count) return (int)LlError.LL_ERR_PARAMETER; n.Subs.RemoveAt(index); return 0; });
+        internal static int LlDomMoveSubObject64(IntPtr hObj, int position, int delta) => WithNode(hObj, n =>
+        {
+            int to = position + delta;
+            if (position < 0 || position >= n.Subs.Count || to < 0 || to >= n.Subs.Count) return (int)LlError.LL_ERR_PARAMETER;
+            var c = n.Subs[position]; n.Subs.RemoveAt(position); n.Subs.Insert(to, c); return 0;
+        });
+        internal static int LlDomSetProperty64(IntPtr hObj, string name, string value) => WithNode(hObj, n => { n.Props[name] = value ?? ""; return 0; });
+        internal static int LlDomGetProperty64(IntPtr hObj, string name, StringBuilder sb, int len) =>
+            WithNode(hObj, n => name == "_Type" ? ToBuffer(n.Type, sb, len) : n.Props.TryGetValue(name, out var v) ? ToBuffer(v, sb, len) : (int)LlError.LL_ERR_UNKNOWN);
+        internal static int LlDomGetPropertyV64(IntPtr hObj, string name, ref object value)
+        {
+            string v = null;
+            int rc = WithNode(hObj, n => { v = name == "_Type" ? n.Type : n.Props.TryGetValue(name, out var s) ? s : ""; return 0; });
+            value = v; return rc;
+        }
+
+        // ---- printing ----
+        private static int Start(int hJob, int projectType, string file, int mode) => With(hJob, j =>
+        {
+            if (j.Printing) return (int)LlError.LL_ERR_ALREADY_PRINTING;
+            if (!string.IsNullOrEmpty(file))
+            {
+                if (!File.Exists(file)) return (int)LlError.LL_ERR_CFGNOTFOUND;
+                j.Project = ReadProject(file); j.ProjectFile = file;
+            }
+            j.Printing = true; j.Page = 1; j.Printed.Clear();
+            return 0;
+        });
+        internal static int LlPrintStart64(int hJob, int projectType, string file, int mode, int reserved) => Start(hJob, projectType, file, mode);
+        internal static int LlPrintWithBoxStart64(int hJob, int projectType, string file, int mode, int box, IntPtr wnd, string title) => Start(hJob, projectType, file, mode);
+        private static int Record(int hJob, bool fields) => With(hJob, j =>
+        {
+            if (!j.Printing) return (int)LlError.LL_ERR_NOT_YET_PRINTING;
+            var set = fields ? j.Fields : j.Variables;
+            j.Printed.Add(string.Join("\t", set.Select(f => f.Key + "=" + f.Value.Key)));
+            return 0;
+        });
+        internal static int LlPrint64(int hJob) => Record(hJob, false);
+        internal static int LlPrintFields64(int hJob) => Record(hJob, true);
+        internal static int LlPrintFieldsEnd64(int hJob) => With(hJob, j => j.Printing ? 0 : (int)LlError.LL_ERR_NOT_YET_PRINTING);
+        internal static int LlPrintCheckLineFit64(int hJob) => With(hJob, j => 0);
+        internal static int LlPrintGetCurrentPage64(int hJob) => With(hJob, j => j.Page);
+        internal static int LlPrintAbort64(int hJob) => With(hJob, j => { j.Printing = false; return 0; });
+        internal static int LlPrintUpdateBox64(int hJob) => With(hJob, j => 0);
+        internal static int LlPrintSetBoxText64(int hJob, string text, int percent) => With(hJob, j => 0);
+        internal static int LlPrintEnd64(int hJob, int pages) => With(hJob, j =>
+        {
+            if (!j.Printing) return (int)LlError.LL_ERR_NOT_YET_PRINTING;
+            j.Printing = false;
+            // the export target: LlXSetParameter(…, "Export.File") in "Export.Path", else the print option string 8 (export file)
+            j.Strings.TryGetValue(j.Strings.Keys.FirstOrDefault(k => k.EndsWith("|Export.File")) ?? "", out var target);
+            j.Strings.TryGetValue(j.Strings.Keys.FirstOrDefault(k => k.EndsWith("|Export.Path")) ?? "", out var path);
+            if (!string.IsNullOrEmpty(target))
+            {
+                File.WriteAllLines(string.IsNullOrEmpty(path) ? target : Path.Combine(path, target), j.Printed);
+            }
+            return 0;
+        });
+
+        // ---- Win32 ----
+        internal static int controlfp(int value, int mask) => 0;
+        internal static ErrorModes SetErrorMode(ErrorModes mode) => mode;
+        internal static uint GetThreadLocale() => (uint)System.Globalization.CultureInfo.CurrentCulture.LCID;
+        internal static bool SetThreadLocale(uint lcid) => true;
+        internal static IntPtr LoadLibrary(string file) => IntPtr.Zero;
+        internal static IntPtr GetProcAddress(IntPtr module, string name) => IntPtr.Zero;
+        internal static IntPtr GetActiveWindow() => IntPtr.Zero;
+        internal static int LoadString(IntPtr module, uint id, StringBuilder sb, int len) => 0;
+        internal static IntPtr GlobalLock(IntPtr h) => h;
+        internal static bool GlobalUnlock(IntPtr h) => false;
+        internal static IntPtr GlobalSize(IntPtr h) { lock (Sync) return new IntPtr(HGlobalSizes.TryGetValue(h, out var s) ? s : 0); }
+        internal static IntPtr GlobalFree(IntPtr h)
+        {
+            lock (Sync) { if (h != IntPtr.Zero && HGlobalSizes.Remove(h)) Marshal.FreeHGlobal(h); }
+            return IntPtr.Zero;
+        }
+        internal static int GetObjectType(IntPtr h) => 0;
+        internal static bool DeleteObject(IntPtr h) => true;
+        internal static bool DeleteEnhMetaFile(IntPtr h) => true;
+    }
+}
