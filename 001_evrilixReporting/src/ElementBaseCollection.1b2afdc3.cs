@@ -1767,10 +1767,9 @@ namespace evrilix.Reporting
                             {
                                 switch (fieldType)
                                 {
-                                    case LlFieldType.Date_Date_YDM:
-                                    case LlFieldType.Date_Date_YMD:
-                                    case LlFieldType.Date_Date_DMY:
-                                    case LlFieldType.Date_Date_MDY:
+                                    case LlFieldType.Date_YMD:
+                                    case LlFieldType.Date_DMY:
+                                    case LlFieldType.Date_MDY:
                                     case LlFieldType.Numeric:
                                     case LlFieldType.Numeric_Integer:
                                     case LlFieldType.Boolean:
@@ -2009,10 +2008,9 @@ namespace evrilix.Reporting
                                 default:
                                     switch (fieldType)
                                     {
-                                        case LlFieldType.Date_Date_YDM:
-                                        case LlFieldType.Date_Date_YMD:
-                                        case LlFieldType.Date_Date_DMY:
-                                        case LlFieldType.Date_Date_MDY:
+                                        case LlFieldType.Date_YMD:
+                                        case LlFieldType.Date_DMY:
+                                        case LlFieldType.Date_MDY:
                                         case LlFieldType.Numeric:
                                         case LlFieldType.Numeric_Integer:
                                         case LlFieldType.Boolean:

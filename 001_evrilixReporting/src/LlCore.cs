@@ -435,7 +435,7 @@ namespace evrilix.Reporting
             this.Fields = new FieldCollection(parent);
             this.Variables = new VariableCollection(parent);
             this.ChartFields = new ChartFieldCollection(parent);
-            this._coreDebugSink = this.LlGetDebugSinkProxy(LogCategory.Net);
+            this._coreDebugSink = LlGetDebugSinkProxy(LogCategory.Net);
         }
 
         internal LlCore(LlCore coreToClone)
@@ -449,7 +449,7 @@ namespace evrilix.Reporting
             this.Variables = new VariableCollection(this.m_Parent);
             this.ChartFields = new ChartFieldCollection(this.m_Parent);
             this.varsCaseSensitive = coreToClone.varsCaseSensitive;
-            this._coreDebugSink = this.LlGetDebugSinkProxy(LogCategory.Net);
+            this._coreDebugSink = LlGetDebugSinkProxy(LogCategory.Net);
         }
 
         internal LlCore(ListLabel parent, int jobHandle)

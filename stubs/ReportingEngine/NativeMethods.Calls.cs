@@ -12,8 +12,8 @@ namespace evrilix.Reporting
     {
         internal static int LlAddCtlSupport32(IntPtr a0, int a1, string a2) => LlAddCtlSupport64(a0, a1, a2);
         internal static int LlAddCtlSupport64(IntPtr a0, int a1, string a2) => Unavailable;
-        internal static int LlAddDebugSinkForThread32(IntPtr a0) => LlAddDebugSinkForThread64(a0);
-        internal static int LlAddDebugSinkForThread64(IntPtr a0) => Unavailable;
+        internal static IntPtr LlAddDebugSinkForThread32(IntPtr a0) => LlAddDebugSinkForThread64(a0);
+        internal static IntPtr LlAddDebugSinkForThread64(IntPtr a0) => IntPtr.Zero;
         internal static int LlAssociatePreviewControl32(int a0, IntPtr a1, int a2) => LlAssociatePreviewControl64(a0, a1, a2);
         internal static int LlAssociatePreviewControl64(int a0, IntPtr a1, int a2) => Unavailable;
         internal static int LlConvertBLOBToString32(IntPtr a0, int a1, StringBuilder a2, int a3, bool a4) => LlConvertBLOBToString64(a0, a1, a2, a3, a4);
@@ -85,16 +85,16 @@ namespace evrilix.Reporting
         internal static int LlDomSetProperty32(IntPtr a0, string a1, string a2) => LlDomSetProperty64(a0, a1, a2);
         internal static int LlEnumGetEntry32(int a0, IntPtr a1, StringBuilder a2, int a3, StringBuilder a4, int a5, ref IntPtr a6, ref int a7) => LlEnumGetEntry64(a0, a1, a2, a3, a4, a5, ref a6, ref a7);
         internal static int LlEnumGetEntry64(int a0, IntPtr a1, StringBuilder a2, int a3, StringBuilder a4, int a5, ref IntPtr a6, ref int a7) => Unavailable;
-        internal static int LlEnumGetFirstChartField32(int a0, int a1) => LlEnumGetFirstChartField64(a0, a1);
-        internal static int LlEnumGetFirstChartField64(int a0, int a1) => Unavailable;
-        internal static int LlEnumGetFirstConstant32(int a0, int a1) => LlEnumGetFirstConstant64(a0, a1);
-        internal static int LlEnumGetFirstConstant64(int a0, int a1) => Unavailable;
-        internal static int LlEnumGetFirstField32(int a0, int a1) => LlEnumGetFirstField64(a0, a1);
-        internal static int LlEnumGetFirstField64(int a0, int a1) => Unavailable;
-        internal static int LlEnumGetFirstVar32(int a0, int a1) => LlEnumGetFirstVar64(a0, a1);
-        internal static int LlEnumGetFirstVar64(int a0, int a1) => Unavailable;
-        internal static int LlEnumGetNextEntry32(int a0, IntPtr a1, int a2) => LlEnumGetNextEntry64(a0, a1, a2);
-        internal static int LlEnumGetNextEntry64(int a0, IntPtr a1, int a2) => Unavailable;
+        internal static IntPtr LlEnumGetFirstChartField32(int a0, int a1) => LlEnumGetFirstChartField64(a0, a1);
+        internal static IntPtr LlEnumGetFirstChartField64(int a0, int a1) => IntPtr.Zero;
+        internal static IntPtr LlEnumGetFirstConstant32(int a0, int a1) => LlEnumGetFirstConstant64(a0, a1);
+        internal static IntPtr LlEnumGetFirstConstant64(int a0, int a1) => IntPtr.Zero;
+        internal static IntPtr LlEnumGetFirstField32(int a0, int a1) => LlEnumGetFirstField64(a0, a1);
+        internal static IntPtr LlEnumGetFirstField64(int a0, int a1) => IntPtr.Zero;
+        internal static IntPtr LlEnumGetFirstVar32(int a0, int a1) => LlEnumGetFirstVar64(a0, a1);
+        internal static IntPtr LlEnumGetFirstVar64(int a0, int a1) => IntPtr.Zero;
+        internal static IntPtr LlEnumGetNextEntry32(int a0, IntPtr a1, int a2) => LlEnumGetNextEntry64(a0, a1, a2);
+        internal static IntPtr LlEnumGetNextEntry64(int a0, IntPtr a1, int a2) => IntPtr.Zero;
         internal static int LlExprConvertGlobalToLocal32(int a0, ref object a1) => LlExprConvertGlobalToLocal64(a0, ref a1);
         internal static int LlExprConvertGlobalToLocal64(int a0, ref object a1) => Unavailable;
         internal static int LlExprError32(int a0, StringBuilder a1, int a2) => LlExprError64(a0, a1, a2);
@@ -122,7 +122,6 @@ namespace evrilix.Reporting
         internal static int LlGetDebug32() => LlGetDebug64();
         internal static int LlGetDebug64() => Unavailable;
         internal static int LlGetDebugSinkProxyCategory32(LogCategory a0, IntPtr a1, out object a2) => LlGetDebugSinkProxyCategory64(a0, a1, out a2);
-        internal static int LlGetDebugSinkProxyCategory64(LogCategory a0, IntPtr a1, out object a2) { a2 = default; return Unavailable; }
         internal static int LlGetDefaultPrinter32(StringBuilder a0, ref int a1, IntPtr a2, ref int a3, int a4) => LlGetDefaultPrinter64(a0, ref a1, a2, ref a3, a4);
         internal static int LlGetDefaultPrinter64(StringBuilder a0, ref int a1, IntPtr a2, ref int a3, int a4) => Unavailable;
         internal static int LlGetDefaultProjectParameter32(int a0, string a1, StringBuilder a2, int a3, ref int a4) => LlGetDefaultProjectParameter64(a0, a1, a2, a3, ref a4);
@@ -134,7 +133,7 @@ namespace evrilix.Reporting
         internal static int LlGetFieldType32(int a0, string a1) => LlGetFieldType64(a0, a1);
         internal static int LlGetInternalFunctionInfo32(int a0, string a1, ref IntPtr a2) => LlGetInternalFunctionInfo64(a0, a1, ref a2);
         internal static int LlGetInternalFunctionInfo64(int a0, string a1, ref IntPtr a2) => Unavailable;
-        internal static int LlGetOption32(int a0, int a1) => LlGetOption64(a0, a1);
+        internal static IntPtr LlGetOption32(int a0, int a1) => LlGetOption64(a0, a1);
         internal static int LlGetOptionString32(int a0, int a1, StringBuilder a2, int a3) => LlGetOptionString64(a0, a1, a2, a3);
         internal static int LlGetPreviewOption32(int a0, int a1) => LlGetPreviewOption64(a0, a1);
         internal static int LlGetPreviewOption64(int a0, int a1) => Unavailable;
@@ -179,7 +178,7 @@ namespace evrilix.Reporting
         internal static int LlPreviewSetTempPath64(int a0, string a1) => Unavailable;
         internal static int LlPrint32(int a0) => LlPrint64(a0);
         internal static int LlPrintAbort32(int a0) => LlPrintAbort64(a0);
-        internal static int LlPrintCheckLineFit32(int a0) => LlPrintCheckLineFit64(a0);
+        internal static bool LlPrintCheckLineFit32(int a0) => LlPrintCheckLineFit64(a0);
         internal static int LlPrintCopyPrinterConfiguration32(int a0, string a1, int a2) => LlPrintCopyPrinterConfiguration64(a0, a1, a2);
         internal static int LlPrintCopyPrinterConfiguration64(int a0, string a1, int a2) => Unavailable;
         internal static int LlPrintDbGetCurrentTable32(int a0, StringBuilder a1, int a2, bool a3) => LlPrintDbGetCurrentTable64(a0, a1, a2, a3);
@@ -340,8 +339,8 @@ namespace evrilix.Reporting
         internal static int LlStgsysGetLastError64(IntPtr a0) => Unavailable;
         internal static int LlStgsysGetPageCount32(IntPtr a0) => LlStgsysGetPageCount64(a0);
         internal static int LlStgsysGetPageCount64(IntPtr a0) => Unavailable;
-        internal static IntPtr LlStgsysGetPageMetafile32(IntPtr a0, int a1) => LlStgsysGetPageMetafile64(a0, a1);
-        internal static IntPtr LlStgsysGetPageMetafile64(IntPtr a0, int a1) => IntPtr.Zero;
+        internal static int LlStgsysGetPageMetafile32(IntPtr a0, int a1) => LlStgsysGetPageMetafile64(a0, a1);
+        internal static int LlStgsysGetPageMetafile64(IntPtr a0, int a1) => Unavailable;
         internal static int LlStgsysGetPageOptionString32(IntPtr a0, int a1, int a2, StringBuilder a3, int a4) => LlStgsysGetPageOptionString64(a0, a1, a2, a3, a4);
         internal static int LlStgsysGetPageOptionString64(IntPtr a0, int a1, int a2, StringBuilder a3, int a4) => Unavailable;
         internal static int LlStgsysGetPageOptionValue32(IntPtr a0, int a1, int a2) => LlStgsysGetPageOptionValue64(a0, a1, a2);

@@ -110,6 +110,7 @@ namespace evrilix.Reporting
             With(hJob, j => ToBuffer(j.Strings.TryGetValue("X" + ext + "|" + name, out var v) ? v : "", sb, len));
         internal static int LlSetNotificationCallback64(int hJob, LlCallbackHandler cb) => With(hJob, j => { j.Callback = cb; return 0; });
         internal static int LlGetVersion64(int cmd) => cmd == 1 ? 28 : 0;
+        internal static int LlGetDebugSinkProxyCategory64(LogCategory category, IntPtr p, out object sink) { sink = null; return 0; }   // no engine debug sink
         internal static int LlGetErrortext64(int error, StringBuilder sb, int len) => ToBuffer(((LlError)error).ToString(), sb, len);
 
         // ---- data definition ----
@@ -151,8 +152,9 @@ namespace evrilix.Reporting
         // ---- projects and DOM ----
         internal static int LlProjectOpen64(int hJob, int projectType, string file, int flags) => With(hJob, j =>
         {
-            if (File.Exists(file)) j.Project = ReadProject(file);
-            else if ((flags & 0x1) != 0) j.Project = new Node { Type = projectType.ToString() };   // LlDomFileMode: create
+            int mode = flags & 0x3;   // LlDomFileMode: 0 open, 1 open or create, 2 create
+            if (mode == 2 || (mode == 1 && !File.Exists(file))) j.Project = new Node { Type = projectType.ToString() };
+            else if (File.Exists(file)) j.Project = ReadProject(file);
             else return (int)LlError.LL_ERR_CFGNOTFOUND;
             j.ProjectFile = file;
             return 0;
@@ -280,7 +282,7 @@ namespace evrilix.Reporting
         internal static int LlPrint64(int hJob) => Record(hJob, false);
         internal static int LlPrintFields64(int hJob) => Record(hJob, true);
         internal static int LlPrintFieldsEnd64(int hJob) => With(hJob, j => j.Printing ? 0 : (int)LlError.LL_ERR_NOT_YET_PRINTING);
-        internal static int LlPrintCheckLineFit64(int hJob) => With(hJob, j => 0);
+        internal static bool LlPrintCheckLineFit64(int hJob) => true;
         internal static int LlPrintGetCurrentPage64(int hJob) => With(hJob, j => j.Page);
         internal static int LlPrintAbort64(int hJob) => With(hJob, j => { j.Printing = false; return 0; });
         internal static int LlPrintUpdateBox64(int hJob) => With(hJob, j => 0);

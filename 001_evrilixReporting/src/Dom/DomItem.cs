@@ -110,6 +110,11 @@ namespace evrilix.Reporting.Dom
             LlCore.LlDomSetProperty(domHandle, GetLlPropertyNameFromPropertyName(propertyName), value);
         }
 
+        internal bool ObjectExists(string objectName) { return !IsGhostMode && LlCore.ObjectExists(domHandle, objectName); }
+
+        /// <summary>True when the property still has the value the engine gave it (it was never set).</summary>
+        internal bool PropertyHasDefaultValue(string propertyName) { return !PropertyExists(propertyName); }
+
         public virtual bool PropertyExists(string propertyName)
         {
             return IsGhostMode ? _ghostProperties.ContainsKey(propertyName) : LlCore.PropertyExists(domHandle, GetLlPropertyNameFromPropertyName(propertyName));
@@ -133,7 +138,7 @@ namespace evrilix.Reporting.Dom
             {
                 if (p.PropertyType == typeof(string) && p.CanRead && p.CanWrite && p.GetIndexParameters().Length == 0 && GenerateCodeForProperty(p.Name))
                 {
-                    ListLabelCodeDomHelper.WriteValue(method, prefix + "." + p.Name, (string)p.GetValue(this, null));
+                    ListLabelCodeDomHelper.WriteValue(method, p, p.GetValue(this, null), prefix);
                 }
             }
         }

@@ -187,6 +187,7 @@ namespace evrilix.Reporting.Dom
     public class SubItemSubReport : SubItemBase
     {
         internal SubItemSubReport(DomItem item) : base("SubReport", item) { }
+        public SubItemSubReport(CollectionSubItemCoreBase collection) : base("SubReport", collection, collection.Count) { }
     }
 
     /// <summary>Base of the lines of a table (header, data, footer, group lines).</summary>

@@ -25,7 +25,7 @@ namespace evrilix.Reporting
             Logger = LoggingHelper.NullLogger;
             FileExtensions = new FileExtensions();
             Dictionary = new ListLabelDictionary();
-            DesignerWorkspace = new ListLabelDesignerWorkspace();
+            DesignerWorkspace = new ListLabelDesignerWorkspace(this);
             Core = new LlCore(this);
             Core.LlJobOpen(-1);
         }
@@ -69,7 +69,7 @@ namespace evrilix.Reporting
 
         public event EventHandler<QueryFileNameReplacementEventArgs> QueryFileNameReplacement;
         public event EventHandler<QueryObjectLoadAllowedEventArgs> QueryObjectLoadAllowed;
-        public event EventHandler InplaceDesignerClosed;
+        public event EventHandler<EventArgs> InplaceDesignerClosed;
         public event EventHandler PrintJobFinished;
         public event EventHandler<AutoDefineNewLineEventArgs> AutoDefineNewLine;
         public event EventHandler<AutoDefineNewPageEventArgs> AutoDefineNewPage;
@@ -91,7 +91,8 @@ namespace evrilix.Reporting
         internal void OnQueryObjectLoadAllowed(QueryObjectLoadAllowedEventArgs e) { QueryObjectLoadAllowed?.Invoke(this, e); }
 
         /// <summary>Defines the columns of a row as fields (or variables) of the job.</summary>
-        internal void DefineData(IDataProvider provider, ITableRow row, int depth)
+        internal void DefineData(IDataProvider provider, ITableRow row, int depth, string prefix = "", int level = 0,
+            DataDefinitionModes mode = default(DataDefinitionModes), string[] parentPath = null, System.Collections.ObjectModel.ReadOnlyCollection<string> usedIdentifiers = null)
         {
             if (row == null) return;
             foreach (ITableColumn column in row.Columns)
@@ -280,7 +281,7 @@ namespace evrilix.Reporting
 
         public event EventHandler<ItemRemovingEventArgs<T>> ItemRemoving;
 
-        public void Add(T item)
+        public void Add(string name, T item)
         {
             _items.Enqueue(item);
             while (_items.Count > _generations) Remove(_items.Dequeue());
@@ -303,7 +304,7 @@ namespace evrilix.Reporting
         public LlBarcode(string content, Dom.LlBarcodeType barcodeType) { Content = content; BarcodeType = barcodeType; }
         public string Content { get; set; }
         public Dom.LlBarcodeType BarcodeType { get; set; }
-        public string Textmode { get; set; }
+        public int Textmode { get; set; }
     }
 
     internal static class JulianDate
@@ -336,7 +337,7 @@ namespace evrilix.Reporting
 
     internal static class GDIPlusHelper
     {
-        public static Graphics GetGraphicsFromhDC(IntPtr hDC, IntPtr refhDC, Rectangle clip, float scale)
+        public static Graphics GetGraphicsFromhDC(IntPtr hDC, IntPtr refhDC, Rectangle clip, bool scale)
         {
             Graphics g = Graphics.FromHdc(hDC);
             g.SetClip(clip);
@@ -350,13 +351,13 @@ namespace evrilix.Reporting
 
     public class AutoDefineElementEventArgs : EventArgs
     {
-        public AutoDefineElementEventArgs(bool isDesignMode, string name, string value, int associatedTableRow, LlFieldType fieldType)
+        public AutoDefineElementEventArgs(bool isDesignMode, string name, object value, int associatedTableRow, LlFieldType fieldType)
         {
             IsDesignMode = isDesignMode; Name = name; Value = value; FieldType = fieldType;
         }
         public bool IsDesignMode { get; private set; }
         public string Name { get; set; }
-        public string Value { get; set; }
+        public object Value { get; set; }
         public LlFieldType FieldType { get; set; }
         public object AssociatedTableRow { get; set; }
         public bool Suppress { get; set; }

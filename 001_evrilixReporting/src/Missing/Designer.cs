@@ -61,7 +61,7 @@ namespace evrilix.Reporting
     }
 
     [ComVisible(true), InterfaceType(ComInterfaceType.InterfaceIsIUnknown), Guid("3cbaf1a1-3f05-4c2a-9f43-0b9d1c2b7a03")]
-    public interface IDesignerObjectNotifySink { int UpdateView(); }
+    public interface IDesignerObjectNotifySink { int UpdateView(int flags, bool immediate); }
 
     [ComVisible(true), InterfaceType(ComInterfaceType.InterfaceIsIUnknown), Guid("3cbaf1a1-3f05-4c2a-9f43-0b9d1c2b7a04")]
     public interface IDesignerObjectNotifySink2 { int ResetIdleIterationCounter(); }
@@ -129,6 +129,10 @@ namespace evrilix.Reporting
         public RECT(System.Drawing.Rectangle r) { left = r.Left; top = r.Top; right = r.Right; bottom = r.Bottom; }
         public static implicit operator System.Drawing.Rectangle(RECT r) { return System.Drawing.Rectangle.FromLTRB(r.left, r.top, r.right, r.bottom); }
         public static implicit operator RECT(System.Drawing.Rectangle r) { return new RECT(r); }
+        public static bool operator ==(RECT a, RECT b) { return a.left == b.left && a.top == b.top && a.right == b.right && a.bottom == b.bottom; }
+        public static bool operator !=(RECT a, RECT b) { return !(a == b); }
+        public override bool Equals(object obj) { return obj is RECT && this == (RECT)obj; }
+        public override int GetHashCode() { return left ^ top << 8 ^ right << 16 ^ bottom << 24; }
     }
 
     /// <summary>Win32 DEVMODE (printer settings), the part the component reads.</summary>

@@ -31,7 +31,7 @@ namespace evrilix.Reporting
         internal static readonly ILlLogger NullLogger = LlCoreDebugOutputLogger;
 
         /// <summary>Logs an exception with its inner exceptions.</summary>
-        public static void LogExceptionDetails(Exception ex, ILlLogger logger)
+        public static void LogExceptionDetails(Exception ex, ILlLogger logger = null)
         {
             logger = logger ?? LlCoreDebugOutputLogger;
             for (var e = ex; e != null; e = e.InnerException)

@@ -363,7 +363,7 @@ namespace evrilix.Reporting.Repository
 			desc.SetUIName(lcid, uiName);
 			repoItem.Descriptor = desc.SerializeToString();
 
-			_repository.CreateOrUpdateItem(repoItem, iconLarge: null, iconSmall: null);
+			_repository.CreateOrUpdateItem(repoItem, null, null);
 		}
 
 		/// <summary>
@@ -386,7 +386,7 @@ namespace evrilix.Reporting.Repository
 			repoItem.Descriptor = desc.SerializeToString();
 			repoItem.FolderId = folderId;
 
-			_repository.CreateOrUpdateItem(repoItem, iconLarge: null, iconSmall: null);
+			_repository.CreateOrUpdateItem(repoItem, null, null);
 		}
 
 		/// <summary>
