@@ -117,6 +117,7 @@ Public Class Start
             ' With emulation "0" no emulation list is loaded and no icon thread starts, so the
             ' icon never flashes.
             If cls_GPS.User.emulation <> "0" Then
+                GallaFen.GlobalFunctions.pusf_fill_emulationlist(cls_GPS.User, cls_GPS.FileExceptions, cls_GPS.ApplianceList, cls_GPS.EmulationList)
                 cls_GPS.puf_load_emulation_list()
 
                 For Each emulation As GallaFen.IEmulation In cls_GPS.EmulationList
@@ -160,7 +161,7 @@ Public Class Start
 
     Private Sub btn_config_Click(sender As Object, e As EventArgs) Handles btn_config.Click
         Try
-            If Not MyForms.get_IsFormLoaded("frm_TALNOTIX_Account") Then
+            If Not MyForms.IsFormLoaded("frm_TALNOTIX_Account") Then
                 Dim frm_Account As New frm_TALNOTIX_Account
                 MyForms.Show(frm_Account)
 
@@ -172,7 +173,7 @@ Public Class Start
 
     Private Sub btn_updater_config_Click(sender As Object, e As EventArgs) Handles btn_updater_config.Click
         Try
-            If Not MyForms.get_IsFormLoaded("frm_TALNOTIX_Updater") Then
+            If Not MyForms.IsFormLoaded("frm_TALNOTIX_Updater") Then
                 Dim frm_updater As New frm_TALNOTIX_Updater
                 MyForms.Show(frm_updater)
 
@@ -223,7 +224,7 @@ Public Class Start
             ' The flag, not the loaded form alone, decides between opening and closing. The button
             ' text changes together with it.
             If Not _devicelist_open Then
-                If Not MyForms.get_IsFormLoaded("frm_TALNOTIX_devices_dock") Then
+                If Not MyForms.IsFormLoaded("frm_TALNOTIX_devices_dock") Then
                     ' ToArray gives the form a copy of the appliance list as it is now, so later
                     ' changes to ApplianceList do not reach it.
                     Dim frm_devices As New frm_TALNOTIX_devices_dock(cls_GPS.ApplianceList.ToArray, Me)
@@ -233,7 +234,7 @@ Public Class Start
                 End If
 
             Else
-                If MyForms.get_IsFormLoaded("frm_TALNOTIX_devices_dock") Then
+                If MyForms.IsFormLoaded("frm_TALNOTIX_devices_dock") Then
                     pus_close_devicelist()
 
                 End If
@@ -251,7 +252,7 @@ Public Class Start
             Dim frm_mail As frm_TALNOTIX_Email = Nothing
             Dim path_emulation As String = Nothing
             ' Only one e-mail form is opened at a time.
-            If Not MyForms.get_IsFormLoaded("frm_TALNOTIX_Email") Then
+            If Not MyForms.IsFormLoaded("frm_TALNOTIX_Email") Then
                 ' Übergabeparameter für Emulation bestimmen
                 Select Case CInt(cls_GPS.User.emulation)
                     ' Each case builds its emulation class and reads that class's emulation file

@@ -386,7 +386,7 @@ Partial Public Class frm_TALNOTIX_Account
 
       uce_Emulator.Items.Clear()
 
-      For Each tmp_entry As Emulationtypelist.Emulationtype In EmulationTypeList
+      For Each tmp_entry As Emulationtypelist.Emulationtype In Start.EmulationTypeList
         item = New ValueListItem
         With item
           .DataValue = tmp_entry.number

@@ -10,12 +10,6 @@ Partial Public Class frm_TALNOTIX_Account
     Inherits System.Windows.Forms.Form
 
 
-    ''' <summary>
-    ''' ANSI entry point of WNetGetConnection. It returns an error code, fills lpszRemoteName with
-    ''' the remote name of a mapped local device, and takes the buffer size in characters through
-    ''' cbRemoteName.
-    ''' </summary>
-    Private Declare Function WNetGetConnection Lib "mpr.dll" Alias "WNetGetConnectionA" (ByVal lpszLocalName As String, ByVal lpszRemoteName As String, ByRef cbRemoteName As Integer) As Integer
 
 
     Private Sub upb_Speichern_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles upb_save.Click
@@ -113,7 +107,7 @@ Partial Public Class frm_TALNOTIX_Account
 
     Private Sub upb_test_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles upb_test.Click
         Try
-            Dim lst_test As cls_serverlst
+            Dim lst_test As Send
             Me.Cursor = Cursors.AppStarting
 
             lst_test = pusf_account_test(ute_GPS_Account.Text, ute_key2.Text, ute_www_url.Text)
@@ -203,7 +197,7 @@ Partial Public Class frm_TALNOTIX_Account
 
     Private Sub upb_gateway_connectiontest_Click(sender As Object, e As EventArgs) Handles upb_gateway_connectiontest.Click
         Try
-            Dim lst_test As cls_serverlst
+            Dim lst_test As Send
             Me.Cursor = Cursors.AppStarting
 
             ' This test uses fixed credentials and a fixed address instead of the form values, so

@@ -184,11 +184,9 @@ Partial Public Class frm_TALNOTIX_Account
     ByRef lActiveProtocol As Long
    ) As Long
 
-    ''' <summary>
-    ''' This resolves a mapped drive such as "Z:" to the UNC path behind it. cbRemoteName gives the
-    ''' buffer size going in. When the buffer is too small the call fails and cbRemoteName returns
-    ''' the size needed. A return of 0 means success.
-    ''' </summary>
-    Private Declare Function WNetGetConnection Lib "mpr.dll" Alias "WNetGetConnectionA" (ByVal lpszLocalName As String, ByVal lpszRemoteName As String, ByRef cbRemoteName As Int32) As Int32
+    Public Structure SCARD_IO_REQUEST
+        Public dwProtocol As Integer
+        Public cbPciLength As Integer
+    End Structure
 
 End Class

@@ -33,7 +33,7 @@ Public Class frm_TALNOTIX_Email
         Mail.IsBodyHtml = False
 
         Dim SmtpMail As New SmtpClient
-        SmtpMail.Host = "mail.service.example"
+        SmtpMail.Host = My.Settings.SmtpHost
         SmtpMail.Port = 25
         SmtpMail.UseDefaultCredentials = False
         SmtpMail.Credentials = nc

@@ -88,7 +88,7 @@ Partial Public Class frm_TALNOTIX_Emulation
             '##############################################################################################
             '# FORMATIERUNG NACH EMULATIONSTYP
 
-            For Each make As Emulationtypelist.Emulationtype In EmulationTypeList
+            For Each make As Emulationtypelist.Emulationtype In Start.EmulationTypeList
                 ' Takes the logo of the first matching entry. If no entry matches, upb_Logo keeps
                 ' its current image.
                 If make.number = cls_GPS.User.emulation Then

@@ -50,6 +50,14 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("mail.service.example")>
+        Public ReadOnly Property SmtpHost() As String
+            Get
+                Return CType(Me("SmtpHost"), String)
+            End Get
+        End Property
     End Class
 End Namespace
 
