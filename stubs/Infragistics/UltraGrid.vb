@@ -1,0 +1,775 @@
+' Stand-in for the controls of Infragistics.Win.UltraWinGrid: UltraGrid (a DataGridView that shows and
+' edits its DataSource through the layout model of Grid.vb), its rows, cells, selection and event args,
+' UltraCombo (a ComboBox with a layout) and UltraGridRowEditTemplate (a panel shown as a dialog for a row).
+Imports System.Xml.Linq
+Imports Infragistics.Win.UltraWinEditors
+
+Namespace Infragistics.Win.UltraWinGrid
+    Public Class CellEventArgs
+        Inherits EventArgs
+        Public Sub New(ByVal cell As UltraGridCell)
+            Me.Cell = cell
+        End Sub
+        Public ReadOnly Property Cell As UltraGridCell
+    End Class
+    Public Class RowEventArgs
+        Inherits EventArgs
+        Public Sub New(ByVal row As UltraGridRow)
+            Me.Row = row
+        End Sub
+        Public ReadOnly Property Row As UltraGridRow
+    End Class
+    Public Class InitializeRowEventArgs
+        Inherits RowEventArgs
+        Public Sub New(ByVal row As UltraGridRow, ByVal reInitialize As Boolean)
+            MyBase.New(row)
+            Me.ReInitialize = reInitialize
+        End Sub
+        Public ReadOnly Property ReInitialize As Boolean
+    End Class
+    Public Class DoubleClickRowEventArgs
+        Inherits RowEventArgs
+        Public Sub New(ByVal row As UltraGridRow)
+            MyBase.New(row)
+        End Sub
+    End Class
+
+    Public Class UltraGridCell
+        Private ReadOnly _activation As Activation
+        Friend Sub New(ByVal row As UltraGridRow, ByVal column As UltraGridColumn)
+            Me.Row = row
+            Me.Column = column
+        End Sub
+        Public ReadOnly Property Row As UltraGridRow
+        Public ReadOnly Property Column As UltraGridColumn
+        Private ReadOnly Property Grid As UltraGrid
+            Get
+                Return Row.Grid
+            End Get
+        End Property
+        Friend Function DgvCell() As DataGridViewCell
+            Dim dc = Grid.DgvColumn(Column.Key)
+            If dc Is Nothing Then Return Nothing
+            Return Row.DgvRow.Cells(dc.Index)
+        End Function
+        ''' <summary>The cell's value; a bound cell writes through to the list object.</summary>
+        Public Property Value As Object
+            Get
+                Dim item = Row.ListObject
+                If item IsNot Nothing AndAlso Column.IsBound Then
+                    Dim pd = TypeDescriptor.GetProperties(item).Find(Column.Key, True)
+                    If pd IsNot Nothing Then Return pd.GetValue(item)
+                End If
+                Dim c = DgvCell()
+                Return If(c Is Nothing, Nothing, c.Value)
+            End Get
+            Set(ByVal v As Object)
+                Dim item = Row.ListObject
+                If item IsNot Nothing AndAlso Column.IsBound Then
+                    Dim pd = TypeDescriptor.GetProperties(item).Find(Column.Key, True)
+                    If pd IsNot Nothing AndAlso Not pd.IsReadOnly Then
+                        Dim t = If(Nullable.GetUnderlyingType(pd.PropertyType), pd.PropertyType)
+                        pd.SetValue(item, If(v Is Nothing OrElse TypeOf v Is DBNull OrElse t.IsInstanceOfType(v), v, Convert.ChangeType(v, t)))
+                        Grid.InvalidateRow(Row.Index)
+                        Grid.OnCellUpdated(Me)
+                        Return
+                    End If
+                End If
+                Dim c = DgvCell()
+                If c IsNot Nothing Then c.Value = v
+            End Set
+        End Property
+        Public ReadOnly Property Text As String
+            Get
+                Dim c = DgvCell()
+                Return If(c Is Nothing, "", Convert.ToString(c.FormattedValue))
+            End Get
+        End Property
+        ''' <summary>NoEdit, ActivateOnly and Disabled make the cell read-only.</summary>
+        Public Property Activation As Activation
+            Get
+                Dim c = DgvCell()
+                Return If(c IsNot Nothing AndAlso c.ReadOnly AndAlso Column.CellActivation = Activation.AllowEdit, Activation.NoEdit, Column.CellActivation)
+            End Get
+            Set(ByVal value As Activation)
+                Dim c = DgvCell()
+                If c IsNot Nothing Then c.ReadOnly = (value <> Activation.AllowEdit)
+            End Set
+        End Property
+        Public Property Selected As Boolean
+            Get
+                Dim c = DgvCell()
+                Return c IsNot Nothing AndAlso c.Selected
+            End Get
+            Set(ByVal value As Boolean)
+                Dim c = DgvCell()
+                If c IsNot Nothing Then c.Selected = value
+            End Set
+        End Property
+    End Class
+
+    Public Class CellsCollection
+        Private ReadOnly _row As UltraGridRow
+        Private ReadOnly _cells As New Dictionary(Of UltraGridColumn, UltraGridCell)
+        Friend Sub New(ByVal row As UltraGridRow)
+            _row = row
+        End Sub
+        Default Public ReadOnly Property Item(ByVal key As String) As UltraGridCell
+            Get
+                Return Item(_row.Grid.DisplayLayout.Bands(0).Columns(key))
+            End Get
+        End Property
+        Default Public ReadOnly Property Item(ByVal index As Integer) As UltraGridCell
+            Get
+                Return Item(_row.Grid.DisplayLayout.Bands(0).Columns(index))
+            End Get
+        End Property
+        Default Public ReadOnly Property Item(ByVal column As UltraGridColumn) As UltraGridCell
+            Get
+                Dim c As UltraGridCell = Nothing
+                If Not _cells.TryGetValue(column, c) Then
+                    c = New UltraGridCell(_row, column)
+                    _cells(column) = c
+                End If
+                Return c
+            End Get
+        End Property
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _row.Grid.DisplayLayout.Bands(0).Columns.Count
+            End Get
+        End Property
+    End Class
+
+    Public Class UltraGridRow
+        Friend ReadOnly Grid As UltraGrid
+        Friend ReadOnly DgvRow As DataGridViewRow
+        Friend Sub New(ByVal grid As UltraGrid, ByVal row As DataGridViewRow)
+            Me.Grid = grid
+            DgvRow = row
+            Cells = New CellsCollection(Me)
+        End Sub
+        Public ReadOnly Property Cells As CellsCollection
+        Public ReadOnly Property Index As Integer
+            Get
+                Return DgvRow.Index
+            End Get
+        End Property
+        Public ReadOnly Property Band As UltraGridBand
+            Get
+                Return Grid.DisplayLayout.Bands(0)
+            End Get
+        End Property
+        ''' <summary>False for the add-row at the end of the grid.</summary>
+        Public ReadOnly Property IsDataRow As Boolean
+            Get
+                Return Not DgvRow.IsNewRow
+            End Get
+        End Property
+        ''' <summary>The list object shown in the row.</summary>
+        Public ReadOnly Property ListObject As Object
+            Get
+                If DgvRow.IsNewRow OrElse DgvRow.Index < 0 Then Return Nothing
+                Return DgvRow.DataBoundItem
+            End Get
+        End Property
+        Public Property Hidden As Boolean
+            Get
+                Return Not DgvRow.Visible
+            End Get
+            Set(ByVal value As Boolean)
+                DgvRow.Visible = Not value
+            End Set
+        End Property
+        ''' <summary>Opens the band's row edit template for this row.</summary>
+        Public Sub ShowEditTemplate()
+            If Band.RowEditTemplate IsNot Nothing Then Band.RowEditTemplate.ShowFor(Me)
+        End Sub
+    End Class
+
+    Public Class RowsCollection
+        Implements IEnumerable(Of UltraGridRow)
+        Private ReadOnly _grid As UltraGrid
+        Friend Sub New(ByVal grid As UltraGrid)
+            _grid = grid
+        End Sub
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _grid.BaseRows.Count - If(_grid.AllowUserToAddRows AndAlso _grid.BaseRows.Count > 0, 1, 0)
+            End Get
+        End Property
+        Default Public ReadOnly Property Item(ByVal index As Integer) As UltraGridRow
+            Get
+                Return _grid.RowOf(_grid.BaseRows(index))
+            End Get
+        End Property
+        Public Function GetEnumerator() As IEnumerator(Of UltraGridRow) Implements IEnumerable(Of UltraGridRow).GetEnumerator
+            Return Enumerable.Range(0, Count).Select(Function(i) Item(i)).GetEnumerator()
+        End Function
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+    End Class
+
+    Public Class SelectedRowsCollection
+        Implements IEnumerable(Of UltraGridRow)
+        Private ReadOnly _rows As List(Of UltraGridRow)
+        Friend Sub New(ByVal rows As IEnumerable(Of UltraGridRow))
+            _rows = rows.ToList()
+        End Sub
+        Public ReadOnly Property Count As Integer
+            Get
+                Return _rows.Count
+            End Get
+        End Property
+        Default Public ReadOnly Property Item(ByVal index As Integer) As UltraGridRow
+            Get
+                Return _rows(index)
+            End Get
+        End Property
+        Public Function GetEnumerator() As IEnumerator(Of UltraGridRow) Implements IEnumerable(Of UltraGridRow).GetEnumerator
+            Return _rows.GetEnumerator()
+        End Function
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return _rows.GetEnumerator()
+        End Function
+    End Class
+
+    Public Class Selected
+        Private ReadOnly _grid As UltraGrid
+        Friend Sub New(ByVal grid As UltraGrid)
+            _grid = grid
+        End Sub
+        ''' <summary>The selected data rows, in grid order.</summary>
+        Public ReadOnly Property Rows As SelectedRowsCollection
+            Get
+                Dim idx = _grid.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) r.Index) _
+                    .Union(_grid.SelectedCells.Cast(Of DataGridViewCell).Select(Function(c) c.RowIndex)).Distinct().OrderBy(Function(i) i)
+                Return New SelectedRowsCollection(idx.Where(Function(i) i >= 0 AndAlso Not _grid.BaseRows(i).IsNewRow).Select(Function(i) _grid.RowOf(_grid.BaseRows(i))))
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>DataGridView showing the DataSource as band 0 of DisplayLayout; column and override settings of the layout are applied to it.</summary>
+    Public Class UltraGrid
+        Inherits DataGridView
+        Private ReadOnly _layout As UltraGridLayout
+        Private ReadOnly _rows As RowsCollection
+        Private ReadOnly _rowMap As New Dictionary(Of DataGridViewRow, UltraGridRow)
+        Private _dataSource As Object
+        Private _syncing, _binding As Boolean
+        Private _lastActive As Integer = -2
+        Private _dragStart As Point = Point.Empty
+
+        Public Sub New()
+            _layout = New UltraGridLayout(Me)
+            _rows = New RowsCollection(Me)
+            AutoGenerateColumns = True
+            AllowUserToAddRows = False
+            AllowUserToDeleteRows = False
+            BackgroundColor = SystemColors.Window
+            SelectionMode = DataGridViewSelectionMode.RowHeaderSelect
+        End Sub
+
+        Public ReadOnly Property DisplayLayout As UltraGridLayout
+            Get
+                Return _layout
+            End Get
+        End Property
+        Public Property ImageList As ImageList
+        Public Shadows ReadOnly Property Rows As RowsCollection
+            Get
+                Return _rows
+            End Get
+        End Property
+        Friend ReadOnly Property BaseRows As DataGridViewRowCollection
+            Get
+                Return MyBase.Rows
+            End Get
+        End Property
+        Public ReadOnly Property Selected As Selected
+            Get
+                Return New Selected(Me)
+            End Get
+        End Property
+
+        Public Event AfterCellUpdate(ByVal sender As Object, ByVal e As CellEventArgs)
+        Public Event AfterRowActivate(ByVal sender As Object, ByVal e As EventArgs)
+        Public Event AfterRowInsert(ByVal sender As Object, ByVal e As RowEventArgs)
+        Public Event CellChange(ByVal sender As Object, ByVal e As CellEventArgs)
+        Public Event DoubleClickRow(ByVal sender As Object, ByVal e As DoubleClickRowEventArgs)
+        Public Event InitializeRow(ByVal sender As Object, ByVal e As InitializeRowEventArgs)
+        Public Event SelectionDrag(ByVal sender As Object, ByVal e As CancelEventArgs)
+
+        Friend Function RowOf(ByVal r As DataGridViewRow) As UltraGridRow
+            Dim w As UltraGridRow = Nothing
+            If Not _rowMap.TryGetValue(r, w) Then
+                w = New UltraGridRow(Me, r)
+                _rowMap(r) = w
+            End If
+            Return w
+        End Function
+        Friend Function RowFromPoint(ByVal p As Point) As UltraGridRow
+            Dim h = HitTest(p.X, p.Y)
+            If h.RowIndex < 0 Then Return Nothing
+            Return RowOf(MyBase.Rows(h.RowIndex))
+        End Function
+        Friend Function DgvColumn(ByVal key As String) As DataGridViewColumn
+            Return MyBase.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) String.Equals(c.Name, key, StringComparison.OrdinalIgnoreCase))
+        End Function
+        Private Function ModelColumn(ByVal dc As DataGridViewColumn) As UltraGridColumn
+            If _layout.Bands.Count = 0 Then Return Nothing
+            Return _layout.Bands(0).Columns.Find(dc.Name)
+        End Function
+
+        ''' <summary>The list shown; setting it builds band 0 (and child bands for list properties) from the list's properties.</summary>
+        Public Shadows Property DataSource As Object
+            Get
+                Return _dataSource
+            End Get
+            Set(ByVal value As Object)
+                _dataSource = value
+                _binding = True
+                Try
+                    _rowMap.Clear()
+                    _lastActive = -2
+                    If value IsNot Nothing Then BuildBands(value)
+                    If BindingContext Is Nothing Then BindingContext = New BindingContext
+                    MyBase.DataSource = value
+                Finally
+                    _binding = False
+                End Try
+                SyncLayout()
+                InitializeAllRows(False)
+            End Set
+        End Property
+
+        Private Shared Function IsChildList(ByVal t As Type) As Boolean
+            Return t IsNot GetType(String) AndAlso Not t.IsArray AndAlso GetType(IList).IsAssignableFrom(t)
+        End Function
+
+        Private Sub BuildBands(ByVal source As Object)
+            Dim band = _layout.EnsureBand(0, ListBindingHelper.GetListName(source, Nothing))
+            Dim cols As New List(Of UltraGridColumn)
+            Dim childIndex = 1
+            For Each pd As PropertyDescriptor In ListBindingHelper.GetListItemProperties(source)
+                If IsChildList(pd.PropertyType) Then
+                    Dim child = _layout.EnsureBand(childIndex, pd.Name)
+                    childIndex += 1
+                    child.Columns.SetAll(ListBindingHelper.GetListItemProperties(pd.PropertyType).Cast(Of PropertyDescriptor) _
+                        .Select(Function(cp) New UltraGridColumn(cp.Name) With {.IsBound = True, .DataType = cp.PropertyType}))
+                    Continue For
+                End If
+                Dim col = band.Columns.Find(pd.Name)
+                If col Is Nothing Then col = New UltraGridColumn(pd.Name)
+                col.IsBound = True
+                col.Unbound = False
+                col.DataType = pd.PropertyType
+                cols.Add(col)
+            Next
+            cols.AddRange(band.Columns.Where(Function(c) c.Unbound))
+            band.Columns.SetAll(cols)
+        End Sub
+
+        ''' <summary>Raises InitializeRow for every data row.</summary>
+        Private Sub InitializeAllRows(ByVal again As Boolean)
+            For i = 0 To MyBase.Rows.Count - 1
+                If Not MyBase.Rows(i).IsNewRow Then RaiseEvent InitializeRow(Me, New InitializeRowEventArgs(RowOf(MyBase.Rows(i)), again))
+            Next
+        End Sub
+
+        ''' <summary>Applies the layout (override, columns, captions, widths, order, editors, filters) to the DataGridView.</summary>
+        Friend Sub SyncLayout()
+            If _syncing OrElse _binding Then Return
+            _syncing = True
+            Dim newColumns = False
+            Try
+                Dim ov = _layout.Override
+                Dim bindable = TryCast(ListBindingHelper.GetList(_dataSource), IBindingList)
+                MyBase.AllowUserToAddRows = ov.AllowAddNew <> AllowAddNew.No AndAlso ov.AllowAddNew <> AllowAddNew.Default AndAlso (_dataSource Is Nothing OrElse (bindable IsNot Nothing AndAlso bindable.AllowNew))
+                MyBase.AllowUserToDeleteRows = (ov.AllowDelete = DefaultableBoolean.True)
+                MultiSelect = (ov.SelectTypeRow <> SelectType.Single AndAlso ov.SelectTypeRow <> SelectType.None)
+                SelectionMode = If(ov.CellClickAction = CellClickAction.RowSelect, DataGridViewSelectionMode.FullRowSelect, DataGridViewSelectionMode.RowHeaderSelect)
+                MyBase.ReadOnly = (ov.CellClickAction = CellClickAction.RowSelect)
+                RowHeadersVisible = (ov.RowSelectors <> DefaultableBoolean.False)
+                If _layout.Bands.Count = 0 Then Return
+                Dim band = _layout.Bands(0)
+                For Each col In band.Columns
+                    Dim dc = EnsureDgvColumn(col, newColumns)
+                    dc.HeaderText = col.Header.Caption
+                    dc.Visible = Not col.Hidden
+                    If _layout.AutoFitStyle = AutoFitStyle.None Then dc.Width = col.Width
+                    dc.DefaultCellStyle.Format = If(col.Format, "")
+                    dc.ReadOnly = (col.CellActivation <> Activation.AllowEdit)
+                    dc.SortMode = If(ov.HeaderClickAction = HeaderClickAction.Select, DataGridViewColumnSortMode.NotSortable, DataGridViewColumnSortMode.Automatic)
+                    If TypeOf dc Is DataGridViewButtonColumn OrElse TypeOf dc Is DataGridViewCheckBoxColumn OrElse TypeOf dc Is DataGridViewImageColumn Then dc.SortMode = DataGridViewColumnSortMode.NotSortable
+                Next
+                For Each dc As DataGridViewColumn In MyBase.Columns
+                    If band.Columns.Find(dc.Name) Is Nothing Then dc.Visible = False
+                Next
+                ' Display order: VisiblePosition where set, else the column order.
+                Dim order = band.Columns.Select(Function(c, i) New With {.Col = c, .Pos = If(c.Header.VisiblePosition >= 0, c.Header.VisiblePosition, i)}).OrderBy(Function(x) x.Pos).ToList()
+                For i = 0 To order.Count - 1
+                    DgvColumn(order(i).Col.Key).DisplayIndex = i
+                Next
+                Dim visible = MyBase.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).ToList()
+                For Each dc In visible
+                    Dim fill = _layout.AutoFitStyle = AutoFitStyle.ResizeAllColumns OrElse (_layout.AutoFitStyle = AutoFitStyle.ExtendLastColumn AndAlso dc Is visible.Last())
+                    dc.AutoSizeMode = If(fill, DataGridViewAutoSizeColumnMode.Fill, DataGridViewAutoSizeColumnMode.None)
+                Next
+                ApplyFilters(band)
+            Finally
+                _syncing = False
+            End Try
+            If newColumns Then InitializeAllRows(True)
+        End Sub
+
+        ''' <summary>The DataGridView column of a layout column, replaced when its editor needs another kind of cell.</summary>
+        Private Function EnsureDgvColumn(ByVal col As UltraGridColumn, ByRef created As Boolean) As DataGridViewColumn
+            Dim existing = DgvColumn(col.Key)
+            Dim combo = TryCast(col.EditorComponent, UltraComboEditor)
+            Dim textEditor = TryCast(col.EditorComponent, UltraTextEditor)
+            Dim wanted As Type
+            If col.Style = ColumnStyle.CheckBox OrElse col.DataType Is GetType(Boolean) Then
+                wanted = GetType(DataGridViewCheckBoxColumn)
+            ElseIf combo IsNot Nothing Then
+                wanted = GetType(DataGridViewComboBoxColumn)
+            ElseIf textEditor IsNot Nothing AndAlso textEditor.ButtonsRight.Count > 0 Then
+                wanted = GetType(DataGridViewButtonColumn)
+            ElseIf existing IsNot Nothing AndAlso Not (TypeOf existing Is DataGridViewComboBoxColumn OrElse TypeOf existing Is DataGridViewButtonColumn) Then
+                Return existing
+            Else
+                wanted = GetType(DataGridViewTextBoxColumn)
+            End If
+            Dim dc As DataGridViewColumn = existing
+            If existing Is Nothing OrElse existing.GetType() IsNot wanted Then
+                dc = CType(Activator.CreateInstance(wanted), DataGridViewColumn)
+                dc.Name = col.Key
+                dc.DataPropertyName = If(col.IsBound, col.Key, "")
+                Dim at = If(existing Is Nothing, MyBase.Columns.Count, existing.Index)
+                If existing IsNot Nothing Then MyBase.Columns.Remove(existing)
+                MyBase.Columns.Insert(at, dc)
+                created = True
+            End If
+            If combo IsNot Nothing Then
+                Dim cc = CType(dc, DataGridViewComboBoxColumn)
+                If combo.DataSource IsNot Nothing Then
+                    cc.DataSource = combo.DataSource
+                    cc.ValueMember = combo.ValueMember
+                    cc.DisplayMember = combo.DisplayMember
+                Else
+                    cc.DataSource = combo.Items.Select(Function(i) New ComboEntry With {.DataValue = i.DataValue, .DisplayText = i.DisplayText}).ToList()
+                    cc.ValueMember = "DataValue"
+                    cc.DisplayMember = "DisplayText"
+                End If
+                cc.DisplayStyle = DataGridViewComboBoxDisplayStyle.Nothing
+            End If
+            Return dc
+        End Function
+
+        Private Class ComboEntry
+            Public Property DataValue As Object
+            Public Property DisplayText As String
+        End Class
+
+        ''' <summary>Hides the rows whose cell text does not contain the band's filter texts.</summary>
+        Private Sub ApplyFilters(ByVal band As UltraGridBand)
+            For Each r As DataGridViewRow In MyBase.Rows
+                If r.IsNewRow Then Continue For
+                Dim show = True
+                For Each f In band.ColumnFilters.Filters
+                    Dim dc = DgvColumn(f.Key)
+                    If dc IsNot Nothing AndAlso Convert.ToString(r.Cells(dc.Index).FormattedValue).IndexOf(f.Value, StringComparison.CurrentCultureIgnoreCase) < 0 Then show = False
+                Next
+                If r.Visible <> show Then
+                    Try
+                        r.Visible = show
+                    Catch ex As InvalidOperationException
+                    End Try
+                End If
+            Next
+        End Sub
+
+        ''' <summary>Sorts by a column after its SortIndicator was set (lists that can sort only).</summary>
+        Friend Sub SortBy(ByVal col As UltraGridColumn)
+            Dim dc = DgvColumn(col.Key)
+            If dc Is Nothing OrElse (col.SortIndicator <> SortIndicator.Ascending AndAlso col.SortIndicator <> SortIndicator.Descending) Then Return
+            Try
+                Sort(dc, If(col.SortIndicator = SortIndicator.Ascending, System.ComponentModel.ListSortDirection.Ascending, System.ComponentModel.ListSortDirection.Descending))
+            Catch ex As InvalidOperationException
+            End Try
+        End Sub
+
+        ''' <summary>Applies a layout file: its override and layout settings, and its columns unless ignoreDataStructure.</summary>
+        Public Sub ApplyPresetFromXml(ByVal filename As String, ByVal ignoreDataStructure As Boolean)
+            _layout.Apply(XDocument.Load(filename), Not ignoreDataStructure)
+        End Sub
+
+        ''' <summary>The row at the top of the list shown, as the active row.</summary>
+        Public Property ActiveRow As UltraGridRow
+            Get
+                If CurrentRow Is Nothing Then Return Nothing
+                Return RowOf(CurrentRow)
+            End Get
+            Set(ByVal value As UltraGridRow)
+                If value Is Nothing Then
+                    CurrentCell = Nothing
+                    Return
+                End If
+                Dim first = MyBase.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).FirstOrDefault()
+                If first IsNot Nothing Then CurrentCell = value.DgvRow.Cells(first.Index)
+            End Set
+        End Property
+
+        Friend Sub OnCellUpdated(ByVal cell As UltraGridCell)
+            RaiseEvent AfterCellUpdate(Me, New CellEventArgs(cell))
+        End Sub
+
+        Private Function CellAt(ByVal rowIndex As Integer, ByVal columnIndex As Integer) As UltraGridCell
+            If rowIndex < 0 OrElse columnIndex < 0 Then Return Nothing
+            Dim col = ModelColumn(MyBase.Columns(columnIndex))
+            If col Is Nothing Then Return Nothing
+            Return RowOf(MyBase.Rows(rowIndex)).Cells(col)
+        End Function
+
+        Protected Overrides Sub OnCellValueChanged(ByVal e As DataGridViewCellEventArgs)
+            MyBase.OnCellValueChanged(e)
+            If _syncing OrElse _binding Then Return
+            Dim c = CellAt(e.RowIndex, e.ColumnIndex)
+            If c IsNot Nothing Then RaiseEvent AfterCellUpdate(Me, New CellEventArgs(c))
+        End Sub
+
+        Protected Overrides Sub OnCurrentCellDirtyStateChanged(ByVal e As EventArgs)
+            MyBase.OnCurrentCellDirtyStateChanged(e)
+            If Not IsCurrentCellDirty OrElse CurrentCell Is Nothing Then Return
+            If TypeOf CurrentCell Is DataGridViewCheckBoxCell OrElse TypeOf CurrentCell Is DataGridViewComboBoxCell Then CommitEdit(DataGridViewDataErrorContexts.Commit)
+            Dim c = CellAt(CurrentCell.RowIndex, CurrentCell.ColumnIndex)
+            If c IsNot Nothing Then RaiseEvent CellChange(Me, New CellEventArgs(c))
+        End Sub
+
+        Protected Overrides Sub OnCurrentCellChanged(ByVal e As EventArgs)
+            MyBase.OnCurrentCellChanged(e)
+            Dim idx = If(CurrentRow Is Nothing, -1, CurrentRow.Index)
+            If idx <> _lastActive Then
+                _lastActive = idx
+                If idx >= 0 AndAlso Not _binding Then RaiseEvent AfterRowActivate(Me, EventArgs.Empty)
+            End If
+        End Sub
+
+        Protected Overrides Sub OnUserAddedRow(ByVal e As DataGridViewRowEventArgs)
+            MyBase.OnUserAddedRow(e)
+            Dim idx = e.Row.Index - 1
+            If idx >= 0 Then RaiseEvent AfterRowInsert(Me, New RowEventArgs(RowOf(MyBase.Rows(idx))))
+        End Sub
+
+        Protected Overrides Sub OnRowsAdded(ByVal e As DataGridViewRowsAddedEventArgs)
+            MyBase.OnRowsAdded(e)
+            If _binding OrElse _syncing Then Return
+            For i = e.RowIndex To e.RowIndex + e.RowCount - 1
+                If i >= 0 AndAlso i < MyBase.Rows.Count AndAlso Not MyBase.Rows(i).IsNewRow Then RaiseEvent InitializeRow(Me, New InitializeRowEventArgs(RowOf(MyBase.Rows(i)), False))
+            Next
+        End Sub
+
+        Protected Overrides Sub OnCellDoubleClick(ByVal e As DataGridViewCellEventArgs)
+            MyBase.OnCellDoubleClick(e)
+            If e.RowIndex < 0 Then Return
+            Dim row = RowOf(MyBase.Rows(e.RowIndex))
+            RaiseEvent DoubleClickRow(Me, New DoubleClickRowEventArgs(row))
+            If _layout.Override.RowEditTemplateUIType = RowEditTemplateUIType.OnDoubleClickRow AndAlso row.IsDataRow Then row.ShowEditTemplate()
+        End Sub
+
+        Protected Overrides Sub OnCellContentClick(ByVal e As DataGridViewCellEventArgs)
+            MyBase.OnCellContentClick(e)
+            If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+            Dim col = ModelColumn(MyBase.Columns(e.ColumnIndex))
+            Dim editor = If(col Is Nothing, Nothing, TryCast(col.EditorComponent, UltraTextEditor))
+            If editor IsNot Nothing Then editor.RaiseButtonClick(CellAt(e.RowIndex, e.ColumnIndex))
+        End Sub
+
+        Protected Overrides Sub OnColumnWidthChanged(ByVal e As DataGridViewColumnEventArgs)
+            MyBase.OnColumnWidthChanged(e)
+            If _syncing OrElse _binding Then Return
+            Dim col = ModelColumn(e.Column)
+            If col IsNot Nothing Then
+                _syncing = True
+                col.Width = e.Column.Width
+                _syncing = False
+            End If
+        End Sub
+
+        Protected Overrides Sub OnColumnDisplayIndexChanged(ByVal e As DataGridViewColumnEventArgs)
+            MyBase.OnColumnDisplayIndexChanged(e)
+            If _syncing OrElse _binding Then Return
+            _syncing = True
+            For Each dc As DataGridViewColumn In MyBase.Columns
+                Dim col = ModelColumn(dc)
+                If col IsNot Nothing Then col.Header.VisiblePosition = dc.DisplayIndex
+            Next
+            _syncing = False
+        End Sub
+
+        Protected Overrides Sub OnCellFormatting(ByVal e As DataGridViewCellFormattingEventArgs)
+            MyBase.OnCellFormatting(e)
+            If e.ColumnIndex < 0 Then Return
+            Dim col = ModelColumn(MyBase.Columns(e.ColumnIndex))
+            If col Is Nothing Then Return
+            Dim ap = col.CellAppearance
+            e.CellStyle.Alignment = ap.ToContentAlignment(e.CellStyle.Alignment)
+            If ap.ForeColor <> Color.Empty Then e.CellStyle.ForeColor = ap.ForeColor
+            If ap.BackColor <> Color.Empty Then e.CellStyle.BackColor = ap.BackColor
+            Dim active = _layout.Override.ActiveRowAppearance
+            If CurrentRow IsNot Nothing AndAlso e.RowIndex = CurrentRow.Index AndAlso active.ForeColor <> Color.Empty Then
+                e.CellStyle.ForeColor = active.ForeColor
+                e.CellStyle.SelectionForeColor = active.ForeColor
+            End If
+        End Sub
+
+        Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+            Dim header = _layout.Override.HeaderAppearance.ForeColor
+            If header <> Color.Empty AndAlso ColumnHeadersDefaultCellStyle.ForeColor <> header Then
+                EnableHeadersVisualStyles = False
+                ColumnHeadersDefaultCellStyle.ForeColor = header
+            End If
+            Dim selected = _layout.Override.SelectedRowAppearance.ForeColor
+            If selected <> Color.Empty AndAlso DefaultCellStyle.SelectionForeColor <> selected Then DefaultCellStyle.SelectionForeColor = selected
+            MyBase.OnPaint(e)
+        End Sub
+
+        Protected Overrides Sub OnDataError(ByVal displayErrorDialogIfNoHandler As Boolean, ByVal e As DataGridViewDataErrorEventArgs)
+            e.ThrowException = False
+            MyBase.OnDataError(False, e)
+        End Sub
+
+        Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+            MyBase.OnMouseDown(e)
+            _dragStart = If(e.Button = MouseButtons.Left, e.Location, Point.Empty)
+        End Sub
+
+        Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
+            MyBase.OnMouseMove(e)
+            If _dragStart.IsEmpty OrElse e.Button <> MouseButtons.Left Then Return
+            Dim size = SystemInformation.DragSize
+            If Math.Abs(e.X - _dragStart.X) > size.Width OrElse Math.Abs(e.Y - _dragStart.Y) > size.Height Then
+                _dragStart = Point.Empty
+                If Selected.Rows.Count > 0 Then RaiseEvent SelectionDrag(Me, New CancelEventArgs())
+            End If
+        End Sub
+    End Class
+
+    ''' <summary>ComboBox with a grid layout (bands and columns), used like a one-band drop-down grid.</summary>
+    Public Class UltraCombo
+        Inherits ComboBox
+        Implements ISupportInitialize
+        Private ReadOnly _layout As New UltraGridLayout(Nothing)
+        Private _readOnly As Boolean
+        Public ReadOnly Property DisplayLayout As UltraGridLayout
+            Get
+                Return _layout
+            End Get
+        End Property
+        Public Property AllowNull As DefaultableBoolean
+        Public Property DisplayStyle As EmbeddableElementDisplayStyle
+        Public Property EditAreaDisplayStyle As EditAreaDisplayStyle
+        Public Property LimitToList As Boolean
+        Private _autoComplete As AutoCompleteMode
+        Public Shadows Property AutoCompleteMode As AutoCompleteMode
+            Get
+                Return _autoComplete
+            End Get
+            Set(ByVal value As AutoCompleteMode)
+                _autoComplete = value
+            End Set
+        End Property
+        Public Shadows Property DropDownStyle As UltraComboStyle
+            Get
+                Return If(MyBase.DropDownStyle = ComboBoxStyle.DropDownList, UltraComboStyle.DropDownList, UltraComboStyle.DropDown)
+            End Get
+            Set(ByVal value As UltraComboStyle)
+                MyBase.DropDownStyle = If(value = UltraComboStyle.DropDownList, ComboBoxStyle.DropDownList, ComboBoxStyle.DropDown)
+            End Set
+        End Property
+        ''' <summary>No change of the selection by the user while set.</summary>
+        Public Property [ReadOnly] As Boolean
+            Get
+                Return _readOnly
+            End Get
+            Set(ByVal value As Boolean)
+                _readOnly = value
+            End Set
+        End Property
+        Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
+            If _readOnly Then e.Handled = True : Return
+            MyBase.OnKeyPress(e)
+        End Sub
+        Protected Overrides Sub OnDropDown(ByVal e As EventArgs)
+            MyBase.OnDropDown(e)
+            If _readOnly Then BeginInvoke(New MethodInvoker(Sub() DroppedDown = False))
+        End Sub
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
+    End Class
+
+    Public Class RowEditTemplateDialogSettings
+        Public Property AcceptButton As IButtonControl
+        Public Property CancelButton As IButtonControl
+    End Class
+
+    Public Class ColumnDescriptorDataCollection
+        Inherits List(Of UltraGridRowEditTemplate.ColumnDescriptorData)
+    End Class
+
+    ''' <summary>A panel of editors for one row; ShowEditTemplate shows it in a modal dialog until Close.</summary>
+    Public Class UltraGridRowEditTemplate
+        Inherits Panel
+        Implements ISupportInitialize
+        Public Class ColumnDescriptorData
+            Public Sub New(ByVal key As String, ByVal dataType As Type, ByVal bandKey As String, ByVal bandIndex As Integer)
+                Me.Key = key
+                Me.DataType = dataType
+                Me.BandKey = bandKey
+                Me.BandIndex = bandIndex
+            End Sub
+            Public ReadOnly Property Key As String
+            Public ReadOnly Property DataType As Type
+            Public ReadOnly Property BandKey As String
+            Public ReadOnly Property BandIndex As Integer
+        End Class
+        Public ReadOnly Property ColumnData As New ColumnDescriptorDataCollection
+        Public ReadOnly Property DialogSettings As New RowEditTemplateDialogSettings
+        Private _dialog As Form
+        ''' <summary>The row being edited while the dialog is open.</summary>
+        Public ReadOnly Property Row As UltraGridRow
+        Friend Sub ShowFor(ByVal row As UltraGridRow)
+            If _dialog IsNot Nothing Then Return
+            _Row = row
+            Dim oldParent = Parent, oldDock = Dock, oldLocation = Location, oldVisible = Visible
+            _dialog = New Form With {.FormBorderStyle = FormBorderStyle.FixedDialog, .StartPosition = FormStartPosition.CenterParent,
+                                     .ClientSize = Size, .MaximizeBox = False, .MinimizeBox = False, .ShowInTaskbar = False,
+                                     .AcceptButton = DialogSettings.AcceptButton, .CancelButton = DialogSettings.CancelButton}
+            Try
+                _dialog.Controls.Add(Me)
+                Dock = DockStyle.Fill
+                Visible = True
+                _dialog.ShowDialog(row.Grid.FindForm())
+            Finally
+                _dialog.Controls.Remove(Me)
+                Dock = oldDock
+                Location = oldLocation
+                Visible = oldVisible
+                If oldParent IsNot Nothing Then oldParent.Controls.Add(Me)
+                _dialog.Dispose()
+                _dialog = Nothing
+                _Row = Nothing
+            End Try
+        End Sub
+        Public Sub Close()
+            If _dialog IsNot Nothing Then _dialog.Close()
+        End Sub
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
+    End Class
+End Namespace
