@@ -153,7 +153,7 @@ namespace evrilix.Reporting
         internal static int LlProjectOpen64(int hJob, int projectType, string file, int flags) => With(hJob, j =>
         {
             int mode = flags & 0x3;   // LlDomFileMode: 0 open, 1 open or create, 2 create
-            if (mode == 2 || (mode == 1 && !File.Exists(file))) j.Project = new Node { Type = projectType.ToString() };
+            if (mode == 2 || (mode == 1 && !File.Exists(file))) j.Project = new Node { Type = ((LlProject)projectType).ToString() };
             else if (File.Exists(file)) j.Project = ReadProject(file);
             else return (int)LlError.LL_ERR_CFGNOTFOUND;
             j.ProjectFile = file;
@@ -250,11 +250,11 @@ namespace evrilix.Reporting
         });
         internal static int LlDomSetProperty64(IntPtr hObj, string name, string value) => WithNode(hObj, n => { n.Props[name] = value ?? ""; return 0; });
         internal static int LlDomGetProperty64(IntPtr hObj, string name, StringBuilder sb, int len) =>
-            WithNode(hObj, n => name == "_Type" ? ToBuffer(n.Type, sb, len) : n.Props.TryGetValue(name, out var v) ? ToBuffer(v, sb, len) : (int)LlError.LL_ERR_UNKNOWN);
+            WithNode(hObj, n => name == "ObjectType" ? ToBuffer(n.Type, sb, len) : n.Props.TryGetValue(name, out var v) ? ToBuffer(v, sb, len) : (int)LlError.LL_ERR_UNKNOWN);
         internal static int LlDomGetPropertyV64(IntPtr hObj, string name, ref object value)
         {
             string v = null;
-            int rc = WithNode(hObj, n => { v = name == "_Type" ? n.Type : n.Props.TryGetValue(name, out var s) ? s : ""; return 0; });
+            int rc = WithNode(hObj, n => { v = name == "ObjectType" ? n.Type : n.Props.TryGetValue(name, out var s) ? s : ""; return 0; });
             value = v; return rc;
         }
 

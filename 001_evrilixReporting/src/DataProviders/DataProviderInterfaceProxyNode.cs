@@ -2,7 +2,6 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 
-using evrilix.Reporting.Tracing;
 
 namespace evrilix.Reporting.DataProviders;
 
@@ -305,7 +304,7 @@ internal class DataProviderInterfaceProxyNode : DataProviderInterfaceProxyBase, 
       var mode = (DataDefinitionModes)parentRowMode;
       if (UsedIdentifiers != null && !UsedIdentifiersContain1To1Relations)
       {
-        mode &= ~DataDefinitionModes.WithRelated1To1Tables;
+        mode &= ~DataDefinitionModes.ParentIdentifiers;
       }
 
       if (!movedToRow)

@@ -1004,9 +1004,10 @@ namespace evrilix.Reporting.DataProviders
         internal bool IsInMemoryDatabase(IDbConnection connection)
         {
             string connectionString = connection.ConnectionString;
+            bool isInMemoryDatabase;
             lock (_lockObject)
             {
-                if (!_inMemoryDatabaseCache.TryGetValue(connectionString, out bool isInMemoryDatabase))
+                if (!_inMemoryDatabaseCache.TryGetValue(connectionString, out isInMemoryDatabase))
                 {
                     if (connection.GetType().FullName.Contains("RSSBus"))
                     {

@@ -224,7 +224,7 @@ namespace evrilix.Reporting.DataProviders {
       Provider.AddCommand(command, tableName);
     }
 
-    protected bool SuppressAddTableOrRelation(string tableName, string schema) {
+    protected bool SuppressAddTableOrRelation(string tableName, string schema = null) {
       bool suppress = false;
       if (DefineTable != null) {
         if (Provider.PrefixTableNameWithSchema && !string.IsNullOrEmpty(schema)) {

@@ -628,7 +628,7 @@ namespace evrilix.Reporting.DataProviders
                     {
                         if (jsonData.IsArray)
                         {
-                            foreach (var data in jsonData)
+                            foreach (JsonData data in jsonData)
                             {
                                 AddRow(columns, data, streamColumns, rows);
                             }
@@ -692,7 +692,7 @@ namespace evrilix.Reporting.DataProviders
 
             var columnName = _usedRelation.ParentColumnName.Split(new[] { '\t' });
 
-            foreach (var data in jsdata)
+            foreach (JsonData data in jsdata)
             {
                 string key;
 
@@ -725,7 +725,7 @@ namespace evrilix.Reporting.DataProviders
 
                 if (relationData.IsArray)
                 {
-                    foreach (var item in relationData)
+                    foreach (JsonData item in relationData)
                     {
                         AddRow(columns, item, streamColumns, rows);
                     }

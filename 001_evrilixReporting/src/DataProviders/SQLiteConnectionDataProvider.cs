@@ -275,10 +275,10 @@ namespace evrilix.Reporting.DataProviders
                 case NativeAggregateFunction.Sum:
                     return "TOTAL"; // This works more like Access' SUM(), while SUM in SQLite behaves like sp_SUM in TSQL
 
-                case NativeAggregateFunction.Minimum:
-                case NativeAggregateFunction.Maximum:
+                case NativeAggregateFunction.Min:
+                case NativeAggregateFunction.Max:
                 case NativeAggregateFunction.Count:
-                case NativeAggregateFunction.Average:
+                case NativeAggregateFunction.Avg:
                     return functionInstance.ToString().ToUpperInvariant();
 
                 default:

@@ -79,7 +79,7 @@ namespace evrilix.Reporting.DataProviders
                                         string lookupListName = string.Empty;
                                         if (_provider._listIds.TryGetValue(field.Value.LookupList.TrimStart('{').TrimEnd('}'), out lookupListName))
                                         {
-                                            var field2 = _provider.Tables.Where(t => t.TableName == lookupListName).FirstOrDefault().Rows.Where(r => r.Columns.Where(c => c.ColumnName == "ID").FirstOrDefault().Content.ToString() == item.ToString()).FirstOrDefault().Columns.Where(c => (c as SharePointField).StaticName == field.Value.LookupField).FirstOrDefault();
+                                            var field2 = ((IDataProvider)_provider).Tables.Where(t => t.TableName == lookupListName).FirstOrDefault().Rows.Where(r => r.Columns.Where(c => c.ColumnName == "ID").FirstOrDefault().Content.ToString() == item.ToString()).FirstOrDefault().Columns.Where(c => (c as SharePointField).StaticName == field.Value.LookupField).FirstOrDefault();
                                             content = field2.Content.ToString();
                                             val += DateTimeParse(field2.DataType, content);
                                         }
@@ -129,7 +129,7 @@ namespace evrilix.Reporting.DataProviders
                     parentValues = parentColumn as List<string>;
                 else
                     parentValues.Add(parentColumn.ToString());
-                SharePointList list = _provider.GetTable(relation.ChildTableName) as SharePointList;
+                SharePointList list = ((IDataProvider)_provider).GetTable(relation.ChildTableName) as SharePointList;
 
                 return new SharePointList(relation.ChildTableName, _provider, list._fields, list._data, parentValues);
             }

@@ -4,22 +4,6 @@ using System.Xml.Schema;
 
 namespace evrilix.Reporting.DataProviders
 {
-    /// <summary>
-    /// Specifies the type of a XML node.
-    /// </summary>
-    public enum NodeType
-    {
-        /// <summary>
-        /// Indicates a value cell
-        /// </summary>
-        Value,
-
-        /// <summary>
-        /// Indicates a relation cell
-        /// </summary>
-        Relation,
-    }
-
     public sealed class GetNodeTypeEventArgs : EventArgs
     {
         private GetNodeTypeEventArgs()

@@ -363,7 +363,7 @@ namespace evrilix.Reporting.DataProviders
             //Move to the root element
             nav.MoveToFirstChild();
 
-            if (_resolver == null && AutoResolveNamespacesMode != AutoResolveNamespacesMode.Off)
+            if (_resolver == null && AutoResolveNamespacesMode != AutoResolveNamespacesMode.None)
             {
                 XmlNamespaceManager manager = new XmlNamespaceManager(NameTable);
                 _resolver = manager;
@@ -591,7 +591,7 @@ namespace evrilix.Reporting.DataProviders
                     }
                     bool preFlattable = IsFlattable(item, false, navigationId);
                     // ask the user how to treat this node type in ListLabel
-                    if (OnGetNodeType(item, preFlattable ? NodeType.Table : NodeType.Field) == NodeType.Table)
+                    if (OnGetNodeType(item, preFlattable ? NodeType.Table : NodeType.Flat) == NodeType.Table)
                     {
                         _flatItems.AddItem(name, parentItem, navigationId);
                     }

@@ -61,10 +61,10 @@ namespace evrilix.Reporting.Dom
             get { return IsGhostMode ? GhostModeCollectionMap[index] : Child(LlCore.LlDomGetSubObject(domHandle, index)); }
         }
 
+        /// <summary>A sub-object; handed out as a DomEntityCollection, since callers cast collection objects to it.</summary>
         private DomItem Child(IntPtr handle)
         {
-            var item = new DomItem(this, handle);
-            return item;
+            return new DomEntityCollection(this, handle);
         }
 
         internal DomItem CreateSubobject(int index, string objectType)
@@ -82,7 +82,7 @@ namespace evrilix.Reporting.Dom
         {
             if (IsGhostMode)
             {
-                return new DomItem(this, IntPtr.Zero) { IsGhostMode = true, InternalObjectType = name };
+                return new DomEntityCollection(this, IntPtr.Zero) { IsGhostMode = true, InternalObjectType = name };
             }
             return Child(LlCore.LlDomGetObject(domHandle, name, throwException));
         }

@@ -12,7 +12,15 @@ namespace evrilix.Reporting.Dom
     public class PropertyFillingExt : DomItem { internal PropertyFillingExt() { } internal PropertyFillingExt(DomItem item) : base(item) { } }
     public class PropertyFillingWithBitmap : DomItem { internal PropertyFillingWithBitmap() { } internal PropertyFillingWithBitmap(DomItem item) : base(item) { } }
     public class PropertyFixedBarOptions : DomItem { internal PropertyFixedBarOptions() { } internal PropertyFixedBarOptions(DomItem item) : base(item) { } }
-    public class PropertyFontExt : DomItem { internal PropertyFontExt() { } internal PropertyFontExt(DomItem item) : base(item) { } }
+    public class PropertyFontExt : DomItem
+    {
+        internal PropertyFontExt() { }
+        internal PropertyFontExt(DomItem item) : base(item) { }
+        public string FaceName { get { return GetProperty("FaceName"); } set { SetProperty("FaceName", value); } }
+        public string Size { get { return GetProperty("Size"); } set { SetProperty("Size", value); } }
+        public string Bold { get { return GetProperty("Bold"); } set { SetProperty("Bold", value); } }
+        public string Color { get { return GetProperty("Color"); } set { SetProperty("Color", value); } }
+    }
     public class PropertyFrame : DomItem { internal PropertyFrame() { } internal PropertyFrame(DomItem item) : base(item) { } }
     public class PropertyFrameExt : DomItem { internal PropertyFrameExt() { } internal PropertyFrameExt(DomItem item) : base(item) { } }
     public class PropertyLine : DomItem { internal PropertyLine() { } internal PropertyLine(DomItem item) : base(item) { } }
@@ -20,7 +28,15 @@ namespace evrilix.Reporting.Dom
     public class PropertyParagraphWrapping : DomItem { internal PropertyParagraphWrapping() { } internal PropertyParagraphWrapping(DomItem item) : base(item) { } }
     public class PropertyPremiumAdress : DomItem { internal PropertyPremiumAdress() { } internal PropertyPremiumAdress(DomItem item) : base(item) { } }
     public class PropertyReadOnlySize : DomItem { internal PropertyReadOnlySize() { } internal PropertyReadOnlySize(DomItem item) : base(item) { } }
-    public class PropertyRect : DomItem { internal PropertyRect() { } internal PropertyRect(DomItem item) : base(item) { } }
+    public class PropertyRect : DomItem
+    {
+        internal PropertyRect() { }
+        internal PropertyRect(DomItem item) : base(item) { }
+        public string Left { get { return GetProperty("Left"); } set { SetProperty("Left", value); } }
+        public string Top { get { return GetProperty("Top"); } set { SetProperty("Top", value); } }
+        public string Width { get { return GetProperty("Width"); } set { SetProperty("Width", value); } }
+        public string Height { get { return GetProperty("Height"); } set { SetProperty("Height", value); } }
+    }
     public class PropertyRectangleFrame : DomItem { internal PropertyRectangleFrame() { } internal PropertyRectangleFrame(DomItem item) : base(item) { } }
     public class PropertyRelativeRadiusOfParallelPart : DomItem { internal PropertyRelativeRadiusOfParallelPart() { } internal PropertyRelativeRadiusOfParallelPart(DomItem item) : base(item) { } }
     public class PropertyRtfSource : DomItem { internal PropertyRtfSource() { } internal PropertyRtfSource(DomItem item) : base(item) { } }
@@ -77,6 +93,7 @@ namespace evrilix.Reporting.Dom
     }
     public class ObjectReportContainer : ObjectBase
     {
+        public CollectionSubItemBases SubItems { get { var c = new CollectionSubItemBases(GetObject("SubItems")); c.InitializeList(); return c; } }
         internal ObjectReportContainer(DomItem item) : base("ReportContainer", item) { }
         public ObjectReportContainer(CollectionObjectBases objectCollection) : this(objectCollection, objectCollection.Count) { }
         public ObjectReportContainer(CollectionObjectBases objectCollection, int index) : base("ReportContainer", objectCollection, index) { }
@@ -154,6 +171,7 @@ namespace evrilix.Reporting.Dom
     {
         internal SubItemTable(DomItem item) : base(item) { }
         public SubItemTable(CollectionSubItemCoreBase collection) : base("Table", collection, collection.Count) { }
+        public PropertyTableLines Lines => new PropertyTableLines(GetObject("Lines"));
     }
 
     public class SubItemStaticTable : SubItemTableBase
@@ -205,6 +223,8 @@ namespace evrilix.Reporting.Dom
         }
 
         public string Name { get { return GetProperty("Name"); } set { SetProperty("Name", value); } }
+
+        public CollectionTableFieldBases Fields { get { var c = new CollectionTableFieldBases(GetObject("Fields")); c.InitializeList(); return c; } }
     }
 
     public class TableLineData : TableLineBase { internal TableLineData(DomItem item) : base(item) { } public TableLineData(CollectionTableLinesData c) : base("Line", c) { } }
@@ -214,7 +234,11 @@ namespace evrilix.Reporting.Dom
     public class TableLineGroupFooter : TableLineBase { internal TableLineGroupFooter(DomItem item) : base(item) { } public TableLineGroupFooter(CollectionTableLinesGroupFooter c) : base("Line", c) { } }
 
     /// <summary>A collection of object-model entities (cast target of collection-valued properties).</summary>
-    public class DomEntityCollection : DomItem { internal DomEntityCollection(DomItem item) : base(item) { } }
+    public class DomEntityCollection : DomItem
+    {
+        internal DomEntityCollection(DomItem item) : base(item) { }
+        internal DomEntityCollection(DomItem item, IntPtr handle) : base(item, handle) { }
+    }
 
     public interface IDomItemWithOutputFormatter { }
     public interface IDomItemWithConditionalFormatter { }

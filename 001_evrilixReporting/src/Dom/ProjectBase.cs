@@ -52,6 +52,9 @@ namespace evrilix.Reporting.Dom
         public CollectionObjectBases Objects { get { var c = new CollectionObjectBases(GetObject("Objects")); c.InitializeList(); return c; } }
         public CollectionRegions Regions { get { var c = new CollectionRegions(GetObject("Regions")); c.InitializeList(); return c; } }
         public CollectionProjectParameters ProjectParameters { get { var c = new CollectionProjectParameters(GetObject("ProjectParameters")); c.InitializeList(); return c; } }
+        public CollectionLayers Layers { get { var c = new CollectionLayers(GetObject("Layers")); c.InitializeList(); return c; } }
+        public CollectionSumVariables SumVariables { get { var c = new CollectionSumVariables(GetObject("SumVariables")); c.InitializeList(); return c; } }
+        public CollectionUserVariables UserVariables { get { var c = new CollectionUserVariables(GetObject("UserVariables")); c.InitializeList(); return c; } }
         public CollectionReportParameters ReportParameters { get { var c = new CollectionReportParameters(GetObject("ReportParameters")); c.InitializeList(); return c; } }
     }
 

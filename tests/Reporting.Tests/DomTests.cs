@@ -1,0 +1,66 @@
+using System;
+using System.CodeDom;
+using System.IO;
+using System.Linq;
+using evrilix.Reporting;
+using evrilix.Reporting.Dom;
+using Xunit;
+
+namespace Reporting.Tests
+{
+    /// <summary>Builds a list project through the object model, saves it, opens it again (engine stand-in).</summary>
+    public class DomTests : IDisposable
+    {
+        private readonly string file = Path.Combine(Path.GetTempPath(), "dom_" + Guid.NewGuid().ToString("N") + ".lst");
+
+        public void Dispose() { File.Delete(file); }
+
+        [Fact]
+        public void ListProject_ObjectsTableLayersVariables_SurviveSaveAndOpen()
+        {
+            using (var ll = new ListLabel())
+            {
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(file, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                    var text = new ObjectText(p.Objects) { Name = "Titel" };
+                    text.Position.Left = "10000";
+                    new Paragraph(text.Paragraphs) { Contents = "\"Fahrtenbuch\"" }.Font.Bold = "True";
+                    new ObjectRectangle(p.Objects) { Rounding = "20" };
+                    new ObjectLine(p.Objects) { Name = "Linie" };
+                    var table = new SubItemTable(new ObjectReportContainer(p.Objects).SubItems);
+                    new TableFieldText(table.Lines.Header.AddNew().Fields) { Contents = "\"Kennzeichen\"" };
+                    new TableFieldText(new TableLineData(table.Lines.Data).Fields) { Contents = "Fahrt.Kennzeichen" };
+                    new TableFieldText(table.Lines.Footer.AddNew().Fields) { Contents = "Count(Fahrt.Kennzeichen)" };
+                    new Layer(p.Layers) { Name = "Rueckseite" };
+                    new UserVariable(p.UserVariables) { Name = "@Summe", Contents = "0" };
+                    p.Save(file);
+                }
+
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(file, LlDomFileMode.Open, LlDomAccessMode.ReadWrite);
+                    Assert.Equal(new[] { "Text", "Rectangle", "Line", "ReportContainer" }, p.Objects.Select(o => o.ObjectTypeName()).ToArray());
+                    var text = (ObjectText)p.Objects[0];
+                    Assert.Equal("10000", text.Position.Left);
+                    Assert.Equal("True", text.Paragraphs[0].Font.Bold);
+                    Assert.Equal("20", ((ObjectRectangle)p.Objects[1]).Rounding);
+                    var table = (SubItemTable)((ObjectReportContainer)p.Objects[3]).SubItems[0];
+                    Assert.Equal("Fahrt.Kennzeichen", ((TableFieldText)table.Lines.Data[0].Fields[0]).Contents);
+                    Assert.Equal("Count(Fahrt.Kennzeichen)", ((TableFieldText)table.Lines.Footer[0].Fields[0]).Contents);
+                    Assert.Equal("Rueckseite", p.Layers[0].Name);
+                    Assert.Equal("@Summe", p.UserVariables[0].Name);
+
+                    var method = new CodeMemberMethod();
+                    p.Objects.GenerateCode(method, "proj.Objects");
+                    Assert.True(method.Statements.Count > 4);
+                }
+            }
+        }
+    }
+
+    internal static class DomTestExtensions
+    {
+        public static string ObjectTypeName(this ObjectBase o) => o.GetType().Name.Substring("Object".Length);
+    }
+}
