@@ -108,7 +108,7 @@ namespace evrilix.Reporting.DataProviders.SqlTokenizer
             {
                 return null;
             }
-            return _query.Substring(node.Span.Location.Position, node.Span.Length);
+            return _query.Substring(node.Span.Location.Position, node.Span.Length).Trim();
         }
 
         /// <summary>The text of an optional clause without its keywords (the last child is the clause body).</summary>
