@@ -139,10 +139,10 @@ Public Class frm_TALNOTIX_Testcenter
             Dim ret_coordinates As New Send
             ' The position is converted to decimal degrees and back, and both results are shown so
             ' the round trip can be compared.
-            ret_coordinates = pusf_CoordinatesConverterFromGPSFormat(ret_send.lat, ret_send.lon, CoordinateFormat.DecimalDegrees, Nothing)
-            MessageBox.Show(CoordinateFormat.DecimalDegrees & " : " & ret_coordinates.lat & " - " & ret_coordinates.lon)
-            ret_coordinates = pusf_CoordinatesConverterToGPSFormat(ret_coordinates.lat, ret_coordinates.lon, CoordinateFormat.DecimalDegrees, Nothing)
-            MessageBox.Show(CoordinateFormat.DecimalDegrees & " : " & ret_coordinates.lat & " - " & ret_coordinates.lon)
+            ret_coordinates = pusf_CoordinatesConverterFromGPSFormat(ret_send.lat, ret_send.lon, CoordinateFormat.Dezimalgrad, Nothing)
+            MessageBox.Show(CoordinateFormat.Dezimalgrad & " : " & ret_coordinates.lat & " - " & ret_coordinates.lon)
+            ret_coordinates = pusf_CoordinatesConverterToGPSFormat(ret_coordinates.lat, ret_coordinates.lon, CoordinateFormat.Dezimalgrad, Nothing)
+            MessageBox.Show(CoordinateFormat.Dezimalgrad & " : " & ret_coordinates.lat & " - " & ret_coordinates.lon)
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
@@ -276,7 +276,7 @@ Public Class frm_TALNOTIX_Testcenter
 
                             Dim cls_Emu As New Emulation
                             Dim cls_JSON_Return As New JsonGpsReturnClass.JSON_Return
-                            cls_JSON_Return = pusf_get_orderstate("new", cls_account, cls_Emu, , cls_Send_Job_list.jobid)
+                            cls_JSON_Return = pusf_get_orderstate("new", cls_account, cls_Emu, cls_account.dir_debug, cls_Send_Job_list.jobid)
                             For Each cls_statuschanges As JsonGpsReturnClass.JSON_Return.cls_statuschanges In cls_JSON_Return.statuschanges
                                 ' Status changes without attachment data are skipped.
                                 If cls_statuschanges.extensions.data = vbNullString Then Continue For
@@ -291,7 +291,7 @@ Public Class frm_TALNOTIX_Testcenter
                                 ' file already exists, the loop waits a second and builds the name
                                 ' again, so an existing attachment is never overwritten.
                                 Do
-                                    File_Name_Buf = "C:\Tmp\Anhang" & GetDateTimeLongAsStringWithoutCharacter(DateOrTime.Time) & "_" & cls_Send_Job_list.jobid & ".jpg"
+                                    File_Name_Buf = "C:\Tmp\Anhang" & GetDateTimeLongAsStringWithoutCharacter(DateOrTime.OnlyTime) & "_" & cls_Send_Job_list.jobid & ".jpg"
                                     If System.IO.File.Exists(File_Name_Buf) Then
                                         System.Threading.Thread.Sleep(1000)
                                         Continue Do

@@ -127,9 +127,10 @@ Namespace Infragistics.Win.UltraMessageBox
         End Sub
         Public Property ContainingControl As ContainerControl
         Public Property StartPosition As DialogStartPosition
-        Public Function Show(ByVal info As UltraMessageBoxInfo) As DialogResult
+        ''' <summary>Shared, as the Updater form calls it on the type (Updater.vb:58).</summary>
+        Public Shared Function Show(ByVal info As UltraMessageBoxInfo) As DialogResult
             Dim text = If(info.TextFormatted IsNot Nothing, FormattedText.ToPlain(info.TextFormatted), info.Text)
-            Return MessageBox.Show(ContainingControl, text, info.Caption, MessageBoxButtons.OK, info.Icon)
+            Return MessageBox.Show(text, info.Caption, MessageBoxButtons.OK, info.Icon)
         End Function
         Public Function Show(ByVal text As String, ByVal caption As String) As DialogResult
             Return MessageBox.Show(ContainingControl, text, caption)
