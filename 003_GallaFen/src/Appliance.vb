@@ -14,9 +14,9 @@ End Class
 ''' One device category as devicecategory/list returns it (JSON). catpath is the folder name
 ''' below GROUPOUT, built from name and catid.
 ''' </summary>
-<Serializable()> Public Class DeviceCategoryList
-    Public Property catid As Integer
-    Public Property name As String
+<Serializable(), System.Runtime.Serialization.DataContract()> Public Class DeviceCategoryList
+    <System.Runtime.Serialization.DataMember> Public Property catid As Integer
+    <System.Runtime.Serialization.DataMember> Public Property name As String
     Public Property catpath As String
 End Class
 

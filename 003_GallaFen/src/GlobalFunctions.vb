@@ -249,7 +249,7 @@ Public Class GlobalFunctions
             End If
             ' This is a case-sensitive substring test. "C:\" becomes "C:\TALNOTIX" and "D:\Data"
             ' becomes "D:\Data\TALNOTIX", while "D:\TALNOTIX_old" is left as it is.
-            If user.dir_talnotix.IndexOf("\TALNOTIX") < 0 Then user.dir_talnotix = System.IO.Path.Combine(user.dir_talnotix, "TALNOTIX")
+            If user.dir_talnotix.IndexOf(System.IO.Path.DirectorySeparatorChar & "TALNOTIX") < 0 Then user.dir_talnotix = System.IO.Path.Combine(user.dir_talnotix, "TALNOTIX")
         Catch ex As Exception
             Throw ex
         End Try
@@ -2100,7 +2100,7 @@ Public Class GlobalFunctions
                 ' handled.
                 Try
                     If isValue = 0 Then
-                        Dim index = SourceDir.LastIndexOf("\"c)
+                        Dim index = SourceDir.LastIndexOf(System.IO.Path.DirectorySeparatorChar)
                         Dim destinationDirectory = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "ARCHIVES", SourceDir.Substring(index + 1))
                         If IO.Directory.Exists(destinationDirectory) Then
                             Dim FilesArray As String()

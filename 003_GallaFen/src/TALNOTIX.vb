@@ -13,7 +13,7 @@ Partial Public Class TALNOTIX
     Private _user As Account
     Private _fileexceptionlist As New FileExceptionList
     Private _appliancelist As New List(Of Appliance)
-    Private _DeviceCategoryList As New List(Of DeviceCategoryList)
+    Property DeviceCategoryList As New List(Of DeviceCategoryList)
     Private _dir_debug As String
 
     Private _debugMode As Boolean
@@ -30,7 +30,7 @@ Partial Public Class TALNOTIX
 
     ''' <summary>
     ''' The lists are kept by reference, so entries the caller adds later are seen by the polling
-    ''' loops. _DeviceCategoryList is not set by this constructor and starts empty.
+    ''' loops. DeviceCategoryList is not set by this constructor and starts empty.
     ''' </summary>
     Public Sub New(user As Account, fileexceptionlist As FileExceptionList, appliancelist As List(Of Appliance), Optional debugMode As Boolean = False)
         MyBase.New()
@@ -655,7 +655,7 @@ Partial Public Class TALNOTIX
                             ' The path must contain "<name> (<id>)\OUT" of an appliance. A file in
                             ' an OUT folder that matches no appliance stays and is seen again on
                             ' every pass.
-                            If _fileinfo.DirectoryName.Contains(appliancelist(x).name & " (" & appliancelist(x).id & ")\OUT") Then 'PATH DOES NOT HAVE TO CONTAIN app_root
+                            If _fileinfo.DirectoryName.Contains(appliancelist(x).name & " (" & appliancelist(x).id & ")" & Path.DirectorySeparatorChar & "OUT") Then 'PATH DOES NOT HAVE TO CONTAIN app_root
                                 If _debugMode Then
                                     RaiseEvent NewProtocolMessage(System.DateTime.Now, "TALNOTIX", "Die Datei wurde für das Gerät (" & appliancelist(x).id & ") hochgeladen. (" & _fileinfo.FullName & ")", Nothing)
                                 End If
@@ -897,8 +897,8 @@ Partial Public Class TALNOTIX
             ' Files already in IN stay where they are; files from TEMPIN are moved up into IN.
             If Not _file.Directory.Name = "IN" Then
 
-                ' Removes every "\TEMPIN" in the path, giving the parent IN folder.
-                Dim indirectory = _file.DirectoryName.Replace("\TEMPIN", "")
+                ' Removes every separator + "TEMPIN" in the path, giving the parent IN folder.
+                Dim indirectory = _file.DirectoryName.Replace(Path.DirectorySeparatorChar & "TEMPIN", "")
 
                 'Datei umbenennen wenn sie schon vorhanden ist
                 If IO.File.Exists(Path.Combine(indirectory, _file.Name)) Then
@@ -1120,7 +1120,7 @@ Partial Public Class TALNOTIX
                                                 ' Category ids are compared as text. This uses the
                                                 ' _DeviceCategoryList field, not a parameter.
                                                 If _DeviceCategoryList(i).catid.ToString = _ziel Then
-                                                    Dim _TmpDir As String = Path.Combine(_DeviceCategoryList(i).catpath, "OUT")
+                                                    Dim _TmpDir As String = Path.Combine(_user.dir_talnotix, " GROUPOUT", _DeviceCategoryList(i).catpath)
 
                                                     FileCopy(_zielpfad, Path.Combine(_TmpDir, _originalname))
                                                 End If
@@ -1130,12 +1130,10 @@ Partial Public Class TALNOTIX
 
                                     End If
                                 End If
+                                ' A spread file is deleted locally, also when the copies failed.
+                                File.Delete(_zielpfad)
                             End If
                         End If
-
-                        ' With Devicefilemove = "1" the local file is deleted even when its name
-                        ' matched no pattern or the copies failed.
-                        File.Delete(_zielpfad)
                     Catch
                     End Try
 

@@ -471,6 +471,7 @@ Public Class TaltaBex
 
             If _User.Filewatcher = "1" Then
                 Dim neuesTALNOTIX As TALNOTIX = New TALNOTIX(_User, _FileExceptions, _ApplianceList, DebugFlag)
+                neuesTALNOTIX.DeviceCategoryList = DeviceCategoryList
                 Dim neueDirectory As Threading.Thread = New Threading.Thread(AddressOf neuesTALNOTIX.pus_TALNOTIX_Filewatcher)
                 With neueDirectory
                     .IsBackground = True
@@ -483,6 +484,7 @@ Public Class TaltaBex
 
             If _User.Devicewatcher = "1" Then
                 Dim neuesTALNOTIX As TALNOTIX = New TALNOTIX(_User, _FileExceptions, _ApplianceList, DebugFlag)
+                neuesTALNOTIX.DeviceCategoryList = DeviceCategoryList
                 ' A lambda is needed because ThreadStart takes no arguments, while
                 ' prs_FilelistFromGateway is called with Nothing.
                 Dim neueDirectory As Threading.Thread = New Threading.Thread(Sub() neuesTALNOTIX.prs_FilelistFromGateway(Nothing))
