@@ -90,16 +90,79 @@ namespace evrilix.Reporting
         internal void OnQueryFileNameReplacement(QueryFileNameReplacementEventArgs e) { QueryFileNameReplacement?.Invoke(this, e); }
         internal void OnQueryObjectLoadAllowed(QueryObjectLoadAllowedEventArgs e) { QueryObjectLoadAllowed?.Invoke(this, e); }
 
-        /// <summary>Defines the columns of a row as fields (or variables) of the job.</summary>
+        /// <summary>Raised for each field that is defined automatically from the data source.</summary>
+        public event AutoDefineElementHandler AutoDefineField;
+
+        /// <summary>Raised for each variable that is defined automatically from the data source.</summary>
+        public event AutoDefineElementHandler AutoDefineVariable;
+
+        /// <summary>Defines the columns of a row as fields (variables for AutoMasterMode.AsVariables) named Table.Column.</summary>
         internal void DefineData(IDataProvider provider, ITableRow row, int depth, string prefix = "", int level = 0,
             DataDefinitionModes mode = default(DataDefinitionModes), string[] parentPath = null, System.Collections.ObjectModel.ReadOnlyCollection<string> usedIdentifiers = null)
         {
             if (row == null) return;
-            foreach (ITableColumn column in row.Columns)
+            string tableName = string.IsNullOrEmpty(prefix) ? row.TableName : prefix;
+            if (AutoMasterMode == LlAutoMasterMode.AsVariables) Core.Variables.AddFromInterface(row, tableName, AutoDefineVariable);
+            else Core.Fields.AddFromInterface(row, tableName, AutoDefineField);
+        }
+
+        /// <summary>The table of DataMember (or the first table) of the data source.</summary>
+        private ITable GetDataMemberTable(IDataProvider provider)
+        {
+            ITable table = string.IsNullOrEmpty(DataMember) ? (provider.Tables.Count > 0 ? provider.Tables[0] : null) : provider.GetTable(DataMember);
+            if (table == null) throw new LL_InvalidDataMemberException(DataMember ?? "");
+            return table;
+        }
+
+        /// <summary>Prints a project: one record per row of the DataMember table (fields for lists, variables for labels and cards).</summary>
+        public void Print(LlProject projectType, string projectFile, LlPrintMode printMode = LlPrintMode.Normal)
+        {
+            IDataProvider provider = GetDataProvider();
+            if (provider == null) throw new LL_NoData_Exception("DataSource ist kein IDataProvider.");
+            ITable table = GetDataMemberTable(provider);
+            bool list = (projectType & (LlProject)0xF) == LlProject.List;
+            var mode = AutoMasterMode;
+            if (!list) AutoMasterMode = LlAutoMasterMode.AsVariables;
+            try
             {
-                if (AutoMasterMode == LlAutoMasterMode.AsVariables) Core.Variables.Add(row.TableName + "." + column.ColumnName, column.Content);
-                else Core.Fields.Add(row.TableName + "." + column.ColumnName, column.Content);
+                Core.LlDbAddTable(table.TableName);
+                Core.LlPrintStart(projectType, projectFile, printMode);
+                try
+                {
+                    int rows = 0;
+                    foreach (ITableRow row in table.Rows)
+                    {
+                        DefineData(provider, row, 0);
+                        OnAutoDefineNewLine(new AutoDefineNewLineEventArgs(false));
+                        if (list) Core.LlPrintFields(); else Core.LlPrint();
+                        if (GenericMaximumRecordCount > 0 && ++rows >= GenericMaximumRecordCount) break;
+                    }
+                }
+                finally
+                {
+                    Core.LlPrintEnd(0);
+                }
             }
+            finally
+            {
+                AutoMasterMode = mode;
+            }
+        }
+
+        /// <summary>Exports a project to a file of the export configuration (target, path, options).</summary>
+        public void Export(ExportConfiguration configuration)
+        {
+            string format = ExportEnumHelper.GetString(configuration.ExportTarget);
+            Core.LlXSetParameter(LlExtensionType.Export, format, "Export.File", Path.GetFileName(configuration.Path));
+            Core.LlXSetParameter(LlExtensionType.Export, format, "Export.Path", Path.GetDirectoryName(Path.GetFullPath(configuration.Path)));
+            Core.LlXSetParameter(LlExtensionType.Export, format, "Export.Quiet", "1");
+            Core.LlXSetParameter(LlExtensionType.Export, format, "Export.ShowResult", configuration.ShowResult ? "1" : "0");
+            foreach (string option in configuration.ExportOptions.Keys)
+            {
+                Core.LlXSetParameter(LlExtensionType.Export, format, option, configuration.ExportOptions[option]);
+            }
+            LlProject projectType = configuration.ProjectType == LlProject.Unknown ? AutoProjectType : configuration.ProjectType;
+            Print(projectType, configuration.ProjectFile, LlPrintMode.Export | configuration.AdditionalPrintModeFlags);
         }
 
         internal void DefineSortOrders(ITable table) { }

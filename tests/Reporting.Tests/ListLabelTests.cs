@@ -1,0 +1,85 @@
+using System;
+using System.Data;
+using System.IO;
+using evrilix.Reporting;
+using evrilix.Reporting.DataProviders;
+using evrilix.Reporting.Dom;
+using Xunit;
+
+namespace Reporting.Tests
+{
+    /// <summary>ListLabel with a data source: automatic field definition, print and export (engine stand-in).</summary>
+    public class ListLabelTests : IDisposable
+    {
+        private readonly string dir = Path.Combine(Path.GetTempPath(), "ll_" + Guid.NewGuid().ToString("N"));
+
+        public ListLabelTests() { Directory.CreateDirectory(dir); }
+
+        public void Dispose() { Directory.Delete(dir, true); }
+
+        private static DataSet Fahrten()
+        {
+            var ds = new DataSet();
+            var t = ds.Tables.Add("Fahrt");
+            t.Columns.Add("Kennzeichen", typeof(string));
+            t.Columns.Add("km", typeof(int));
+            t.Rows.Add("B-XY 1", 120);
+            t.Rows.Add("HH-Z 22", 75);
+            return ds;
+        }
+
+        private string Project(ListLabel ll)
+        {
+            string file = Path.Combine(dir, "fahrten.lst");
+            using (var p = new ProjectList(ll))
+            {
+                p.Open(file, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                p.Save(file);
+            }
+            return file;
+        }
+
+        [Fact]
+        public void Export_DataSet_WritesOneRecordPerRow()
+        {
+            string export = Path.Combine(dir, "fahrten.txt");
+            int defined = 0;
+            using (var ll = new ListLabel { DataSource = new AdoDataProvider(Fahrten()), DataMember = "Fahrt" })
+            {
+                ll.AutoDefineField += (s, e) => { defined++; if (e.Name == "Fahrt.km") e.Value = (int)e.Value * 1000; };
+                ll.Export(new ExportConfiguration(LlExportTarget.Text, export, Project(ll)) { ProjectType = LlProject.List });
+            }
+            Assert.Equal(4, defined);
+            Assert.Equal(new[] { "Fahrt.Kennzeichen=B-XY 1\tFahrt.km=120000", "Fahrt.Kennzeichen=HH-Z 22\tFahrt.km=75000" }, File.ReadAllLines(export));
+        }
+
+        [Fact]
+        public void Print_UnknownDataMember_Throws()
+        {
+            using (var ll = new ListLabel { DataSource = new AdoDataProvider(Fahrten()), DataMember = "Tour" })
+            {
+                Assert.Throws<LL_InvalidDataMemberException>(() => ll.Print(LlProject.List, Project(ll)));
+                Assert.False(ll.Core.IsPrinting);
+            }
+        }
+
+        [Fact]
+        public void Fields_AddValueTypes_DefineContentsAndTypes()
+        {
+            using (var ll = new ListLabel())
+            {
+                ll.Fields.Add("A.Zahl", 42);
+                ll.Fields.Add("A.Preis", 1.5m);
+                ll.Fields.Add("A.Aktiv", true);
+                ll.Fields.Add("A.Datum", new DateTime(2000, 1, 1));
+                ll.Variables.Add("V.Fahrer", "Meier");
+                Assert.Equal("42", ll.Core.LlGetFieldContents("A.Zahl"));
+                Assert.Equal("1.5", ll.Core.LlGetFieldContents("A.Preis"));
+                Assert.Equal(LlFieldType.Boolean, ll.Core.LlGetFieldType("A.Aktiv"));
+                Assert.Equal("2451544.5", ll.Core.LlGetFieldContents("A.Datum"));
+                Assert.Equal("Meier", ll.Core.LlGetVariableContents("V.Fahrer"));
+                Assert.ThrowsAny<ListLabelException>(() => ll.Core.LlGetFieldContents("A.Fehlt"));
+            }
+        }
+    }
+}
