@@ -147,6 +147,7 @@ namespace evrilix.Reporting.DataProviders
                 }
 
                 yield return jobRequestResult;
+                if (string.IsNullOrEmpty(pageToken)) yield break;
             }
 
             jobID = provider.JobIDs[tableName];

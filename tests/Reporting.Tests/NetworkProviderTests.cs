@@ -1,0 +1,91 @@
+using System;
+using System.Collections.Generic;
+using System.Collections.ObjectModel;
+using System.Linq;
+using System.Net;
+using evrilix.Reporting;
+using evrilix.Reporting.DataProviders;
+using StandIns;
+using Xunit;
+using static Reporting.Tests.DataProviderTests;
+using static Reporting.Tests.FileAndObjectProviderTests;
+
+namespace Reporting.Tests
+{
+    /// <summary>The providers that read network services, each against its stand-in in stubs/ on 127.0.0.1.</summary>
+    public class NetworkProviderTests
+    {
+        [Fact]
+        public void Json_FromUrl()
+        {
+            using (var web = new JsonWebServer())
+            {
+                web.Documents["daten/fahrten.json"] = FahrtenJson;
+                AssertFahrerUndTouren(new JsonDataProvider(web.BaseUrl + "daten/fahrten.json", new JsonDataProviderOptions()), "Fahrer", "Touren");
+                Exception e = Assert.ThrowsAny<Exception>(() => ((IDataProvider)new JsonDataProvider(web.BaseUrl + "fehlt.json", new JsonDataProviderOptions())).Tables);
+                Assert.IsType<WebException>(e.GetBaseException());
+            }
+        }
+
+        [Fact]
+        public void CouchDb_ViewWithNestedRows()
+        {
+            using (var couch = new CouchDbServer("fuhrpark") { RequiredCredential = new NetworkCredential("leser", "geheim") })
+            {
+                couch.Documents.Add(new Dictionary<string, object> { { "_id", "f1" }, { "Name", "Anna" }, { "Touren", new[] { new Dictionary<string, object> { { "Ziel", "Hamburg" } }, new Dictionary<string, object> { { "Ziel", "Bremen" } } } } });
+                couch.Documents.Add(new Dictionary<string, object> { { "_id", "f2" }, { "Name", "Bert" }, { "Touren", new[] { new Dictionary<string, object> { { "Ziel", "Kiel" } } } } });
+                couch.Views["fahrer"] = new Dictionary<string, Func<Dictionary<string, object>, IEnumerable<KeyValuePair<object, object>>>>
+                {
+                    { "nachName", doc => new[] { new KeyValuePair<object, object>(doc["Name"], new Dictionary<string, object> { { "Name", doc["Name"] }, { "Touren", doc["Touren"] } }) } }
+                };
+                IDataProvider p = new CouchDbDataProvider("127.0.0.1", "fuhrpark", "nachName", couch.Port, "leser", "geheim", "");
+                ITable rows = p.GetTable("rows");
+                Assert.Equal(new object[] { "Anna", "Bert" }, Column(rows, "key").Select(v => v.ToString()));
+                ITable value = rows.Rows.First().GetChildTable(p.GetRelation("rows2value"));
+                ITable touren = value.Rows.First().GetChildTable(p.GetRelation("value2Touren"));
+                Assert.Equal(new object[] { "Hamburg", "Bremen" }, Column(touren, "Ziel").Select(v => v.ToString()));
+                Assert.Contains("/fuhrpark/_design/fahrer/_view/nachName", couch.Requests.Last());
+                Assert.Throws<LL_BadDatabaseStructure_Exception>(() => new CouchDbDataProvider("127.0.0.1", "fuhrpark", "fehlt", couch.Port, "leser", "geheim", ""));
+                Assert.Throws<WebException>(() => new CouchDbDataProvider("127.0.0.1", "fuhrpark", "nachName", couch.Port, "leser", "falsch", ""));
+            }
+        }
+
+        [Fact]
+        public void GoogleSheetsAndBigQuery_WithApiKeyAndRefreshToken()
+        {
+            using (var oauth = new OAuthTokenServer("client-1", "secret-1", "refresh-1"))
+            using (var sheets = new SheetsServer("key-1", oauth))
+            using (var bigQuery = new BigQueryServer("projekt-1", oauth))
+            {
+                oauth.TakeOverHost("https://accounts.google.com/");
+                sheets.TakeOverHost("https://sheets.googleapis.com/");
+                bigQuery.TakeOverHost("https://www.googleapis.com/");
+                sheets.Spreadsheets["tabelle-1"] = new Dictionary<string, List<string[]>>
+                {
+                    { "Fahrer", new List<string[]> { new[] { "Id", "Name" }, new[] { "1", "Anna" }, new[] { "2", "Bert" } } },
+                    { "Touren", new List<string[]> { new[] { "FahrerId", "Ziel" }, new[] { "1", "Hamburg" } } },
+                };
+                IDataProvider byKey = new GoogleSpreadsheetsDataProvider("tabelle-1", true, "key-1");
+                Assert.Equal(new[] { "Fahrer", "Touren" }, byKey.Tables.Select(t => t.TableName));
+                Assert.Equal(new object[] { "Anna", "Bert" }, Column(byKey.GetTable("Fahrer"), "Name").Select(v => v.ToString()));
+                IDataProvider byToken = new GoogleSpreadsheetsDataProvider("tabelle-1", false, new ReadOnlyCollection<string>(new[] { "Touren" }), "refresh-1", "client-1", "secret-1");
+                Assert.Equal(2, byToken.GetTable("Touren").Count);
+                Assert.Throws<ListLabelException>(() => ((IDataProvider)new GoogleSpreadsheetsDataProvider("tabelle-1", true, "falscher-key")).Tables);
+
+                bigQuery.Tables.Add(new StandInTable("touren", new[] { "nr", "fahrer", "km" }, new object[] { 1, "Anna", 120.5 }, new object[] { 2, "Anna", 80.0 }, new object[] { 3, "Bert", 95.0 }));
+                var provider = new GoogleBigQueryDataProvider("projekt-1", "refresh-1", "client-1", "secret-1") { RowsPerDataRequest = 2 };
+                provider.AddTable("Touren", "SELECT nr, km FROM dataset.touren");
+                provider.AddTable("Erste", "SELECT * FROM dataset.touren WHERE nr = 1");
+                IDataProvider bq = provider;
+                ITable touren = bq.GetTable("Touren");
+                Assert.Equal(new[] { "nr", "km" }, touren.SchemaRow.Columns.Select(c => c.ColumnName));
+                Assert.Equal(3, touren.Count);
+                Assert.Equal(new object[] { "1", "2", "3" }, Column(touren, "nr"));
+                Assert.Equal(typeof(float), touren.SchemaRow.Columns[1].DataType);
+                Assert.Equal(new object[] { "Anna" }, Column(bq.GetTable("Erste"), "fahrer"));
+                provider.AddTable("Fehler", "SELECT x FROM dataset.touren");
+                Assert.Throws<ListLabelException>(() => bq.GetTable("Fehler").Rows.ToList());
+            }
+        }
+    }
+}
