@@ -149,6 +149,81 @@ namespace evrilix.Reporting
         internal static int LlDbAddTableSortOrderEx64(int hJob, string table, string sortOrder, string display, string field) => With(hJob, j => 0);
         internal static int LlDbSetMasterTable64(int hJob, string table) => With(hJob, j => { j.Strings["MasterTable"] = table; return 0; });
 
+        // ---- expressions: literals ("text", 1.5), fields and variables of the job, + - * / and parentheses ----
+        private sealed class Expr { public int Job; public List<string> Tokens; }
+        private static readonly Dictionary<IntPtr, Expr> Exprs = new Dictionary<IntPtr, Expr>();
+
+        internal static IntPtr LlExprParse64(int hJob, string text, bool includeFields)
+        {
+            lock (Sync)
+            {
+                if (!Jobs.TryGetValue(hJob, out var j)) return IntPtr.Zero;
+                var tokens = System.Text.RegularExpressions.Regex.Matches(text ?? "", @"""[^""]*""|\d+(\.\d+)?|[\w@.]+|[-+*/()]|\S")
+                    .Cast<System.Text.RegularExpressions.Match>().Select(m => m.Value).ToList();
+                var e = new Expr { Job = hJob, Tokens = tokens };
+                string bad = tokens.FirstOrDefault(t => char.IsLetter(t[0]) && !(includeFields && j.Fields.ContainsKey(t)) && !j.Variables.ContainsKey(t));
+                j.Strings["ExprError"] = bad != null ? "Unbekannter Bezeichner: " + bad : "";
+                if (bad != null || tokens.Count == 0) return IntPtr.Zero;
+                var h = new IntPtr(++_nextHandle); Exprs[h] = e; return h;
+            }
+        }
+        internal static int LlExprError64(int hJob, StringBuilder sb, int len) => With(hJob, j => ToBuffer(j.Strings.TryGetValue("ExprError", out var v) ? v : "", sb, len));
+        internal static int LlExprFree64(int hJob, IntPtr h) { lock (Sync) return Exprs.Remove(h) ? 0 : (int)LlError.LL_ERR_PARAMETER; }
+        internal static bool LlExprIsConstant64(int hJob, IntPtr h) { lock (Sync) return Exprs.TryGetValue(h, out var e) && !e.Tokens.Any(t => char.IsLetter(t[0])); }
+        internal static int LlExprGetUsedVarsExV64(int hJob, IntPtr h, ref object used, bool originalName)
+        {
+            object[] names = null;
+            lock (Sync) { if (Exprs.TryGetValue(h, out var e)) names = e.Tokens.Where(t => char.IsLetter(t[0])).Cast<object>().ToArray(); }
+            used = names; return names == null ? (int)LlError.LL_ERR_PARAMETER : 0;
+        }
+        internal static int LlExprType64(int hJob, IntPtr h) { object v = null; int rc = Evaluate(h, ref v); return rc < 0 ? rc : v is string ? (int)LlExprType.String : (int)LlExprType.Double; }
+        internal static int LlExprEvaluate64(int hJob, IntPtr h, StringBuilder sb, int len)
+        {
+            object v = null; int rc = Evaluate(h, ref v);
+            return rc < 0 ? rc : ToBuffer(Convert.ToString(v, System.Globalization.CultureInfo.InvariantCulture), sb, len);
+        }
+        internal static int LlExprEvaluateVar64(int hJob, IntPtr h, ref object result, IntPtr p) => Evaluate(h, ref result);
+
+        private static int Evaluate(IntPtr h, ref object value)
+        {
+            lock (Sync)
+            {
+                if (!Exprs.TryGetValue(h, out var e) || !Jobs.TryGetValue(e.Job, out var j)) return (int)LlError.LL_ERR_PARAMETER;
+                int pos = 0;
+                try { value = Sum(e.Tokens, ref pos, j); return pos == e.Tokens.Count ? 0 : (int)LlError.LL_ERR_EXPRESSION; }
+                catch (FormatException) { return (int)LlError.LL_ERR_EXPRESSION; }
+                catch (ArgumentOutOfRangeException) { return (int)LlError.LL_ERR_EXPRESSION; }
+            }
+        }
+        private static object Sum(List<string> t, ref int pos, Job j)
+        {
+            object a = Product(t, ref pos, j);
+            while (pos < t.Count && (t[pos] == "+" || t[pos] == "-"))
+            {
+                string op = t[pos++]; object b = Product(t, ref pos, j);
+                a = op == "+" && (a is string || b is string) ? (object)(Convert.ToString(a, System.Globalization.CultureInfo.InvariantCulture) + Convert.ToString(b, System.Globalization.CultureInfo.InvariantCulture))
+                    : op == "+" ? (double)a + (double)b : (double)a - (double)b;
+            }
+            return a;
+        }
+        private static object Product(List<string> t, ref int pos, Job j)
+        {
+            object a = Atom(t, ref pos, j);
+            while (pos < t.Count && (t[pos] == "*" || t[pos] == "/")) { string op = t[pos++]; double b = (double)Atom(t, ref pos, j); a = op == "*" ? (double)a * b : (double)a / b; }
+            return a;
+        }
+        private static object Atom(List<string> t, ref int pos, Job j)
+        {
+            string s = t[pos++];
+            if (s == "(") { object v = Sum(t, ref pos, j); if (t[pos++] != ")") throw new FormatException(); return v; }
+            if (s == "-") return -(double)Atom(t, ref pos, j);
+            if (s[0] == '"') return s.Substring(1, s.Length - 2);
+            if (char.IsDigit(s[0])) return double.Parse(s, System.Globalization.CultureInfo.InvariantCulture);
+            var d = j.Fields.TryGetValue(s, out var f) ? f : j.Variables[s];
+            bool numeric = ((LlFieldType)d.Value & (LlFieldType)0x0F000000) == LlFieldType.Numeric;   // Numeric*
+            return numeric ? (object)double.Parse(d.Key, System.Globalization.CultureInfo.InvariantCulture) : d.Key;
+        }
+
         // ---- projects and DOM ----
         internal static int LlProjectOpen64(int hJob, int projectType, string file, int flags) => With(hJob, j =>
         {
