@@ -87,5 +87,30 @@ namespace Reporting.Tests
                 Assert.Throws<ListLabelException>(() => bq.GetTable("Fehler").Rows.ToList());
             }
         }
+
+        [Fact]
+        public void OData_TablesRelationSortFilterAndDrilldown()
+        {
+            using (var od = new ODataServer { RequiredCredential = new NetworkCredential("leser", "geheim") })
+            {
+                od.Sets.Add(new ODataServer.EntitySet { Table = new StandInTable("Fahrer", new[] { "Id", "Name" }, new object[] { 1, "Anna" }, new object[] { 2, "Bert" }), TypeName = "Fahrer", Key = "Id" });
+                od.Sets.Add(new ODataServer.EntitySet { Table = new StandInTable("Touren", new[] { "Nr", "FahrerId", "Ziel", "Km" }, new object[] { 1, 1, "Hamburg", 120.5 }, new object[] { 2, 1, "Bremen", 80.0 }, new object[] { 3, 2, "Kiel", 95.0 }), TypeName = "Tour", Key = "Nr" });
+                od.Navigations.Add(new ODataServer.Navigation { Parent = "Fahrer", Name = "Touren", Child = "Touren", ForeignKey = "FahrerId" });
+                IDataProvider p = new ODataDataProvider(od.BaseUrl + "odata", false, new NetworkCredential("leser", "geheim"));
+                AssertFahrerUndTouren(p, "Fahrer", "Touren");
+                Assert.Contains(od.Requests, r => r.Contains("$expand=Touren("));
+
+                ITable touren = p.GetTable("Touren");
+                touren.ApplySort("Km DESC");
+                ((IAdvancedFiltering)touren).ApplyAdvancedFilter("(Km gt 90)", null);
+                Assert.Equal(new object[] { "Hamburg", "Kiel" }, Column(touren, "Ziel"));
+                Assert.Equal(typeof(double), touren.SchemaRow.Columns.Single(c => c.ColumnName == "Km").DataType);
+                touren = p.GetTable("Touren");
+                touren.ApplyFilter("Touren=2");
+                Assert.Equal(new object[] { "Kiel" }, Column(touren, "Ziel"));
+                Assert.Null(p.GetTable("Fehlt"));
+                Assert.Throws<WebException>(() => ((IDataProvider)new ODataDataProvider(od.BaseUrl + "odata", false, new NetworkCredential("leser", "falsch"))).Tables);
+            }
+        }
     }
 }
