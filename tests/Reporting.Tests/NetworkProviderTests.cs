@@ -112,5 +112,34 @@ namespace Reporting.Tests
                 Assert.Throws<WebException>(() => ((IDataProvider)new ODataDataProvider(od.BaseUrl + "odata", false, new NetworkCredential("leser", "falsch"))).Tables);
             }
         }
+
+        [Fact]
+        public void SharePoint_ListsFieldsItemsAndLookupRelation()
+        {
+            using (var sp = new SharePointServer { RequiredCredential = new NetworkCredential("leser", "geheim") })
+            {
+                var fahrer = new SharePointServer.List { Title = "Fahrer", Fields = { new SharePointServer.Field { Title = "Name", Kind = 2 } } };
+                fahrer.Items.Add(new Dictionary<string, object> { { "ID", 1 }, { "Name", "Anna" } });
+                fahrer.Items.Add(new Dictionary<string, object> { { "ID", 2 }, { "Name", "Bert" } });
+                var touren = new SharePointServer.List { Title = "Touren", Fields = { new SharePointServer.Field { Title = "Ziel", Kind = 2 }, new SharePointServer.Field { Title = "Km", Kind = 9 },
+                    new SharePointServer.Field { Title = "FahrerId", Kind = 1 }, new SharePointServer.Field { Title = "Fahrer", Kind = 7, LookupList = "Fahrer" } } };
+                touren.Items.Add(new Dictionary<string, object> { { "ID", 1 }, { "Ziel", "Hamburg" }, { "Km", 120.5 }, { "FahrerId", 1 } });
+                touren.Items.Add(new Dictionary<string, object> { { "ID", 2 }, { "Ziel", "Kiel" }, { "Km", 95 }, { "FahrerId", 2 } });
+                sp.Lists.Add(fahrer);
+                sp.Lists.Add(touren);
+
+                IDataProvider p = new SharePointDataProvider(sp.BaseUrl + "sites/fuhrpark", "leser", "geheim", "");
+                Assert.Equal(new[] { "Fahrer", "Touren" }, p.Tables.Select(t => t.TableName));
+                Assert.Equal(new object[] { "Anna", "Bert" }, Column(p.GetTable("Fahrer"), "Name"));
+                ITable t2 = p.GetTable("Touren");
+                Assert.Equal(2, t2.Count);
+                Assert.Equal(new object[] { "Hamburg", "Kiel" }, Column(t2, "Ziel"));
+                ITableRelation rel = p.GetRelation("FahrerRelation");
+                Assert.Equal("Touren", rel.ParentTableName);
+                ITable lookup = t2.Rows.Last().GetChildTable(rel);
+                Assert.Contains("Bert", Column(lookup, "Name"));
+                Assert.Throws<WebException>(() => ((IDataProvider)new SharePointDataProvider(sp.BaseUrl + "sites/fuhrpark", "leser", "falsch", "")).Tables);
+            }
+        }
     }
 }
