@@ -174,9 +174,14 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
             Set(ByVal value As Integer)
                 _visiblePosition = value
-                Column?.Changed()
+                Dim grid = Column?.Band?.Layout?.Grid
+                If grid IsNot Nothing Then grid.MoveColumn(Column, value) Else Column?.Changed()
             End Set
         End Property
+        ''' <summary>Takes the position the grid shows the column at, without moving it.</summary>
+        Friend Sub TakePosition(ByVal position As Integer)
+            _visiblePosition = position
+        End Sub
     End Class
 
     Public Class UltraGridColumn
@@ -582,6 +587,12 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Sub Changed()
             If _suspend = 0 AndAlso Grid IsNot Nothing Then Grid.SyncLayout()
         End Sub
+        ''' <summary>True while a layout file is being applied.</summary>
+        Friend ReadOnly Property Loading As Boolean
+            Get
+                Return _suspend > 0
+            End Get
+        End Property
 
         ''' <summary>Band 0, made when the layout has none yet.</summary>
         Friend Function EnsureBand(ByVal index As Integer, ByVal key As String) As UltraGridBand
@@ -637,12 +648,21 @@ Namespace Infragistics.Win.UltraWinGrid
             Return t.GetProperties(BindingFlags.Public Or BindingFlags.Instance).Where(Function(p) p.GetIndexParameters().Length = 0)
         End Function
         ''' <summary>Element with the scalar properties of obj as attributes and its Appearance/Header/Override/FontData properties as children.</summary>
+        ''' <summary>A fresh object of the type, to leave out values that are still at their default.</summary>
+        Private Function DefaultOf(ByVal t As Type) As Object
+            If t Is GetType(UltraGridLayout) Then Return New UltraGridLayout(Nothing)
+            If t Is GetType(UltraGridBand) Then Return New UltraGridBand("", 0)
+            If t Is GetType(UltraGridColumn) Then Return New UltraGridColumn("")
+            Return Activator.CreateInstance(t, True)
+        End Function
         Friend Function WriteObj(ByVal name As String, ByVal obj As Object) As XElement
             Dim el As New XElement(name)
+            Dim dflt = DefaultOf(obj.GetType())
             For Each p In Props(obj.GetType())
+                If p.Name.EndsWith("AsString") Then Continue For
                 If p.CanWrite AndAlso IsScalar(p.PropertyType) Then
                     Dim v = p.GetValue(obj, Nothing)
-                    If v IsNot Nothing AndAlso Not (TypeOf v Is Color AndAlso CType(v, Color).IsEmpty) Then el.SetAttributeValue(p.Name, ToText(v))
+                    If v IsNot Nothing AndAlso Not v.Equals(p.GetValue(dflt, Nothing)) Then el.SetAttributeValue(p.Name, ToText(v))
                 ElseIf p.PropertyType Is GetType(Appearance) OrElse p.PropertyType Is GetType(ColumnHeader) OrElse p.PropertyType Is GetType(FontData) OrElse p.PropertyType Is GetType(UltraGridOverride) Then
                     Dim v = p.GetValue(obj, Nothing)
                     If v IsNot Nothing Then

@@ -407,11 +407,10 @@ Namespace Infragistics.Win.UltraWinGrid
                 For Each dc As DataGridViewColumn In MyBase.Columns
                     If band.Columns.Find(dc.Name) Is Nothing Then dc.Visible = False
                 Next
-                ' Display order: VisiblePosition where set, else the column order.
-                Dim order = band.Columns.Select(Function(c, i) New With {.Col = c, .Pos = If(c.Header.VisiblePosition >= 0, c.Header.VisiblePosition, i)}).OrderBy(Function(x) x.Pos).ToList()
-                For i = 0 To order.Count - 1
-                    DgvColumn(order(i).Col.Key).DisplayIndex = i
-                Next
+                ' Display order: by VisiblePosition (column order where none is set); the positions become 0..n-1.
+                Dim order = band.Columns.Select(Function(c, i) New With {.Col = c, .Pos = If(c.Header.VisiblePosition >= 0, c.Header.VisiblePosition, i), .I = i}) _
+                    .OrderBy(Function(x) x.Pos).ThenBy(Function(x) x.I).Select(Function(x) x.Col).ToList()
+                SetOrder(order)
                 Dim visible = MyBase.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).ToList()
                 For Each dc In visible
                     Dim fill = _layout.AutoFitStyle = AutoFitStyle.ResizeAllColumns OrElse (_layout.AutoFitStyle = AutoFitStyle.ExtendLastColumn AndAlso dc Is visible.Last())
@@ -422,6 +421,35 @@ Namespace Infragistics.Win.UltraWinGrid
                 _syncing = False
             End Try
             If newColumns Then InitializeAllRows(True)
+        End Sub
+
+        ''' <summary>Moves a column to a display position; the others shift.</summary>
+        Friend Sub MoveColumn(ByVal col As UltraGridColumn, ByVal position As Integer)
+            If _layout.Loading OrElse _binding OrElse _syncing OrElse col.Band Is Nothing OrElse position < 0 Then Return
+            Dim order = col.Band.Columns.OrderBy(Function(c) c.Header.VisiblePosition).ToList()
+            order.Remove(col)
+            order.Insert(Math.Min(position, order.Count), col)
+            For i = 0 To order.Count - 1
+                order(i).Header.TakePosition(i)
+            Next
+            SyncLayout()
+        End Sub
+
+        ''' <summary>Gives the columns the display positions 0..n-1 in the given order (columns outside the layout come last).</summary>
+        Private Sub SetOrder(ByVal order As List(Of UltraGridColumn))
+            Dim all = order.Select(Function(c) DgvColumn(c.Key)).Where(Function(d) d IsNot Nothing).ToList()
+            all.AddRange(MyBase.Columns.Cast(Of DataGridViewColumn).Where(Function(d) Not all.Contains(d)).OrderBy(Function(d) d.DisplayIndex).ToList())
+            ' Each column in turn goes to the end, so the last one moved is last. (Mono renumbers the
+            ' columns after every change and needs an index above all others; .NET takes Count - 1.)
+            Dim toEnd = MyBase.Columns.Count - If(Type.GetType("Mono.Runtime") Is Nothing, 1, 0)
+            If all.Select(Function(d) d.DisplayIndex).SequenceEqual(Enumerable.Range(0, all.Count)) = False Then
+                For Each d In all
+                    d.DisplayIndex = toEnd
+                Next
+            End If
+            For i = 0 To order.Count - 1
+                order(i).Header.TakePosition(i)
+            Next
         End Sub
 
         ''' <summary>The DataGridView column of a layout column, replaced when its editor needs another kind of cell.</summary>
@@ -603,7 +631,7 @@ Namespace Infragistics.Win.UltraWinGrid
             _syncing = True
             For Each dc As DataGridViewColumn In MyBase.Columns
                 Dim col = ModelColumn(dc)
-                If col IsNot Nothing Then col.Header.VisiblePosition = dc.DisplayIndex
+                If col IsNot Nothing Then col.Header.TakePosition(dc.DisplayIndex)
             Next
             _syncing = False
         End Sub
