@@ -247,13 +247,9 @@ namespace evrilix.Reporting
         internal static int LlRemoveDebugSinkFromThread32(IntPtr a0) => LlRemoveDebugSinkFromThread64(a0);
         internal static int LlRemoveDebugSinkFromThread64(IntPtr a0) => Unavailable;
         internal static int LlRepositoryCreateItemFromBLOB32(string a0, out object a1) => LlRepositoryCreateItemFromBLOB64(a0, out a1);
-        internal static int LlRepositoryCreateItemFromBLOB64(string a0, out object a1) { a1 = default; return Unavailable; }
         internal static int LlRepositoryCreateItemFromFile32(int a0, IntPtr a1, string a2, string a3, string a4, string a5, string a6) => LlRepositoryCreateItemFromFile64(a0, a1, a2, a3, a4, a5, a6);
-        internal static int LlRepositoryCreateItemFromFile64(int a0, IntPtr a1, string a2, string a3, string a4, string a5, string a6) => Unavailable;
         internal static int LlRepositoryCreateItemFromFileWithHierarchy32(int a0, IntPtr a1, string a2, string a3, string a4, string a5, string a6, string a7) => LlRepositoryCreateItemFromFileWithHierarchy64(a0, a1, a2, a3, a4, a5, a6, a7);
-        internal static int LlRepositoryCreateItemFromFileWithHierarchy64(int a0, IntPtr a1, string a2, string a3, string a4, string a5, string a6, string a7) => Unavailable;
         internal static int LlRepositoryGetNewId32(out object a0) => LlRepositoryGetNewId64(out a0);
-        internal static int LlRepositoryGetNewId64(out object a0) { a0 = default; return Unavailable; }
         internal static int LlRTFCopyToClipboard32(int a0, IntPtr a1) => LlRTFCopyToClipboard64(a0, a1);
         internal static int LlRTFCopyToClipboard64(int a0, IntPtr a1) => Unavailable;
         internal static IntPtr LlRTFCreateObject32(int a0) => LlRTFCreateObject64(a0);
@@ -360,7 +356,6 @@ namespace evrilix.Reporting
         internal static int LlUtilsGetProfContentsFromVariantInternal32(ref object a0, ref object a1) => LlUtilsGetProfContentsFromVariantInternal64(ref a0, ref a1);
         internal static int LlUtilsGetProfContentsFromVariantInternal64(ref object a0, ref object a1) => Unavailable;
         internal static int LlUtilsGetProjectType32(int a0, string a1) => LlUtilsGetProjectType64(a0, a1);
-        internal static int LlUtilsGetProjectType64(int a0, string a1) => Unavailable;
         internal static int LlUtilsGetResourceString32(int a0, int a1, StringBuilder a2, int a3) => LlUtilsGetResourceString64(a0, a1, a2, a3);
         internal static int LlUtilsGetResourceString64(int a0, int a1, StringBuilder a2, int a3) => Unavailable;
         internal static int LlUtilsGetVariantFromProfContentsInternal32(string a0, ref object a1) => LlUtilsGetVariantFromProfContentsInternal64(a0, ref a1);

@@ -333,6 +333,80 @@ namespace evrilix.Reporting
             value = v; return rc;
         }
 
+        // ---- repository: items go to the host's ILlRepository; descriptors are "@2@" + key=value pairs of the stand-in ----
+        internal static int LlRepositoryGetNewId64(out object id) { id = "repository://{" + Guid.NewGuid().ToString() + "}"; return 0; }
+
+        internal static int LlRepositoryCreateItemFromBLOB64(string blob, out object descriptor)
+        {
+            descriptor = null;
+            if (blob == null || !blob.StartsWith("@2@")) return (int)LlError.LL_ERR_PARAMETER;
+            descriptor = new Descriptor(blob);
+            return 0;
+        }
+
+        internal static int LlRepositoryCreateItemFromFile64(int hJob, IntPtr repository, string itemId, string parentId, string type, string file, string userData) =>
+            LlRepositoryCreateItemFromFileWithHierarchy64(hJob, repository, "", itemId, parentId, type, file, userData);
+
+        internal static int LlRepositoryCreateItemFromFileWithHierarchy64(int hJob, IntPtr repository, string folderId, string itemId, string parentId, string type, string file, string userData)
+        {
+            if (repository == IntPtr.Zero || string.IsNullOrEmpty(itemId)) return (int)LlError.LL_ERR_PARAMETER;
+            bool folder = type == Repository.RepositoryItemType.Folder.Value;   // a folder names itself in "file"
+            if (file != null && !folder && !File.Exists(file)) return (int)LlError.LL_ERR_CFGNOTFOUND;
+            var d = new Descriptor("@2@");
+            d.Values["type"] = type; d.Values["parent"] = parentId ?? ""; d.Values["folder"] = folderId ?? "";
+            d.Values["name0"] = folder ? file : file != null ? Path.GetFileNameWithoutExtension(file) : "";
+            if (folder) file = null;
+            var repo = (Repository.ILlRepository)Marshal.GetObjectForIUnknown(repository);
+            IntPtr stream = IntPtr.Zero;
+            using (var content = file != null ? File.OpenRead(file) : null)
+            {
+                try
+                {
+                    if (content != null) stream = Marshal.GetComInterfaceForObject(new Preview.StreamWrapper(content), typeof(System.Runtime.InteropServices.ComTypes.IStream));
+                    object blob; d.GetBLOB(out blob);
+                    return repo.Save(IntPtr.Zero, itemId, type, userData, stream, (string)blob) == 0 ? 0 : (int)LlError.LL_ERR_STG_WRITE;
+                }
+                finally { if (stream != IntPtr.Zero) Marshal.Release(stream); }
+            }
+        }
+
+        internal static int LlUtilsGetProjectType64(int hJob, string file)
+        {
+            try { return (int)(LlProject)Enum.Parse(typeof(LlProject), ReadProject(file).Type); }
+            catch (Exception ex) when (ex is IOException || ex is ArgumentException || ex is InvalidDataException || ex is UnauthorizedAccessException) { return (int)LlError.LL_ERR_BAD_PROJECTTYPE; }
+        }
+
+        /// <summary>A repository item descriptor: type, parent, folder and names per LCID.</summary>
+        private sealed class Descriptor : Repository.ILlRepositoryItemDescriptor
+        {
+            public readonly Dictionary<string, string> Values = new Dictionary<string, string>();
+            public Descriptor(string blob)
+            {
+                foreach (var pair in blob.Substring(3).Split(new[] { '&' }, StringSplitOptions.RemoveEmptyEntries))
+                {
+                    int i = pair.IndexOf('=');
+                    Values[Uri.UnescapeDataString(pair.Substring(0, i))] = Uri.UnescapeDataString(pair.Substring(i + 1));
+                }
+            }
+            private string Get(string key) => Values.TryGetValue(key, out var v) ? v : "";
+            public int GetItemType(out object type) { type = Get("type"); return 0; }
+            public int GetUIDescription(int lcid, out object description)   // the name of the LCID, else any name
+            {
+                description = Values.TryGetValue("name" + lcid, out var v) && v != "" ? v : Values.Where(x => x.Key.StartsWith("name") && x.Value != "").Select(x => x.Value).FirstOrDefault() ?? "";
+                return 0;
+            }
+            public int SetUIDescription(int lcid, object description)
+            {
+                if (description == null) { foreach (var k in Values.Keys.Where(k => k.StartsWith("name")).ToList()) Values.Remove(k); }
+                else Values["name" + lcid] = description.ToString();
+                return 0;
+            }
+            public int GetBLOB(out object blob) { blob = "@2@" + string.Join("&", Values.Select(v => Uri.EscapeDataString(v.Key) + "=" + Uri.EscapeDataString(v.Value ?? ""))); return 0; }
+            public int GetParentId(out object id) { id = Get("parent"); return 0; }
+            public int GetFolderId(out object id) { id = Get("folder"); return 0; }
+            public int SetFolderId(object id) { Values["folder"] = id as string ?? ""; return 0; }
+        }
+
         // ---- printing ----
         private static int Start(int hJob, int projectType, string file, int mode) => With(hJob, j =>
         {

@@ -1,0 +1,70 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using evrilix.Reporting;
+using evrilix.Reporting.Dom;
+using evrilix.Reporting.Repository;
+using Xunit;
+
+namespace Reporting.Tests
+{
+    /// <summary>Repository import, descriptors, validation and deletion against an in-memory IRepository (engine stand-in).</summary>
+    public class RepositoryTests : IDisposable
+    {
+        private sealed class MemoryRepository : IRepository
+        {
+            public readonly Dictionary<string, RepositoryItem> Items = new Dictionary<string, RepositoryItem>();
+            public readonly Dictionary<string, byte[]> Contents = new Dictionary<string, byte[]>();
+            public bool ContainsItem(string id) => Items.ContainsKey(id);
+            public void LoadItem(string id, Stream destinationStream, CancellationToken cancelToken) => destinationStream.Write(Contents[id], 0, Contents[id].Length);
+            public IEnumerable<RepositoryItem> GetAllItems() => Items.Values.ToList();
+            public RepositoryItem GetItem(string id) => Items[id];
+            public void DeleteItem(string id) { Items.Remove(id); Contents.Remove(id); }
+            public void CreateOrUpdateItem(RepositoryItem item, string importUserData, Stream sourceStream)
+            {
+                Items[item.InternalID] = item;
+                if (sourceStream != null) { var m = new MemoryStream(); sourceStream.CopyTo(m); Contents[item.InternalID] = m.ToArray(); }
+            }
+            public bool LockItem(string id) => true;
+            public void UnlockItem(string id) { }
+        }
+
+        private readonly string dir = Path.Combine(Path.GetTempPath(), "repo_" + Guid.NewGuid().ToString("N"));
+
+        public RepositoryTests() { Directory.CreateDirectory(dir); }
+
+        public void Dispose() { Directory.Delete(dir, true); }
+
+        [Fact]
+        public void Import_Describe_Validate_DeleteWithDependencies()
+        {
+            var repo = new MemoryRepository();
+            string project = Path.Combine(dir, "Fahrten.lst"), printer = Path.Combine(dir, "Fahrten.lsp");
+            File.WriteAllText(printer, "Drucker");
+            using (var ll = new ListLabel())
+            using (var util = new RepositoryImportUtil(repo))
+            {
+                using (var p = new ProjectList(ll)) { p.Open(project, LlDomFileMode.Create, LlDomAccessMode.ReadWrite); p.Save(project); }
+                string projectId = util.ImportProjectFile(ll, project, printerConfigFile: printer);
+                string emptyId = util.CreateNewProject(LlProject.Label, "Etikett");
+                string folderId = util.CreateFolder(ll, "", "Berichte");
+
+                Assert.Equal(4, repo.Items.Count);
+                var desc = RepositoryItemDescriptor.LoadFromDescriptorString(repo.Items[projectId].Descriptor);
+                Assert.Equal(RepositoryItemType.ProjectList.Value, desc.Type);
+                Assert.Equal("Fahrten", desc.GetUIName(0));
+                Assert.Equal(File.ReadAllBytes(project), repo.Contents[projectId]);
+                Assert.Equal("Etikett", RepositoryItemDescriptor.LoadFromDescriptorString(repo.Items[emptyId].Descriptor).GetUIName(0));
+                Assert.Equal("Berichte", RepositoryItemDescriptor.LoadFromDescriptorString(repo.Items[folderId].Descriptor).GetUIName(0));
+
+                new RepositoryValidator(repo).ValidateRepository();
+                Assert.Throws<ListLabelException>(() => new RepositoryValidator(repo) { ItemToOpenInDesigner = folderId }.ValidateRepository());
+
+                new RepositoryHelper(repo).DeleteItemWithDependencies(projectId);
+                Assert.Equal(new[] { emptyId, folderId }.OrderBy(x => x), repo.Items.Keys.OrderBy(x => x));
+            }
+        }
+    }
+}
