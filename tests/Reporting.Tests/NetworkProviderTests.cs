@@ -141,5 +141,35 @@ namespace Reporting.Tests
                 Assert.Throws<WebException>(() => ((IDataProvider)new SharePointDataProvider(sp.BaseUrl + "sites/fuhrpark", "leser", "falsch", "")).Tables);
             }
         }
+
+        [Fact]
+        public void GraphQL_IntrospectionQueryTableAndNestedRelation()
+        {
+            using (var gql = new GraphQLServer())
+            {
+                gql.Types["Fahrer"] = new Dictionary<string, string> { { "id", "ID" }, { "name", "String" }, { "touren", "[Tour]" } };
+                gql.Types["Tour"] = new Dictionary<string, string> { { "id", "ID" }, { "ziel", "String" }, { "km", "Float" } };
+                Func<int, string, double, Dictionary<string, object>> tour = (id, ziel, km) => new Dictionary<string, object> { { "id", id }, { "ziel", ziel }, { "km", km } };
+                gql.Queries["fahrer"] = new KeyValuePair<string, List<Dictionary<string, object>>>("[Fahrer]", new List<Dictionary<string, object>>
+                {
+                    new Dictionary<string, object> { { "id", 1 }, { "name", "Anna" }, { "touren", new[] { tour(1, "Hamburg", 120.5), tour(2, "Bremen", 80) } } },
+                    new Dictionary<string, object> { { "id", 2 }, { "name", "Bert" }, { "touren", new[] { tour(3, "Kiel", 95) } } },
+                });
+
+                var provider = new GraphQLDataProvider(gql.BaseUrl + "graphql");
+                IDataProvider p = provider;
+                Assert.Contains("Q_fahrer", p.Tables.Select(t => t.TableName));
+                ITableRelation rel = p.GetRelation("Q_fahrer2Tour_touren");
+                ((ICanHandleUsedIdentifiers)provider).SetUsedIdentifiers(new ReadOnlyCollection<string>(new[] { "Q_fahrer.id", "Q_fahrer.name", "Tour.ziel" }));
+                ((ICanHandleUsedRelations)provider).SetUsedRelations(new ReadOnlyCollection<string>(new[] { rel.RelationName }));
+                ITable fahrer = p.GetTable("Q_fahrer");
+                fahrer.ApplySort("name DESC");
+                Assert.Equal(new object[] { "Bert", "Anna" }, Column(fahrer, "name").Select(v => v.ToString()));
+                ITableRow anna = fahrer.Rows.Last();
+                Assert.Equal(new object[] { "Hamburg", "Bremen" }, Column(anna.GetChildTable(rel), "ziel").Select(v => v.ToString()));
+                Assert.Contains(gql.Requests, r => r.StartsWith("/graphql"));
+                Assert.Throws<KeyNotFoundException>(() => p.GetTable("Fehlt"));
+            }
+        }
     }
 }
