@@ -37,7 +37,7 @@ namespace evrilix.Reporting
             public Node Project;
             public string ProjectFile;
             public bool Printing;
-            public int Page;
+            public int Page, Mode;
             public readonly List<string> Printed = new List<string>();
             public LlCallbackHandler Callback;
         }
@@ -416,7 +416,7 @@ namespace evrilix.Reporting
                 if (!File.Exists(file)) return (int)LlError.LL_ERR_CFGNOTFOUND;
                 j.Project = ReadProject(file); j.ProjectFile = file;
             }
-            j.Printing = true; j.Page = 1; j.Printed.Clear();
+            j.Printing = true; j.Page = 1; j.Mode = mode; j.Printed.Clear();
             return 0;
         });
         internal static int LlPrintStart64(int hJob, int projectType, string file, int mode, int reserved) => Start(hJob, projectType, file, mode);
@@ -443,10 +443,66 @@ namespace evrilix.Reporting
             // the export target: LlXSetParameter(…, "Export.File") in "Export.Path", else the print option string 8 (export file)
             j.Strings.TryGetValue(j.Strings.Keys.FirstOrDefault(k => k.EndsWith("|Export.File")) ?? "", out var target);
             j.Strings.TryGetValue(j.Strings.Keys.FirstOrDefault(k => k.EndsWith("|Export.Path")) ?? "", out var path);
-            if (!string.IsNullOrEmpty(target))
+            if ((j.Mode & 0x3) == 1)   // preview: a preview file <project>.ll in the preview path, RecordsPerPage records a page
+            {
+                var w = new List<string> { "LLSTANDIN-PREVIEW 1", "job=" + Path.GetFileNameWithoutExtension(j.ProjectFile ?? "") };
+                for (int i = 0; i < j.Printed.Count; i++) { if (i % RecordsPerPage == 0) w.Add("page"); w.Add(j.Printed[i]); }
+                File.WriteAllLines(PreviewFile(j, j.ProjectFile), w);
+            }
+            else if (!string.IsNullOrEmpty(target))
             {
                 File.WriteAllLines(string.IsNullOrEmpty(path) ? target : Path.Combine(path, target), j.Printed);
             }
+            return 0;
+        });
+
+        // ---- preview files (storage) ----
+        internal const int RecordsPerPage = 40;
+        private sealed class Storage { public string File; public List<KeyValuePair<string, List<List<string>>>> Jobs = new List<KeyValuePair<string, List<List<string>>>>(); public int Job; }
+        private static readonly Dictionary<IntPtr, Storage> Storages = new Dictionary<IntPtr, Storage>();
+
+        private static string PreviewFile(Job j, string projectFile)
+        {
+            string dir = j.Strings.TryGetValue("PreviewPath", out var p) && p != "" ? p : Path.GetDirectoryName(Path.GetFullPath(projectFile ?? "."));
+            return Path.Combine(dir, Path.GetFileNameWithoutExtension(projectFile ?? "") + ".ll");
+        }
+        internal static int LlPreviewSetTempPath64(int hJob, string path) => With(hJob, j => { j.Strings["PreviewPath"] = path ?? ""; return 0; });
+        internal static int LlPreviewDeleteFiles64(int hJob, string projectFile, string path) => With(hJob, j =>
+        {
+            string file = string.IsNullOrEmpty(path) ? PreviewFile(j, projectFile) : Path.Combine(path, Path.GetFileNameWithoutExtension(projectFile) + ".ll");
+            if (!File.Exists(file)) return (int)LlError.LL_ERR_NO_PREVIEWFILES;
+            File.Delete(file); return 0;
+        });
+        internal static IntPtr LlStgsysStorageOpen64(string file, string tempPath, bool readOnly, bool oneJob)
+        {
+            if (!File.Exists(file)) return IntPtr.Zero;
+            var lines = File.ReadAllLines(file);
+            if (lines.Length == 0 || lines[0] != "LLSTANDIN-PREVIEW 1") return IntPtr.Zero;
+            var st = new Storage { File = file, Job = 1 };
+            foreach (var l in lines.Skip(1))
+            {
+                if (l.StartsWith("job=")) st.Jobs.Add(new KeyValuePair<string, List<List<string>>>(l.Substring(4), new List<List<string>>()));
+                else if (l == "page") st.Jobs.Last().Value.Add(new List<string>());
+                else st.Jobs.Last().Value.Last().Add(l);
+            }
+            lock (Sync) { var h = new IntPtr(++_nextHandle); Storages[h] = st; return h; }
+        }
+        private static int WithStorage(IntPtr h, Func<Storage, int> f) { lock (Sync) return Storages.TryGetValue(h, out var st) ? f(st) : (int)LlError.LL_ERR_STG_BADHANDLE; }
+        private static List<List<string>> Pages(Storage st) => st.Jobs[st.Job - 1].Value;
+        internal static int LlStgsysStorageClose64(IntPtr h) { lock (Sync) return Storages.Remove(h) ? 0 : (int)LlError.LL_ERR_STG_BADHANDLE; }
+        internal static int LlStgsysGetJobCount64(IntPtr h) => WithStorage(h, st => st.Jobs.Count);
+        internal static int LlStgsysSetJob64(IntPtr h, int job) => WithStorage(h, st => { if (job < 1 || job > st.Jobs.Count) return (int)LlError.LL_ERR_PARAMETER; st.Job = job; return 0; });
+        internal static int LlStgsysGetPageCount64(IntPtr h) => WithStorage(h, st => Pages(st).Count);
+        internal static int LlStgsysGetLastError64(IntPtr h) => 0;
+        internal static int LlStgsysGetJobOptionStringEx64(IntPtr h, string key, StringBuilder sb, int len) =>
+            WithStorage(h, st => key == "ProjectName" ? ToBuffer(st.Jobs[st.Job - 1].Key, sb, len) : (int)LlError.LL_ERR_PARAMETER);
+        internal static int LlStgsysGetPageOptionString64(IntPtr h, int page, int option, StringBuilder sb, int len) => WithStorage(h, st =>
+            page < 1 || page > Pages(st).Count ? (int)LlError.LL_ERR_PARAMETER : ToBuffer(string.Join("\n", Pages(st)[page - 1]), sb, len));   // the page's text
+        internal static int LlStgsysDeletePage64(IntPtr h, int page) => WithStorage(h, st => { if (page < 1 || page > Pages(st).Count) return (int)LlError.LL_ERR_PARAMETER; Pages(st).RemoveAt(page - 1); return 0; });
+        internal static int LlStgsysConvert64(IntPtr h, string target, string format) => WithStorage(h, st =>
+        {
+            if (!string.Equals(format, "TXT", StringComparison.OrdinalIgnoreCase)) return (int)LlError.LL_ERR_PARAMETER;
+            File.WriteAllLines(target, Pages(st).SelectMany(p => p));
             return 0;
         });
 

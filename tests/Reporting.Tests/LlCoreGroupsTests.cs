@@ -43,3 +43,50 @@ namespace Reporting.Tests
         }
     }
 }
+
+namespace Reporting.Tests
+{
+    using System.Data;
+    using System.IO;
+    using evrilix.Reporting.DataProviders;
+    using evrilix.Reporting.Dom;
+
+    /// <summary>Preview files: print to preview, open the storage, read pages, convert, delete.</summary>
+    public class PreviewStorageTests : IDisposable
+    {
+        private readonly string dir = Path.Combine(Path.GetTempPath(), "stg_" + Guid.NewGuid().ToString("N"));
+
+        public PreviewStorageTests() { Directory.CreateDirectory(dir); }
+
+        public void Dispose() { Directory.Delete(dir, true); }
+
+        [Fact]
+        public void PreviewPrint_StorageHoldsPagesAndConverts()
+        {
+            var t = new DataTable("Fahrt");
+            t.Columns.Add("Nr", typeof(int));
+            for (int i = 1; i <= 45; i++) t.Rows.Add(i);
+            string project = Path.Combine(dir, "liste.lst"), preview = Path.Combine(dir, "liste.ll"), text = Path.Combine(dir, "liste.txt");
+            using (var ll = new ListLabel { DataSource = new AdoDataProvider(t) })
+            {
+                using (var p = new ProjectList(ll)) { p.Open(project, LlDomFileMode.Create, LlDomAccessMode.ReadWrite); p.Save(project); }
+                ll.Core.LlPreviewSetTempPath(dir);
+                ll.Print(LlProject.List, project, LlPrintMode.Preview);
+
+                IntPtr stg = LlCore.LlStgsysStorageOpen(preview, dir, true, false);
+                Assert.NotEqual(IntPtr.Zero, stg);
+                Assert.Equal(1, LlCore.LlStgsysGetJobCount(stg));
+                Assert.Equal("liste", LlCore.LlStgsysGetJobOptionStringEx(stg, "ProjectName"));
+                Assert.Equal(2, LlCore.LlStgsysGetPageCount(stg));
+                Assert.Equal("Fahrt.Nr=41\nFahrt.Nr=42\nFahrt.Nr=43\nFahrt.Nr=44\nFahrt.Nr=45", LlCore.LlStgsysGetPageOptionString(stg, 2, LlStgsysOption.PageText));
+                Assert.ThrowsAny<ListLabelException>(() => LlCore.LlStgsysSetJob(stg, 2));
+                LlCore.LlStgsysConvert(stg, text, "TXT");
+                LlCore.LlStgsysStorageClose(stg);
+                Assert.Equal(45, File.ReadAllLines(text).Length);
+
+                ll.Core.LlPreviewDeleteFiles(project, dir);
+                Assert.False(File.Exists(preview));
+            }
+        }
+    }
+}

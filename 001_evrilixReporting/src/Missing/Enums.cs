@@ -20,7 +20,7 @@ namespace evrilix.Reporting
     public enum LlPrinterConfiguration { Get = 0, Set = 1 }
     public enum LlRTFTextMode { RTF = 0, Plain = 1, Evaluated = 2 }
     public enum LlSetPrinterInPrinterFileModes { Standard = 0 }
-    public enum LlStgsysOption { None = 0 }
+    public enum LlStgsysOption { None = 0, PageText = 1 }
     [Flags] public enum LlStgsysPrintFlag { None = 0 }
     public enum LlViewerAction { None = 0 }
     [Flags] public enum LsMailConfigurationFlags { None = 0 }
