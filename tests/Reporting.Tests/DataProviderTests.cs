@@ -140,5 +140,30 @@ namespace Reporting.Tests
             Assert.Equal(3, joined.Count);
             Assert.Equal(new object[] { "Hamburg", "Bremen" }, Column(m.GetTable("Fahrer").Rows.First().GetChildTable(m.GetRelation("Fahrer2Touren")), "Ziel"));
         }
+
+        [Fact]
+        public void Parameters_BindValuesIntoTheQuery()
+        {
+            SQLiteConnection db = Database("parameter");
+            IDbCommand cmd = Command(db, "SELECT Ziel FROM Touren WHERE Km > @MinKm ORDER BY Km");
+            var minKm = new SQLiteParameter("@MinKm", DbType.Double) { Value = "{{MinKm=100|Format=Number}}" };
+            cmd.Parameters.Add(minKm);
+            var set = new DbCommandSetDataProvider();
+            set.AddCommand(cmd, "Touren", "\"{0}\"", "@{0}");
+            IDataProvider p = set;
+            Assert.Equal(new object[] { "Hamburg" }, Column(p.GetTable("Touren"), "Ziel"));
+
+            IParameterBinder binder = ((ISupportsParameters)set).ParameterBinder;
+            DatasourceParameter parameter = binder.GetParameters().Single();
+            Assert.Equal(DatasourceParameterType.Number, parameter.Format);
+            binder.UpdateParameterValues(new Dictionary<string, object> { { "MinKm", 90 } });
+            Assert.Equal(new object[] { "Kiel", "Hamburg" }, Column(p.GetTable("Touren"), "Ziel"));
+
+            // a parameter without a default value is refused when the table is bound
+            minKm.Value = "{{ohneWert}}";
+            var broken = new DbCommandSetDataProvider();
+            broken.AddCommand(cmd, "Touren", "\"{0}\"", "@{0}");
+            Assert.Throws<LL_BadDatabaseStructure_Exception>(() => ((IDataProvider)broken).GetTable("Touren"));
+        }
     }
 }
