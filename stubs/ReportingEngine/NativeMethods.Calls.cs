@@ -251,9 +251,7 @@ namespace evrilix.Reporting
         internal static int LlRTFCopyToClipboard32(int a0, IntPtr a1) => LlRTFCopyToClipboard64(a0, a1);
         internal static int LlRTFCopyToClipboard64(int a0, IntPtr a1) => Unavailable;
         internal static IntPtr LlRTFCreateObject32(int a0) => LlRTFCreateObject64(a0);
-        internal static IntPtr LlRTFCreateObject64(int a0) => IntPtr.Zero;
         internal static int LlRTFDeleteObject32(int a0, IntPtr a1) => LlRTFDeleteObject64(a0, a1);
-        internal static int LlRTFDeleteObject64(int a0, IntPtr a1) => Unavailable;
         internal static int LlRTFDisplay32(int a0, IntPtr a1, IntPtr a2, int a3, bool a4, IntPtr a5) => LlRTFDisplay64(a0, a1, a2, a3, a4, a5);
         internal static int LlRTFDisplay64(int a0, IntPtr a1, IntPtr a2, int a3, bool a4, IntPtr a5) => Unavailable;
         internal static int LlRTFEditObject32(int a0, IntPtr a1, IntPtr a2, IntPtr a3, int a4, bool a5) => LlRTFEditObject64(a0, a1, a2, a3, a4, a5);
@@ -267,11 +265,8 @@ namespace evrilix.Reporting
         internal static int LlRTFEditorSetEventSink32(int a0, IntPtr a1, IntPtr a2) => LlRTFEditorSetEventSink64(a0, a1, a2);
         internal static int LlRTFEditorSetEventSink64(int a0, IntPtr a1, IntPtr a2) => Unavailable;
         internal static int LlRTFGetText32(int a0, IntPtr a1, int a2, StringBuilder a3, int a4) => LlRTFGetText64(a0, a1, a2, a3, a4);
-        internal static int LlRTFGetText64(int a0, IntPtr a1, int a2, StringBuilder a3, int a4) => Unavailable;
         internal static int LlRTFGetTextLength32(int a0, IntPtr a1, int a2) => LlRTFGetTextLength64(a0, a1, a2);
-        internal static int LlRTFGetTextLength64(int a0, IntPtr a1, int a2) => Unavailable;
         internal static int LlRTFSetTextEx32(int a0, IntPtr a1, int a2, string a3) => LlRTFSetTextEx64(a0, a1, a2, a3);
-        internal static int LlRTFSetTextEx64(int a0, IntPtr a1, int a2, string a3) => Unavailable;
         internal static int LlSelectFileDlgTitleEx32(int a0, IntPtr a1, string a2, int a3, StringBuilder a4, int a5, IntPtr a6) => LlSelectFileDlgTitleEx64(a0, a1, a2, a3, a4, a5, a6);
         internal static int LlSelectFileDlgTitleEx64(int a0, IntPtr a1, string a2, int a3, StringBuilder a4, int a5, IntPtr a6) => Unavailable;
         internal static int LlSetDebug32(int a0) => LlSetDebug64(a0);

@@ -506,6 +506,19 @@ namespace evrilix.Reporting
             return 0;
         });
 
+        // ---- RTF objects: text kept per object; flag 1 asks for plain text (control words and groups stripped) ----
+        private static readonly Dictionary<IntPtr, string> Rtf = new Dictionary<IntPtr, string>();
+        internal static IntPtr LlRTFCreateObject64(int hJob) { lock (Sync) { if (!Jobs.ContainsKey(hJob)) return IntPtr.Zero; var h = new IntPtr(++_nextHandle); Rtf[h] = ""; return h; } }
+        internal static int LlRTFDeleteObject64(int hJob, IntPtr h) { lock (Sync) return Rtf.Remove(h) ? 0 : (int)LlError.LL_ERR_PARAMETER; }
+        internal static int LlRTFSetTextEx64(int hJob, IntPtr h, int flags, string text) { lock (Sync) { if (!Rtf.ContainsKey(h)) return (int)LlError.LL_ERR_PARAMETER; Rtf[h] = text ?? ""; return 0; } }
+        private static string RtfText(IntPtr h, int flags)
+        {
+            string t = Rtf[h];
+            return (flags & 1) == 0 ? t : System.Text.RegularExpressions.Regex.Replace(t, @"\\[a-z]+-?\d* ?|[{}]", "").Trim();
+        }
+        internal static int LlRTFGetTextLength64(int hJob, IntPtr h, int flags) { lock (Sync) return Rtf.ContainsKey(h) ? RtfText(h, flags).Length : (int)LlError.LL_ERR_PARAMETER; }
+        internal static int LlRTFGetText64(int hJob, IntPtr h, int flags, StringBuilder sb, int len) { lock (Sync) return Rtf.ContainsKey(h) ? ToBuffer(RtfText(h, flags), sb, len) : (int)LlError.LL_ERR_PARAMETER; }
+
         // ---- Win32 ----
         internal static int controlfp(int value, int mask) => 0;
         internal static ErrorModes SetErrorMode(ErrorModes mode) => mode;

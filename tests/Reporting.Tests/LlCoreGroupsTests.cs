@@ -41,6 +41,20 @@ namespace Reporting.Tests
                 Assert.Contains("Fahrt.Ziel", ll.Core.LlExprError());
             }
         }
+
+        [Fact]
+        public void RtfObject_KeepsTextAndGivesPlainText()
+        {
+            using (var ll = new ListLabel())
+            {
+                IntPtr rtf = ll.Core.LlRTFCreateObject();
+                ll.Core.LlRTFSetText(rtf, @"{\rtf1\ansi {\b Fahrt} 12\par}");
+                Assert.Equal("Fahrt 12", ll.Core.LlRTFGetText(rtf, LlRTFTextMode.Plain, LlRTFContentMode.AllText));
+                Assert.Equal(@"{\rtf1\ansi {\b Fahrt} 12\par}", ll.Core.LlRTFGetText(rtf, 0));
+                ll.Core.LlRTFDeleteObject(rtf);
+                Assert.ThrowsAny<ListLabelException>(() => ll.Core.LlRTFSetText(rtf, "x"));
+            }
+        }
     }
 }
 
