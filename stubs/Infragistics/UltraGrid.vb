@@ -560,6 +560,23 @@ Namespace Infragistics.Win.UltraWinGrid
             Return RowOf(MyBase.Rows(rowIndex)).Cells(col)
         End Function
 
+        ''' <summary>The DataGridView makes its columns anew when the list is reset or the control gets its binding context; the layout is applied again.</summary>
+        Protected Overrides Sub OnDataBindingComplete(ByVal e As DataGridViewBindingCompleteEventArgs)
+            MyBase.OnDataBindingComplete(e)
+            If _binding OrElse _syncing OrElse e.ListChangedType <> System.ComponentModel.ListChangedType.Reset Then Return
+            SyncLayout()
+        End Sub
+
+        Protected Overrides Sub OnBindingContextChanged(ByVal e As EventArgs)
+            MyBase.OnBindingContextChanged(e)
+            If Not _binding Then SyncLayout()
+        End Sub
+
+        Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+            MyBase.OnHandleCreated(e)
+            SyncLayout()
+        End Sub
+
         Protected Overrides Sub OnCellValueChanged(ByVal e As DataGridViewCellEventArgs)
             MyBase.OnCellValueChanged(e)
             If _syncing OrElse _binding Then Return

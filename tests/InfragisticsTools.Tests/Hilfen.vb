@@ -1,3 +1,6 @@
+' Windows Forms under Mono is not safe for several threads at once: the test classes run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>A list row for the grids of the tests.</summary>
 Public Class Fahrt
     Public Property ID As Integer
