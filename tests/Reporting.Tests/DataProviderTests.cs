@@ -100,6 +100,13 @@ namespace Reporting.Tests
             touren.ApplyFilter("FahrerId=2");
             Assert.Equal(new object[] { "Kiel" }, Column(touren, "Ort"));
 
+            // used identifiers shrink the select list, an advanced filter wraps the query
+            ITable schmal = p.GetTable("Touren");
+            ((ICanHandleUsedIdentifiers)schmal).SetUsedIdentifiers(new ReadOnlyCollection<string>(new[] { "Nr", "Ort", "Km" }));
+            ((IAdvancedFiltering)schmal).ApplyAdvancedFilter("(Km < @LLAdvancedFilterKeyVal1)", new object[] { 100 });
+            Assert.Equal(new[] { "Nr", "Ort", "Km" }, schmal.Rows.First().Columns.Select(c => c.ColumnName));
+            Assert.Equal(new object[] { "Bremen", "Kiel" }, Column(schmal, "Ort"));
+
             Assert.Throws<LL_BadDatabaseStructure_Exception>(() => set.AddRelation("Fahrer2Touren", "Fahrer", "Touren", "Id", "FahrerId"));
             Assert.Throws<ArgumentException>(() => set.AddCommand(new SQLiteCommand("SELECT 1"), "Ohne", "\"{0}\"", "@{0}"));
         }
