@@ -38,14 +38,12 @@ namespace evrilix.Reporting
         internal static int LlDefineFieldExtHandle32(int a0, string a1, IntPtr a2, int a3, IntPtr a4) => LlDefineFieldExtHandle64(a0, a1, a2, a3, a4);
         internal static int LlDefineFieldStart32(int a0) => LlDefineFieldStart64(a0);
         internal static int LlDefineLayout32(int a0, IntPtr a1, string a2, int a3, string a4) => LlDefineLayout64(a0, a1, a2, a3, a4);
-        internal static int LlDefineLayout64(int a0, IntPtr a1, string a2, int a3, string a4) => Unavailable;
         internal static int LlDefineSumVariable32(int a0, string a1, string a2) => LlDefineSumVariable64(a0, a1, a2);
         internal static int LlDefineVariable32(int a0, string a1, string a2) => LlDefineVariable64(a0, a1, a2);
         internal static int LlDefineVariableExt32(int a0, string a1, string a2, int a3, IntPtr a4) => LlDefineVariableExt64(a0, a1, a2, a3, a4);
         internal static int LlDefineVariableExtHandle32(int a0, string a1, IntPtr a2, int a3, IntPtr a4) => LlDefineVariableExtHandle64(a0, a1, a2, a3, a4);
         internal static int LlDefineVariableStart32(int a0) => LlDefineVariableStart64(a0);
         internal static int LlDesignerAddAction32(int a0, int a1, int a2, string a3, string a4, string a5, int a6, IntPtr a7) => LlDesignerAddAction64(a0, a1, a2, a3, a4, a5, a6, a7);
-        internal static int LlDesignerAddAction64(int a0, int a1, int a2, string a3, string a4, string a5, int a6, IntPtr a7) => Unavailable;
         internal static int LlDesignerFileOpen32(int a0, string a1, int a2) => LlDesignerFileOpen64(a0, a1, a2);
         internal static int LlDesignerFileOpen64(int a0, string a1, int a2) => Unavailable;
         internal static int LlDesignerFileSave32(int a0, int a1) => LlDesignerFileSave64(a0, a1);
@@ -55,11 +53,8 @@ namespace evrilix.Reporting
         internal static int LlDesignerInvokeAction32(int a0, int a1) => LlDesignerInvokeAction64(a0, a1);
         internal static int LlDesignerInvokeAction64(int a0, int a1) => Unavailable;
         internal static int LlDesignerProhibitAction32(int a0, int a1) => LlDesignerProhibitAction64(a0, a1);
-        internal static int LlDesignerProhibitAction64(int a0, int a1) => Unavailable;
         internal static int LlDesignerProhibitEditingObject32(int a0, string a1) => LlDesignerProhibitEditingObject64(a0, a1);
-        internal static int LlDesignerProhibitEditingObject64(int a0, string a1) => Unavailable;
         internal static int LlDesignerProhibitFunction32(int a0, string a1) => LlDesignerProhibitFunction64(a0, a1);
-        internal static int LlDesignerProhibitFunction64(int a0, string a1) => Unavailable;
         internal static int LlDesignerRefreshWorkspace32(int a0) => LlDesignerRefreshWorkspace64(a0);
         internal static int LlDesignerRefreshWorkspace64(int a0) => Unavailable;
         internal static int LlDesignerSetOptionString32(int a0, int a1, string a2) => LlDesignerSetOptionString64(a0, a1, a2);

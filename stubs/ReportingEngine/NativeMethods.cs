@@ -40,6 +40,8 @@ namespace evrilix.Reporting
             public int Page, Mode;
             public readonly List<string> Printed = new List<string>();
             public LlCallbackHandler Callback;
+            public readonly Dictionary<string, IDesignerObject> Extensions = new Dictionary<string, IDesignerObject>();
+            public readonly List<string> Prohibited = new List<string>();
         }
 
         private static readonly object Sync = new object();
@@ -92,7 +94,15 @@ namespace evrilix.Reporting
             return id;
         });
         internal static int LlJobClose64(int hJob) { lock (Sync) return Jobs.Remove(hJob) ? 0 : (int)LlError.LL_ERR_BAD_JOBHANDLE; }
-        internal static int LlSetOption64(int hJob, int option, IntPtr value) => With(hJob, j => { j.Options[option] = value; return 0; });
+        internal static int LlSetOption64(int hJob, int option, IntPtr value) => With(hJob, j =>
+        {
+            if (option != (int)LlOption.DesignerObject) { j.Options[option] = value; return 0; }
+            var extension = (IDesignerObject)Marshal.GetObjectForIUnknown(value);   // a designer object of the host (LLX)
+            extension.SetLLJob(hJob, 0);
+            extension.GetName(out var name);
+            j.Extensions[name] = extension;
+            return 0;
+        });
         internal static IntPtr LlGetOption64(int hJob, int option)
         {
             lock (Sync) return Jobs.TryGetValue(hJob, out var j) && j.Options.TryGetValue(option, out var v) ? v : IntPtr.Zero;
@@ -440,6 +450,7 @@ namespace evrilix.Reporting
         {
             if (!j.Printing) return (int)LlError.LL_ERR_NOT_YET_PRINTING;
             j.Printing = false;
+            DrawExtensions(j, (j.Mode & 0x3) == 2 ? 2 : j.Mode & 0x3);
             // the export target: LlXSetParameter(…, "Export.File") in "Export.Path", else the print option string 8 (export file)
             j.Strings.TryGetValue(j.Strings.Keys.FirstOrDefault(k => k.EndsWith("|Export.File")) ?? "", out var target);
             j.Strings.TryGetValue(j.Strings.Keys.FirstOrDefault(k => k.EndsWith("|Export.Path")) ?? "", out var path);
@@ -455,6 +466,42 @@ namespace evrilix.Reporting
             }
             return 0;
         });
+
+        /// <summary>Draws the project's objects of registered designer extensions on a page (A4, 1/10 mm), as the renderer does.</summary>
+        private static void DrawExtensions(Job j, int destination)
+        {
+            if (j.Project == null || j.Extensions.Count == 0) return;
+            using (var page = new System.Drawing.Bitmap(2100, 2970))
+            using (var g = System.Drawing.Graphics.FromImage(page))
+            {
+                foreach (var node in AllNodes(j.Project).Where(n => n.Type == "LLX" && n.Props.ContainsKey("ObjectTypeLLX")).ToList())
+                {
+                    if (!j.Extensions.TryGetValue(node.Props["ObjectTypeLLX"], out var extension)) continue;
+                    node.Objects.TryGetValue("Position", out var pos);
+                    Func<string, int> v = k => pos != null && pos.Props.TryGetValue(k, out var x) && int.TryParse(x, out var i) ? i / 100 : 0;
+                    var rect = new RECT { left = v("Left"), top = v("Top"), right = v("Left") + v("Width"), bottom = v("Top") + v("Height") };
+                    IntPtr hdc = g.GetHdc();
+                    try { extension.Show(hdc, ref rect, IntPtr.Zero, IntPtr.Zero, 0, destination, false); }
+                    finally { g.ReleaseHdc(hdc); }
+                }
+            }
+        }
+
+        private static IEnumerable<Node> AllNodes(Node n) => new[] { n }.Concat(n.Objects.Values.SelectMany(AllNodes)).Concat(n.Subs.SelectMany(AllNodes));
+
+        // ---- designer: no window here; a session opens (or creates) the project, keeps the prohibitions and saves the project ----
+        internal static int LlDefineLayout64(int hJob, IntPtr wnd, string title, int projectType, string file) => With(hJob, j =>
+        {
+            if (string.IsNullOrEmpty(file)) return (int)LlError.LL_ERR_PARAMETER;
+            j.Project = File.Exists(file) ? ReadProject(file) : new Node { Type = ((LlProject)(projectType & 0xF)).ToString() };
+            j.ProjectFile = file;
+            return LlProjectSave64(hJob, file);
+        });
+        internal static int LlDesignerProhibitAction64(int hJob, int action) => With(hJob, j => { j.Prohibited.Add("action " + action); return 0; });
+        internal static int LlDesignerProhibitFunction64(int hJob, string function) => With(hJob, j => { j.Prohibited.Add("function " + function); return 0; });
+        internal static int LlDesignerProhibitEditingObject64(int hJob, string name) => With(hJob, j => { j.Prohibited.Add("object " + name); return 0; });
+        internal static int LlDesignerAddAction64(int hJob, int id, int flags, string text, string hierarchy, string tooltip, int icon, IntPtr p) =>
+            With(hJob, j => { j.Strings["Action" + id] = text; return 0; });
 
         // ---- preview files (storage) ----
         internal const int RecordsPerPage = 40;

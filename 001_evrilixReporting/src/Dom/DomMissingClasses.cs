@@ -63,9 +63,9 @@ namespace evrilix.Reporting.Dom
     // Object kinds of the Objects collection: (item) wraps an existing object, (collection[, index]) adds a new one.
     public class ObjectCheckbox : ObjectBase
     {
-        internal ObjectCheckbox(DomItem item) : base("Checkbox", item) { }
+        internal ObjectCheckbox(DomItem item) : base("LLX", item) { }
         public ObjectCheckbox(CollectionObjectBases objectCollection) : this(objectCollection, objectCollection.Count) { }
-        public ObjectCheckbox(CollectionObjectBases objectCollection, int index) : base("Checkbox", objectCollection, index) { }
+        public ObjectCheckbox(CollectionObjectBases objectCollection, int index) : base("LLX", objectCollection, index) { SetProperty("ObjectTypeLLX", "LLCheckbox"); }
     }
     public class ObjectCrosstab : ObjectBase
     {
@@ -81,9 +81,9 @@ namespace evrilix.Reporting.Dom
     }
     public class ObjectHtml : ObjectBase
     {
-        internal ObjectHtml(DomItem item) : base("Html", item) { }
+        internal ObjectHtml(DomItem item) : base("LLX", item) { }
         public ObjectHtml(CollectionObjectBases objectCollection) : this(objectCollection, objectCollection.Count) { }
-        public ObjectHtml(CollectionObjectBases objectCollection, int index) : base("Html", objectCollection, index) { }
+        public ObjectHtml(CollectionObjectBases objectCollection, int index) : base("LLX", objectCollection, index) { SetProperty("ObjectTypeLLX", "LlHTMLObject"); }
     }
     public class ObjectPdf : ObjectBase
     {
@@ -124,9 +124,14 @@ namespace evrilix.Reporting.Dom
         }
         public PropertyGaugeDefinition Definition => new PropertyGaugeDefinition(GetObject("Definition"));
     }
+    /// <summary>An object of a designer extension (LLX), e.g. a DesignerObject of the host.</summary>
     public class ExtensionObject : ObjectBase
     {
         internal ExtensionObject(string objectType, DomItem item) : base(objectType, item) { }
+        public ExtensionObject(string extensionName, CollectionObjectBases objectCollection) : base("LLX", objectCollection, objectCollection.Count)
+        {
+            SetProperty("ObjectTypeLLX", extensionName);
+        }
     }
 }
 

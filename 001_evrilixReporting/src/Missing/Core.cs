@@ -37,6 +37,8 @@ namespace evrilix.Reporting
         public ListLabelDictionary Dictionary { get; private set; }
         public ListLabelDesignerWorkspace DesignerWorkspace { get; private set; }
         public List<DesignerAction> DesignerActions { get; } = new List<DesignerAction>();
+        /// <summary>Objects of the host that the designer and the print offer beside the built-in ones.</summary>
+        public DesignerObjectCollection DesignerObjects { get; } = new DesignerObjectCollection();
         public FileExtensions FileExtensions { get; private set; }
         public IRepository FileRepository { get; set; }
         public string LicensingInfo { get; set; }
@@ -125,6 +127,7 @@ namespace evrilix.Reporting
             if (!list) AutoMasterMode = LlAutoMasterMode.AsVariables;
             try
             {
+                RegisterDesignerObjects();
                 Core.LlDbAddTable(table.TableName);
                 Core.LlPrintStart(projectType, projectFile, printMode);
                 try
@@ -172,10 +175,24 @@ namespace evrilix.Reporting
             foreach (ITable table in provider.Tables) Core.LlDbAddTable(table.TableName);
         }
 
-        /// <summary>Opens the designer: the engine's designer window cannot be had here.</summary>
+        /// <summary>Hands the designer objects to the engine (as COM objects), which draws them where a project holds them.</summary>
+        private void RegisterDesignerObjects()
+        {
+            foreach (DesignerObject designerObject in DesignerObjects)
+            {
+                IntPtr unknown = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(designerObject);
+                try { Core.LlSetOption((int)LlOption.DesignerObject, unknown); }
+                finally { System.Runtime.InteropServices.Marshal.Release(unknown); }
+            }
+        }
+
+        /// <summary>Opens the designer with AutoProjectFile (the engine's designer window).</summary>
         public void Design()
         {
-            LLException.CheckReturn((int)LlError.LL_ERR_BAD_DLLS);
+            RegisterDesignerObjects();
+            IsDesigning = true;
+            try { Core.LlDefineLayout(InplaceDesignerHandle, "Designer", AutoProjectType, AutoProjectFile); }
+            finally { IsDesigning = false; OnInplaceDesignerClosed(); }
         }
 
         protected override void Dispose(bool disposing)
