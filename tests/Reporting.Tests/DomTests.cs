@@ -34,6 +34,8 @@ namespace Reporting.Tests
                     new TableFieldText(table.Lines.Footer.AddNew().Fields) { Contents = "Count(Fahrt.Kennzeichen)" };
                     new Layer(p.Layers) { Name = "Rueckseite" };
                     new UserVariable(p.UserVariables) { Name = "@Summe", Contents = "0" };
+                    new SumVariable(p.SumVariables) { Name = "@Km", Contents = "Fahrt.km" };
+                    new ReportParameter(p.ReportParameters) { Identifier = "Fahrer", Prompt = "Fahrer?" };
                     p.Save(file);
                 }
 
@@ -50,11 +52,26 @@ namespace Reporting.Tests
                     Assert.Equal("Count(Fahrt.Kennzeichen)", ((TableFieldText)table.Lines.Footer[0].Fields[0]).Contents);
                     Assert.Equal("Rueckseite", p.Layers[0].Name);
                     Assert.Equal("@Summe", p.UserVariables[0].Name);
+                    Assert.Equal("Fahrt.km", p.SumVariables[0].Contents);
+                    Assert.Equal("Fahrer?", p.ReportParameters[0].Prompt);
 
                     var method = new CodeMemberMethod();
                     p.Objects.GenerateCode(method, "proj.Objects");
                     Assert.True(method.Statements.Count > 4);
                 }
+            }
+        }
+    }
+
+    public class DomErrorTests
+    {
+        [Fact]
+        public void Open_MissingProject_Throws()
+        {
+            using (var ll = new ListLabel())
+            using (var p = new ProjectList(ll))
+            {
+                Assert.ThrowsAny<ListLabelException>(() => p.Open(Path.Combine(Path.GetTempPath(), "fehlt_" + Guid.NewGuid().ToString("N") + ".lst"), LlDomFileMode.Open, LlDomAccessMode.ReadOnly));
             }
         }
     }
