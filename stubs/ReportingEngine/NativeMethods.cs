@@ -1,8 +1,11 @@
 // Stand-in for the native reporting engine (the engine DLLs and the Win32 calls that NativeMethods bound by DllImport).
 // Plain managed code, no DllImport. It keeps jobs with their options, defined fields, variables, tables and relations,
 // a DOM tree per project (objects, sub-objects, properties), saves and opens project files in a plain text format of
-// its own, and runs a print loop that records every printed record and writes the export target as plain text.
-// It answers "unlicensed" where the code asks about a licence (option 184 stays 0). Other calls: NativeMethods.Calls.cs.
+// its own, and runs a print loop that records every printed record and writes the export target (or a preview file)
+// as plain text. Beside that: expressions over fields and variables, preview files (storage), RTF objects, repository
+// items handed to the host's repository, designer objects of the host drawn where a project holds them, and a designer
+// session without a window. It answers "unlicensed" where the code asks about a licence (option 184 stays 0).
+// Every other engine call is listed in NativeMethods.Calls.cs and answers LL_ERR_BAD_DLLS.
 namespace evrilix.Reporting
 {
     using System;
