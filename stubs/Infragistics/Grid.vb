@@ -603,10 +603,14 @@ Namespace Infragistics.Win.UltraWinGrid
         End Function
 
         Public Sub SaveAsXml(ByVal stream As Stream, ByVal categories As PropertyCategories)
-            LayoutXml.Write(Me).Save(stream)
+            Using w = Xml.XmlWriter.Create(stream, New Xml.XmlWriterSettings With {.Encoding = New Text.UTF8Encoding(False), .Indent = True})
+                LayoutXml.Write(Me).Save(w)
+            End Using
         End Sub
         Public Sub SaveAsXml(ByVal filename As String)
-            LayoutXml.Write(Me).Save(filename)
+            Using f = File.Create(filename)
+                SaveAsXml(f, PropertyCategories.All)
+            End Using
         End Sub
         Public Sub LoadFromXml(ByVal stream As Stream, ByVal categories As PropertyCategories)
             Apply(XDocument.Load(stream), True)
