@@ -28,7 +28,7 @@ Namespace System.IO.Swagger.Client
             _basePath = basePath.TrimEnd("/"c)
         End Sub
 
-        ''' <summary>Sends one request and returns the reply body; an HTTP error becomes an ApiException.</summary>
+        ''' <summary>Sends one request and returns the reply body; an HTTP error or no reply becomes an ApiException.</summary>
         Public Function CallApi(ByVal method As String, ByVal path As String, ByVal body As Byte()) As String
             Using client As New WebClient
                 client.Headers(HttpRequestHeader.Authorization) = "Basic " & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(Configuration.Username & ":" & Configuration.Password))
@@ -41,6 +41,9 @@ Namespace System.IO.Swagger.Client
                     Using reader As New StreamReader(response.GetResponseStream)
                         Throw New ApiException(CInt(response.StatusCode), "Error calling " & path & ": " & reader.ReadToEnd)
                     End Using
+                Catch ex As WebException
+                    ' No reply at all (service down): error code 0, as the generated client gives it.
+                    Throw New ApiException(0, "Error calling " & path & ": " & ex.Message)
                 End Try
             End Using
         End Function
