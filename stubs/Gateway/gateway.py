@@ -13,7 +13,8 @@ Tests:   GET /_state returns the state as JSON; POST /_state with a JSON object 
          into the state (seed devices, files, ...).
 
 Form API: POST k=v&k=v (not URL-encoded) or multipart/form-data (dataoverip/send); the handler
-is chosen by "module/action". Other POSTs (octet-stream, JSON) by the URL path, e.g. "drivercard".
+is chosen by "module/action". Other POSTs (octet-stream, JSON) and the version service of the update
+(POST .../currentversion.php, .../currentversionset.php; state "version") by the URL path, e.g. "drivercard".
 Text replies are key:=value;... with return:=-1 on success.
 State "fail": "<reason>" makes every form call answer return:=0;reason:=<reason>.
 
@@ -33,7 +34,9 @@ NEW_STATE = {"account": "1234", "key": "geheim", "fail": None,
              "messages": [],     # {"id","deviceid","data","dir": "to"|"from","read"}
              "jobs": [],         # {"jobid","deviceid","name","uniqueid","gpxpackage","duetime",...}
              "statuschanges": [],  # job/getstatus entries; extensions.read "0" = new
-             "drivercards": [], "edk": [], "calls": []}
+             "drivercards": [], "edk": [], "calls": [],
+             # version service of the update (currentversion.php): the reply's keys
+             "version": {"version": "", "art": "", "url": "", "username": "", "password": ""}}
 LOCK = threading.Lock()
 STATE = json.loads(json.dumps(NEW_STATE))
 STATE_FILE = None
@@ -238,6 +241,16 @@ def p_edk(st, q, b):
     return 200, "ok"
 
 
+def p_currentversion(st, q, b):
+    return st["version"]
+
+
+def p_currentversionset(st, q, b):
+    f = dict(kv.split("=", 1) for kv in b.decode("utf-8-sig").split("&") if "=" in kv)
+    st["version"].update({k: v for k, v in f.items() if k in st["version"]})
+    return st["version"]
+
+
 def dev(st, did):
     return next((d for d in st["devices"] if d["id"] == did), None)
 
@@ -290,11 +303,12 @@ class Handler(BaseHTTPRequestHandler):
         body = self.read_body()
         url = urlsplit(self.path)
         ctype = self.headers.get("Content-Type", "")
+        ph = globals().get("p_" + url.path.strip("/").split("/")[-1].replace(".php", ""))
         with LOCK:
             if url.path == "/_state":
                 STATE.update(json.loads(body or b"{}"))
                 res = (200, json.dumps(STATE))
-            elif ctype.startswith("multipart/") or ctype.startswith("application/x-www-form-urlencoded"):
+            elif ph is None and (ctype.startswith("multipart/") or ctype.startswith("application/x-www-form-urlencoded")):
                 if ctype.startswith("multipart/"):
                     f = parse_multipart(body, ctype)
                 else:
@@ -312,8 +326,7 @@ class Handler(BaseHTTPRequestHandler):
                 else:
                     res = h(STATE, f, body)
             else:
-                h = globals().get("p_" + url.path.strip("/").split("/")[-1])
-                res = h(STATE, dict(parse_qsl(url.query)), body) if h else (404, "unbekannt")
+                res = ph(STATE, dict(parse_qsl(url.query)), body) if ph else (404, "unbekannt")
             if STATE_FILE:
                 with open(STATE_FILE + ".tmp", "w") as fh:
                     json.dump(STATE, fh, indent=1)
