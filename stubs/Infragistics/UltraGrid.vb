@@ -416,6 +416,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Dim fill = _layout.AutoFitStyle = AutoFitStyle.ResizeAllColumns OrElse (_layout.AutoFitStyle = AutoFitStyle.ExtendLastColumn AndAlso dc Is visible.Last())
                     dc.AutoSizeMode = If(fill, DataGridViewAutoSizeColumnMode.Fill, DataGridViewAutoSizeColumnMode.None)
                 Next
+                ShowFilterRow(band)
                 ApplyFilters(band)
             Finally
                 _syncing = False
@@ -500,22 +501,126 @@ Namespace Infragistics.Win.UltraWinGrid
             Public Property DisplayText As String
         End Class
 
-        ''' <summary>Hides the rows whose cell text does not contain the band's filter texts.</summary>
+        ''' <summary>Hides the rows that do not match the band's filters, compared by each column's filter operator.</summary>
         Private Sub ApplyFilters(ByVal band As UltraGridBand)
+            Dim show As New Dictionary(Of DataGridViewRow, Boolean)
             For Each r As DataGridViewRow In MyBase.Rows
                 If r.IsNewRow Then Continue For
-                Dim show = True
+                Dim ok = True
                 For Each f In band.ColumnFilters.Filters
+                    Dim col = band.Columns.Find(f.Key)
                     Dim dc = DgvColumn(f.Key)
-                    If dc IsNot Nothing AndAlso Convert.ToString(r.Cells(dc.Index).FormattedValue).IndexOf(f.Value, StringComparison.CurrentCultureIgnoreCase) < 0 Then show = False
+                    If col IsNot Nothing AndAlso dc IsNot Nothing AndAlso Not Matches(Convert.ToString(r.Cells(dc.Index).FormattedValue), f.Value, col) Then ok = False
                 Next
-                If r.Visible <> show Then
+                If r.Visible <> ok Then show(r) = ok
+            Next
+            If show.Count = 0 Then Return
+            ' The row at the list position cannot be hidden: the position moves to a row that stays, or
+            ' the binding is suspended while rows are hidden.
+            If CurrentRow IsNot Nothing AndAlso show.ContainsKey(CurrentRow) AndAlso Not show(CurrentRow) Then
+                Dim stays = MyBase.Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(r) Not r.IsNewRow AndAlso If(show.ContainsKey(r), show(r), r.Visible))
+                Dim first = MyBase.Columns.Cast(Of DataGridViewColumn).Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).FirstOrDefault()
+                CurrentCell = If(stays Is Nothing OrElse first Is Nothing, Nothing, stays.Cells(first.Index))
+            End If
+            Dim cm = If(DataSource Is Nothing OrElse BindingContext Is Nothing, Nothing, TryCast(BindingContext(DataSource), CurrencyManager))
+            If cm IsNot Nothing Then cm.SuspendBinding()
+            Try
+                For Each kv In show
                     Try
-                        r.Visible = show
+                        kv.Key.Visible = kv.Value
                     Catch ex As InvalidOperationException
                     End Try
+                Next
+            Finally
+                If cm IsNot Nothing Then cm.ResumeBinding()
+            End Try
+        End Sub
+
+        Private Function Matches(ByVal text As String, ByVal filter As String, ByVal col As UltraGridColumn) As Boolean
+            Dim op = If(col.FilterOperatorDefaultValue <> FilterOperatorDefaultValue.Default, col.FilterOperatorDefaultValue, _layout.Override.FilterOperatorDefaultValue)
+            Dim c = StringComparison.CurrentCultureIgnoreCase
+            Select Case op
+                Case FilterOperatorDefaultValue.Equals : Return String.Equals(text, filter, c)
+                Case FilterOperatorDefaultValue.NotEquals : Return Not String.Equals(text, filter, c)
+                Case FilterOperatorDefaultValue.StartsWith : Return text.StartsWith(filter, c)
+                Case FilterOperatorDefaultValue.Like : Return text Like filter
+                Case FilterOperatorDefaultValue.Contains : Return text.IndexOf(filter, c) >= 0
+            End Select
+            ' Default: text columns by their beginning, other columns by equal text.
+            Return If(col.DataType Is GetType(String), text.StartsWith(filter, c), String.Equals(text, filter, c))
+        End Function
+
+        ' Filter row: with FilterUIType.FilterRow the column headers are twice as high and hold one text box
+        ' per visible column; typing into it sets the column's filter.
+        Private ReadOnly _filterBoxes As New Dictionary(Of String, TextBox)(StringComparer.OrdinalIgnoreCase)
+        Private _filterRowShown As Boolean
+        Private _headerHeight As Integer
+
+        Private Sub ShowFilterRow(ByVal band As UltraGridBand)
+            Dim wanted = (_layout.Override.FilterUIType = FilterUIType.FilterRow)
+            If wanted <> _filterRowShown Then
+                _filterRowShown = wanted
+                If wanted Then
+                    _headerHeight = ColumnHeadersHeight
+                    ColumnHeadersHeightSizeMode = DataGridViewColumnHeadersHeightSizeMode.DisableResizing
+                    ColumnHeadersHeight = _headerHeight * 2 + _layout.Override.FilterRowSpacingAfter \ 2
+                    ColumnHeadersDefaultCellStyle.Padding = New Padding(0, 0, 0, ColumnHeadersHeight - _headerHeight)
+                Else
+                    ColumnHeadersHeight = _headerHeight
+                    ColumnHeadersDefaultCellStyle.Padding = Padding.Empty
+                    For Each tb In _filterBoxes.Values
+                        tb.Dispose()
+                    Next
+                    _filterBoxes.Clear()
                 End If
+            End If
+            If Not wanted Then Return
+            For Each col In band.Columns
+                Dim tb As TextBox = Nothing
+                If Not _filterBoxes.TryGetValue(col.Key, tb) Then
+                    tb = New TextBox With {.BorderStyle = BorderStyle.FixedSingle, .Tag = col.Key}
+                    AddHandler tb.TextChanged, AddressOf FilterBox_TextChanged
+                    _filterBoxes(col.Key) = tb
+                    Controls.Add(tb)
+                End If
+                Dim f As String = Nothing
+                band.ColumnFilters.Filters.TryGetValue(col.Key, f)
+                If tb.Text <> If(f, "") Then tb.Text = If(f, "")
             Next
+            PlaceFilterBoxes()
+        End Sub
+
+        Private Sub PlaceFilterBoxes()
+            If Not _filterRowShown Then Return
+            For Each kv In _filterBoxes
+                Dim dc = DgvColumn(kv.Key)
+                If dc Is Nothing OrElse Not dc.Visible Then
+                    kv.Value.Visible = False
+                    Continue For
+                End If
+                Dim rect = GetColumnDisplayRectangle(dc.Index, False)
+                kv.Value.Visible = rect.Width > 0
+                kv.Value.SetBounds(rect.X + 1, ColumnHeadersHeight - kv.Value.Height - 2, Math.Max(rect.Width - 2, 0), kv.Value.Height)
+                kv.Value.BringToFront()
+            Next
+        End Sub
+
+        Private Sub FilterBox_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+            If _syncing OrElse _layout.Bands.Count = 0 Then Return
+            Dim tb = CType(sender, TextBox)
+            Dim filters = _layout.Bands(0).ColumnFilters.Filters
+            If tb.Text = "" Then filters.Remove(CStr(tb.Tag)) Else filters(CStr(tb.Tag)) = tb.Text
+            ApplyFilters(_layout.Bands(0))
+        End Sub
+
+        Protected Overrides Sub OnScroll(ByVal e As ScrollEventArgs)
+            MyBase.OnScroll(e)
+            PlaceFilterBoxes()
+        End Sub
+
+        Protected Overrides Sub OnLayout(ByVal e As LayoutEventArgs)
+            MyBase.OnLayout(e)
+            PlaceFilterBoxes()
         End Sub
 
         ''' <summary>Sorts by a column after its SortIndicator was set (lists that can sort only).</summary>
@@ -640,6 +745,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 col.Width = e.Column.Width
                 _syncing = False
             End If
+            PlaceFilterBoxes()
         End Sub
 
         Protected Overrides Sub OnColumnDisplayIndexChanged(ByVal e As DataGridViewColumnEventArgs)
@@ -651,6 +757,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 If col IsNot Nothing Then col.Header.TakePosition(dc.DisplayIndex)
             Next
             _syncing = False
+            PlaceFilterBoxes()
         End Sub
 
         Protected Overrides Sub OnCellFormatting(ByVal e As DataGridViewCellFormattingEventArgs)
