@@ -125,7 +125,6 @@ namespace evrilix.Reporting
         internal static int LlGetPreviewOption32(int a0, int a1) => LlGetPreviewOption64(a0, a1);
         internal static int LlGetPreviewOption64(int a0, int a1) => Unavailable;
         internal static int LlGetPrinterFromPrinterFile32(int a0, int a1, string a2, int a3, StringBuilder a4, ref int a5, IntPtr a6, ref int a7) => LlGetPrinterFromPrinterFile64(a0, a1, a2, a3, a4, ref a5, a6, ref a7);
-        internal static int LlGetPrinterFromPrinterFile64(int a0, int a1, string a2, int a3, StringBuilder a4, ref int a5, IntPtr a6, ref int a7) => Unavailable;
         internal static int LlGetProjectParameter32(int a0, string a1, string a2, StringBuilder a3, int a4) => LlGetProjectParameter64(a0, a1, a2, a3, a4);
         internal static int LlGetProjectParameter64(int a0, string a1, string a2, StringBuilder a3, int a4) => Unavailable;
         internal static int LlGetSumVariableContents32(int a0, string a1, StringBuilder a2, int a3) => LlGetSumVariableContents64(a0, a1, a2, a3);
@@ -280,7 +279,6 @@ namespace evrilix.Reporting
         internal static int LlSetPrinterDefaultsDir32(int a0, string a1) => LlSetPrinterDefaultsDir64(a0, a1);
         internal static int LlSetPrinterDefaultsDir64(int a0, string a1) => Unavailable;
         internal static int LlSetPrinterInPrinterFile32(int a0, int a1, string a2, int a3, string a4, IntPtr a5) => LlSetPrinterInPrinterFile64(a0, a1, a2, a3, a4, a5);
-        internal static int LlSetPrinterInPrinterFile64(int a0, int a1, string a2, int a3, string a4, IntPtr a5) => Unavailable;
         internal static int LlSetPrinterToDefault32(int a0, int a1, string a2) => LlSetPrinterToDefault64(a0, a1, a2);
         internal static int LlSetPrinterToDefault64(int a0, int a1, string a2) => Unavailable;
         internal static int LlSRTriggerExport32(int a0, int a1, string a2, string a3, uint a4) => LlSRTriggerExport64(a0, a1, a2, a3, a4);

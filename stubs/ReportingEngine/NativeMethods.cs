@@ -556,6 +556,42 @@ namespace evrilix.Reporting
             return 0;
         });
 
+        // ---- printer settings files: "<project>.<printer extension>" with a printer name per LlPrinterIndex ----
+        private static string PrinterFile(Job j, int projectType, string file)
+        {
+            if (File.Exists(file) && File.ReadLines(file).FirstOrDefault() == "LLSTANDIN-PRINTER 1") return file;
+            var type = (LlProject)(projectType & 0xF);
+            int option = type == LlProject.Label ? (int)LlOptionString.Label_PrinterSettingsFileExtension : type == LlProject.Card ? (int)LlOptionString.Card_PrinterSettingsFileExtension : (int)LlOptionString.List_PrinterSettingsFileExtension;
+            string ext = j.Strings.TryGetValue("O" + option, out var e) && e != "" ? e : type == LlProject.Label ? "lbp" : type == LlProject.Card ? "crp" : "lsp";
+            return Path.ChangeExtension(file, ext);
+        }
+        internal static int LlSetPrinterInPrinterFile64(int hJob, int projectType, string file, int index, string printer, IntPtr devMode) => With(hJob, j =>
+        {
+            if (string.IsNullOrEmpty(file) || string.IsNullOrEmpty(printer)) return (int)LlError.LL_ERR_PARAMETER;
+            string pf = PrinterFile(j, projectType, file);
+            var lines = (File.Exists(pf) ? File.ReadAllLines(pf).Skip(1) : Enumerable.Empty<string>()).Where(l => !l.StartsWith(index + "=")).ToList();
+            lines.Insert(0, "LLSTANDIN-PRINTER 1"); lines.Add(index + "=" + printer);
+            File.WriteAllLines(pf, lines);
+            return 0;
+        });
+        internal static int LlGetPrinterFromPrinterFile64(int hJob, int projectType, string file, int index, StringBuilder sb, ref int nameLength, IntPtr devMode, ref int devModeSize)
+        {
+            string name = null;
+            int rc = With(hJob, j =>
+            {
+                string pf = PrinterFile(j, projectType, file);
+                if (!File.Exists(pf)) return (int)LlError.LL_ERR_NOPRINTERCFG;
+                var printers = File.ReadAllLines(pf).Skip(1).Select(l => l.Split(new[] { '=' }, 2)).ToDictionary(a => int.Parse(a[0]), a => a[1]);
+                if (!printers.TryGetValue(index, out name) && !printers.TryGetValue(0, out name)) return (int)LlError.LL_ERR_NOPRINTERCFG;
+                return 0;
+            });
+            if (rc < 0) return rc;
+            if (sb == null || devMode == IntPtr.Zero) { nameLength = name.Length + 1; devModeSize = Marshal.SizeOf(typeof(DEVMODE)); return 0; }
+            sb.Clear().Append(name);
+            Marshal.StructureToPtr(new DEVMODE { dmDeviceName = name, dmSize = (short)Marshal.SizeOf(typeof(DEVMODE)) }, devMode, false);
+            return 0;
+        }
+
         // ---- RTF objects: text kept per object; flag 1 asks for plain text (control words and groups stripped) ----
         private static readonly Dictionary<IntPtr, string> Rtf = new Dictionary<IntPtr, string>();
         internal static IntPtr LlRTFCreateObject64(int hJob) { lock (Sync) { if (!Jobs.ContainsKey(hJob)) return IntPtr.Zero; var h = new IntPtr(++_nextHandle); Rtf[h] = ""; return h; } }

@@ -43,6 +43,22 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void PrinterFile_KeepsPrinterPerPageRange()
+        {
+            string project = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "drucker_" + Guid.NewGuid().ToString("N") + ".lst");
+            string printerFile = System.IO.Path.ChangeExtension(project, "lsp");
+            using (var ll = new ListLabel())
+            {
+                Assert.ThrowsAny<ListLabelException>(() => ll.Core.LlGetPrinterFromPrinterFile(LlProject.List, project, LlPrinterIndex.AllPages));
+                ll.Core.LlSetPrinterInPrinterFile(LlProject.List, project, "Buero");
+                ll.Core.LlSetPrinterInPrinterFile(LlProject.List, project, LlPrinterIndex.FirstPage, "Briefpapier");
+                Assert.Equal("Briefpapier", ll.Core.LlGetPrinterFromPrinterFile(LlProject.List, project, LlPrinterIndex.FirstPage).dmDeviceName);
+                Assert.Equal("Buero", ll.Core.LlGetPrinterFromPrinterFile(LlProject.List, project, LlPrinterIndex.OtherPages).dmDeviceName);
+            }
+            System.IO.File.Delete(printerFile);
+        }
+
+        [Fact]
         public void RtfObject_KeepsTextAndGivesPlainText()
         {
             using (var ll = new ListLabel())
