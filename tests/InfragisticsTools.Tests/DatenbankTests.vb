@@ -31,6 +31,15 @@ Public Class DatenbankTests
     End Sub
 
     <Fact>
+    Public Sub GridLayout_SavedWithoutFilter_ClearsTheFiltersOfTheGridToo()
+        Dim g = u.Grid()
+        g.DisplayLayout.LoadFromXml(New IO.MemoryStream(Text.Encoding.UTF8.GetBytes("<Layout><Band Index=""0""><Filter Key=""Ziel"" Value=""Ham"" /></Band></Layout>")), PropertyCategories.All)
+        Assert.Equal(1, CType(g, DataGridView).Rows.Cast(Of DataGridViewRow).Count(Function(r) r.Visible))
+        cls_infragistics.gpf_UltraGrid_Speichern(u.Verbindung(), "frm_test", g, 1, False, True, user, client)
+        Assert.Equal(3, CType(g, DataGridView).Rows.Cast(Of DataGridViewRow).Count(Function(r) r.Visible))
+    End Sub
+
+    <Fact>
     Public Sub GridLayout_WithoutUserRowTakesDefaultRow_SaveGridFalseOnlyDeletes()
         Dim g = u.Grid()
         g.DisplayLayout.Bands(0).Columns("Ziel").Header.Caption = "Standard"
