@@ -238,15 +238,41 @@ namespace evrilix.Reporting
         }
 
         // ---- projects and DOM ----
-        internal static int LlProjectOpen64(int hJob, int projectType, string file, int flags) => With(hJob, j =>
+        internal static int LlProjectOpen64(int hJob, int projectType, string file, int flags)
         {
-            int mode = flags & 0x3;   // LlDomFileMode: 0 open, 1 open or create, 2 create
-            if (mode == 2 || (mode == 1 && !File.Exists(file))) j.Project = new Node { Type = ((LlProject)projectType).ToString() };
-            else if (File.Exists(file)) j.Project = ReadProject(file);
-            else return (int)LlError.LL_ERR_CFGNOTFOUND;
-            j.ProjectFile = file;
-            return 0;
-        });
+            Job opened = null;
+            int rc = With(hJob, j =>
+            {
+                int mode = flags & 0x3;   // LlDomFileMode: 0 open, 1 open or create, 2 create
+                if (mode == 2 || (mode == 1 && !File.Exists(file))) j.Project = NewProject(projectType);
+                else if (File.Exists(file)) { j.Project = ReadProject(file); opened = j; }
+                else return (int)LlError.LL_ERR_CFGNOTFOUND;
+                j.ProjectFile = file;
+                return 0;
+            });
+            if (opened != null) AskReplacements(opened, opened.Project, 0);   // outside the lock: the host may call the engine again
+            return rc;
+        }
+
+        /// <summary>Asks the host (notification callback) whether each file a project names shall be replaced.</summary>
+        private static void AskReplacements(Job j, Node project, int loadType)
+        {
+            if (j.Callback == null) return;
+            foreach (var node in AllNodes(project).ToList())
+            {
+                string key = node.Props.ContainsKey("FileName") ? "FileName" : "ProjectFileName";   // drawings, drilldown projects
+                if (!node.Props.TryGetValue(key, out var file) || file == "") continue;
+                var data = new LlFileNameReplacement { Path = file, LoadType = loadType, ItemType = (int)(key == "FileName" ? LlItemPathReplaceFileType.Drawing : LlItemPathReplaceFileType.Drilldown) };
+                IntPtr p = Marshal.AllocHGlobal(Marshal.SizeOf(typeof(LlFileNameReplacement)));
+                try
+                {
+                    Marshal.StructureToPtr(data, p, false);
+                    if (j.Callback(LlFileNameReplacement.CallbackType, p, IntPtr.Zero) != 0)
+                        node.Props[key] = ((LlFileNameReplacement)Marshal.PtrToStructure(p, typeof(LlFileNameReplacement))).Path;
+                }
+                finally { Marshal.DestroyStructure(p, typeof(LlFileNameReplacement)); Marshal.FreeHGlobal(p); }
+            }
+        }
         internal static int LlProjectSave64(int hJob, string file) => With(hJob, j =>
         {
             if (j.Project == null) return (int)LlError.LL_ERR_NO_PROJECT;
@@ -257,6 +283,21 @@ namespace evrilix.Reporting
         });
         internal static int LlProjectSaveCopyAs64(int hJob, string file) => LlProjectSave64(hJob, file);
         internal static int LlProjectClose64(int hJob) => With(hJob, j => { j.Project = null; j.ProjectFile = null; return 0; });
+
+        /// <summary>A new project: its kind and the built-in project parameters (LL.ProjectDescription …), empty.</summary>
+        private static Node NewProject(int projectType)
+        {
+            var project = new Node { Type = ((LlProject)(projectType & 0xF)).ToString() };
+            var parameters = project.Objects["ProjectParameters"] = new Node { Type = "ProjectParameters" };
+            foreach (LlProjectParameter p in Enum.GetValues(typeof(LlProjectParameter)))
+            {
+                var node = new Node { Type = "ProjectParameter" };
+                node.Props["Name"] = ProjectParameters.ProjectParameterEnum.GetString(p);
+                node.Props["Contents"] = "";
+                parameters.Subs.Add(node);
+            }
+            return project;
+        }
 
         private static string Esc(string s) => s.Replace("\\", "\\\\").Replace("\n", "\\n").Replace("\r", "\\r");
         private static string Unesc(string s) => System.Text.RegularExpressions.Regex.Replace(s, @"\\(.)", m => m.Groups[1].Value == "n" ? "\n" : m.Groups[1].Value == "r" ? "\r" : m.Groups[1].Value);
@@ -421,17 +462,23 @@ namespace evrilix.Reporting
         }
 
         // ---- printing ----
-        private static int Start(int hJob, int projectType, string file, int mode) => With(hJob, j =>
+        private static int Start(int hJob, int projectType, string file, int mode)
         {
-            if (j.Printing) return (int)LlError.LL_ERR_ALREADY_PRINTING;
-            if (!string.IsNullOrEmpty(file))
+            Job opened = null;
+            int rc = With(hJob, j =>
             {
-                if (!File.Exists(file)) return (int)LlError.LL_ERR_CFGNOTFOUND;
-                j.Project = ReadProject(file); j.ProjectFile = file;
-            }
-            j.Printing = true; j.Page = 1; j.Mode = mode; j.Printed.Clear();
-            return 0;
-        });
+                if (j.Printing) return (int)LlError.LL_ERR_ALREADY_PRINTING;
+                if (!string.IsNullOrEmpty(file))
+                {
+                    if (!File.Exists(file)) return (int)LlError.LL_ERR_CFGNOTFOUND;
+                    j.Project = ReadProject(file); j.ProjectFile = file; opened = j;
+                }
+                j.Printing = true; j.Page = 1; j.Mode = mode; j.Printed.Clear();
+                return 0;
+            });
+            if (opened != null) AskReplacements(opened, opened.Project, 1);
+            return rc;
+        }
         internal static int LlPrintStart64(int hJob, int projectType, string file, int mode, int reserved) => Start(hJob, projectType, file, mode);
         internal static int LlPrintWithBoxStart64(int hJob, int projectType, string file, int mode, int box, IntPtr wnd, string title) => Start(hJob, projectType, file, mode);
         private static int Record(int hJob, bool fields) => With(hJob, j =>
@@ -496,7 +543,7 @@ namespace evrilix.Reporting
         internal static int LlDefineLayout64(int hJob, IntPtr wnd, string title, int projectType, string file) => With(hJob, j =>
         {
             if (string.IsNullOrEmpty(file)) return (int)LlError.LL_ERR_PARAMETER;
-            j.Project = File.Exists(file) ? ReadProject(file) : new Node { Type = ((LlProject)(projectType & 0xF)).ToString() };
+            j.Project = File.Exists(file) ? ReadProject(file) : NewProject(projectType);
             j.ProjectFile = file;
             return LlProjectSave64(hJob, file);
         });

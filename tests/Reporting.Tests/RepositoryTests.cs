@@ -66,5 +66,34 @@ namespace Reporting.Tests
                 Assert.Equal(new[] { emptyId, folderId }.OrderBy(x => x), repo.Items.Keys.OrderBy(x => x));
             }
         }
+
+        [Fact]
+        public void ImportWithDependencies_ReplacesFileReferencesByRepositoryItems()
+        {
+            var repo = new MemoryRepository();
+            string project = Path.Combine(dir, "Anhang.lst"), pdf = Path.Combine(dir, "agb.pdf");
+            File.WriteAllText(pdf, "%PDF-1.4");
+            using (var ll = new ListLabel { FileRepository = repo })
+            using (var util = new RepositoryImportUtil(repo))
+            {
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(project, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                    new ObjectPdf(p.Objects).Definition.Source.FileInfo.FileName = pdf;
+                    p.Save(project);
+                }
+                string projectId = util.ImportProjectFileWithDependencies(ll, project);
+
+                string pdfId = repo.Items.Values.Single(i => i.Type == RepositoryItemType.Image.Value).InternalID;
+                Assert.Equal(File.ReadAllBytes(pdf), repo.Contents[pdfId]);
+                string stored = Path.Combine(dir, "gespeichert.lst");
+                File.WriteAllBytes(stored, repo.Contents[projectId]);
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(stored, LlDomFileMode.Open, LlDomAccessMode.ReadOnly);
+                    Assert.Equal(pdfId, ((ObjectPdf)p.Objects[0]).Definition.Source.FileInfo.FileName);
+                }
+            }
+        }
     }
 }

@@ -90,6 +90,7 @@ namespace evrilix.Reporting.Dom
         internal ObjectPdf(DomItem item) : base("PDF", item) { }
         public ObjectPdf(CollectionObjectBases objectCollection) : this(objectCollection, objectCollection.Count) { }
         public ObjectPdf(CollectionObjectBases objectCollection, int index) : base("PDF", objectCollection, index) { }
+        public PropertyPdfDefinition Definition => new PropertyPdfDefinition(GetObject("Definition"));
     }
     public class ObjectReportContainer : ObjectBase
     {

@@ -28,6 +28,23 @@ namespace evrilix.Reporting
             DesignerWorkspace = new ListLabelDesignerWorkspace(this);
             Core = new LlCore(this);
             Core.LlJobOpen(-1);
+            _callback = OnEngineCallback;
+            Core.LlSetNotificationCallback(_callback);
+        }
+
+        private readonly LlCallbackHandler _callback;
+
+        /// <summary>Questions of the engine while it works (raised as this instance's events).</summary>
+        private int OnEngineCallback(int callbackType, IntPtr parameter, IntPtr userParameter)
+        {
+            if (callbackType != LlFileNameReplacement.CallbackType || parameter == IntPtr.Zero) return 0;
+            var data = (LlFileNameReplacement)System.Runtime.InteropServices.Marshal.PtrToStructure(parameter, typeof(LlFileNameReplacement));
+            var e = new QueryFileNameReplacementEventArgs(data.Path, (LlItemPathReplaceFileType)data.ItemType, (LlProjectLoadType)data.LoadType);
+            OnQueryFileNameReplacement(e);
+            if (e.FilepathOrRepositoryId == data.Path) return 0;
+            data.Path = e.FilepathOrRepositoryId;
+            System.Runtime.InteropServices.Marshal.StructureToPtr(data, parameter, false);
+            return 1;
         }
 
         /// <summary>The engine job of this instance.</summary>
@@ -57,7 +74,7 @@ namespace evrilix.Reporting
         public bool AutoShowPrintOptions { get; set; } = true;
         public bool AutoDesignerPreview { get; set; } = true;
         public bool CheckUsedIdentifiers { get; set; }
-        public bool EnableCallbacks { get; set; }
+        public bool EnableCallbacks { get; set; } = true;
         public int GenericMaximumRecordCount { get; set; }
         public int MaximumDataDefinitionRecursionDepth { get; set; } = 10;
         public bool UseTableSchemaForDesignMode { get; set; }

@@ -147,6 +147,17 @@ namespace evrilix.Reporting
         [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 32)] public string dmFormName;
     }
 
+    /// <summary>Callback data of the engine's question whether a file reference of a project shall be replaced while it loads.</summary>
+    [StructLayout(LayoutKind.Sequential, CharSet = CharSet.Unicode)]
+    internal struct LlFileNameReplacement
+    {
+        /// <summary>Callback type of this question (first argument of LlCallbackHandler).</summary>
+        internal const int CallbackType = 0x1F0;
+        public int ItemType;
+        public int LoadType;
+        [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 1024)] public string Path;
+    }
+
     /// <summary>Column info of a table (LlPrintGetColumnInfo).</summary>
     [StructLayout(LayoutKind.Sequential)]
     public struct LlColumn { public int nSize; public int nType; public int nWidth; public int nLeft; }
