@@ -328,6 +328,9 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return _dataSource
             End Get
             Set(ByVal value As Object)
+                If _list IsNot Nothing Then RemoveHandler _list.ListChanged, AddressOf List_ListChanged
+                _list = TryCast(If(value Is Nothing, Nothing, ListBindingHelper.GetList(value)), IBindingList)
+                If _list IsNot Nothing Then AddHandler _list.ListChanged, AddressOf List_ListChanged
                 _dataSource = value
                 _binding = True
                 Try
@@ -343,6 +346,23 @@ Namespace Infragistics.Win.UltraWinGrid
                 InitializeAllRows(False)
             End Set
         End Property
+
+        Private _list As IBindingList
+
+        ''' <summary>After a change of the list (once the DataGridView has shown it) the rows are initialized again.</summary>
+        Private Sub List_ListChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs)
+            If _binding Then Return
+            If IsHandleCreated Then BeginInvoke(New MethodInvoker(Sub() AfterListChanged(e))) Else AfterListChanged(e)
+        End Sub
+
+        Private Sub AfterListChanged(ByVal e As ListChangedEventArgs)
+            If e.ListChangedType = ListChangedType.ItemChanged Then
+                If e.NewIndex >= 0 AndAlso e.NewIndex < MyBase.Rows.Count AndAlso Not MyBase.Rows(e.NewIndex).IsNewRow Then RaiseEvent InitializeRow(Me, New InitializeRowEventArgs(RowOf(MyBase.Rows(e.NewIndex)), True))
+                Return
+            End If
+            SyncLayout()
+            InitializeAllRows(True)
+        End Sub
 
         Private Shared Function IsChildList(ByVal t As Type) As Boolean
             Return t IsNot GetType(String) AndAlso Not t.IsArray AndAlso GetType(IList).IsAssignableFrom(t)
@@ -670,6 +690,7 @@ Namespace Infragistics.Win.UltraWinGrid
             MyBase.OnDataBindingComplete(e)
             If _binding OrElse _syncing OrElse e.ListChangedType <> System.ComponentModel.ListChangedType.Reset Then Return
             SyncLayout()
+            InitializeAllRows(True)
         End Sub
 
         Protected Overrides Sub OnBindingContextChanged(ByVal e As EventArgs)
