@@ -353,15 +353,10 @@ namespace evrilix.Reporting
         internal static int LsMailConfigurationDialog32(IntPtr a0, string a1, int a2, int a3) => LsMailConfigurationDialog64(a0, a1, a2, a3);
         internal static int LsMailConfigurationDialog64(IntPtr a0, string a1, int a2, int a3) => Unavailable;
         internal static int LsMailGetOptionString32(IntPtr a0, string a1, StringBuilder a2, int a3) => LsMailGetOptionString64(a0, a1, a2, a3);
-        internal static int LsMailGetOptionString64(IntPtr a0, string a1, StringBuilder a2, int a3) => Unavailable;
         internal static int LsMailJobClose32(IntPtr a0) => LsMailJobClose64(a0);
-        internal static int LsMailJobClose64(IntPtr a0) => Unavailable;
         internal static IntPtr LsMailJobOpen32(int a0) => LsMailJobOpen64(a0);
-        internal static IntPtr LsMailJobOpen64(int a0) => IntPtr.Zero;
         internal static int LsMailSendFile32(IntPtr a0, IntPtr a1) => LsMailSendFile64(a0, a1);
-        internal static int LsMailSendFile64(IntPtr a0, IntPtr a1) => Unavailable;
         internal static int LsMailSetOptionString32(IntPtr a0, string a1, string a2) => LsMailSetOptionString64(a0, a1, a2);
-        internal static int LsMailSetOptionString64(IntPtr a0, string a1, string a2) => Unavailable;
         internal static int LsSetDebug32(int a0) => LsSetDebug64(a0);
         internal static int LsSetDebug64(int a0) => Unavailable;
     }

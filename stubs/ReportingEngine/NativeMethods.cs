@@ -652,6 +652,32 @@ namespace evrilix.Reporting
         internal static int LlRTFGetTextLength64(int hJob, IntPtr h, int flags) { lock (Sync) return Rtf.ContainsKey(h) ? RtfText(h, flags).Length : (int)LlError.LL_ERR_PARAMETER; }
         internal static int LlRTFGetText64(int hJob, IntPtr h, int flags, StringBuilder sb, int len) { lock (Sync) return Rtf.ContainsKey(h) ? ToBuffer(RtfText(h, flags), sb, len) : (int)LlError.LL_ERR_PARAMETER; }
 
+        // ---- mail jobs: options by name; SendFile sends by SMTP to SMTP.ServerAddress[:SMTP.ServerPort] ----
+        private static readonly Dictionary<IntPtr, Dictionary<string, string>> Mails = new Dictionary<IntPtr, Dictionary<string, string>>();
+        internal static IntPtr LsMailJobOpen64(int language) { lock (Sync) { var h = new IntPtr(++_nextHandle); Mails[h] = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase); return h; } }
+        internal static int LsMailJobClose64(IntPtr h) { lock (Sync) return Mails.Remove(h) ? 0 : (int)LlError.LL_ERR_PARAMETER; }
+        internal static int LsMailSetOptionString64(IntPtr h, string key, string value) { lock (Sync) { if (!Mails.TryGetValue(h, out var m)) return (int)LlError.LL_ERR_PARAMETER; m[key] = value ?? ""; return 0; } }
+        internal static int LsMailGetOptionString64(IntPtr h, string key, StringBuilder sb, int len) { lock (Sync) return Mails.TryGetValue(h, out var m) ? ToBuffer(m.TryGetValue(key, out var v) ? v : "", sb, len) : (int)LlError.LL_ERR_PARAMETER; }
+        internal static int LsMailSendFile64(IntPtr h, IntPtr wnd)
+        {
+            Dictionary<string, string> m;
+            lock (Sync) { if (!Mails.TryGetValue(h, out m)) return (int)LlError.LL_ERR_PARAMETER; m = new Dictionary<string, string>(m, StringComparer.OrdinalIgnoreCase); }
+            Func<string, string> o = k => m.TryGetValue(k, out var v) ? v : "";
+            if (o("To") == "" || o("SMTP.ServerAddress") == "") return (int)LlError.LL_ERR_PARAMETER;
+            using (var mail = new System.Net.Mail.MailMessage { Subject = o("Subject"), Body = o("Body") })
+            using (var smtp = new System.Net.Mail.SmtpClient(o("SMTP.ServerAddress"), int.TryParse(o("SMTP.ServerPort"), out var port) ? port : 25))
+            {
+                mail.From = new System.Net.Mail.MailAddress(o("From") != "" ? o("From") : o("SMTP.SenderAddress"));
+                mail.To.Add(o("To").Replace(';', ','));
+                if (o("CC") != "") mail.CC.Add(o("CC").Replace(';', ','));
+                foreach (var file in o("AttachmentList").Split(new[] { '\t', ';' }, StringSplitOptions.RemoveEmptyEntries)) mail.Attachments.Add(new System.Net.Mail.Attachment(file));
+                if (o("SMTP.User") != "") smtp.Credentials = new System.Net.NetworkCredential(o("SMTP.User"), o("SMTP.Password"));
+                smtp.EnableSsl = o("SecureConnection") == "1";
+                try { smtp.Send(mail); return 0; }
+                catch (System.Net.Mail.SmtpException) { return (int)LlError.LL_ERR_NODESTINATION; }
+            }
+        }
+
         // ---- Win32 ----
         internal static int controlfp(int value, int mask) => 0;
         internal static ErrorModes SetErrorMode(ErrorModes mode) => mode;

@@ -59,6 +59,50 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void MailJob_SendsFileBySmtp()
+        {
+            var listener = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            listener.Start();
+            var received = new System.Text.StringBuilder();
+            var server = System.Threading.Tasks.Task.Run(() =>
+            {
+                using (var client = listener.AcceptTcpClient())
+                using (var stream = client.GetStream())
+                using (var reader = new System.IO.StreamReader(stream))
+                using (var writer = new System.IO.StreamWriter(stream) { AutoFlush = true, NewLine = "\r\n" })
+                {
+                    writer.WriteLine("220 stand-in");
+                    bool data = false;
+                    for (string line; (line = reader.ReadLine()) != null;)
+                    {
+                        if (data) { if (line == ".") { data = false; writer.WriteLine("250 OK"); } else received.AppendLine(line); continue; }
+                        if (line.StartsWith("DATA")) { data = true; writer.WriteLine("354 go"); }
+                        else if (line.StartsWith("QUIT")) { writer.WriteLine("221 bye"); break; }
+                        else writer.WriteLine("250 OK");
+                    }
+                }
+            });
+            string file = System.IO.Path.GetTempFileName();
+            System.IO.File.WriteAllText(file, "Fahrt.Kennzeichen=B-XY 1");
+            IntPtr mail = LlCore.LsMailJobOpen(0);
+            Assert.Throws<LL_Parameter_Exception>(() => LlCore.LsMailSendFile(mail, IntPtr.Zero));
+            LlCore.LsMailSetOptionString(mail, "SMTP.ServerAddress", "127.0.0.1");
+            LlCore.LsMailSetOptionString(mail, "SMTP.ServerPort", ((System.Net.IPEndPoint)listener.LocalEndpoint).Port.ToString());
+            LlCore.LsMailSetOptionString(mail, "From", "bericht@example.org");
+            LlCore.LsMailSetOptionString(mail, "To", "dispo@example.org");
+            LlCore.LsMailSetOptionString(mail, "Subject", "Fahrtenbericht");
+            LlCore.LsMailSetOptionString(mail, "AttachmentList", file);
+            Assert.Equal("Fahrtenbericht", LlCore.LsMailGetOptionString(mail, "Subject"));
+            LlCore.LsMailSendFile(mail, IntPtr.Zero);
+            LlCore.LsMailJobClose(mail);
+            Assert.True(server.Wait(10000));
+            listener.Stop();
+            System.IO.File.Delete(file);
+            Assert.Contains("Subject: Fahrtenbericht", received.ToString());
+            Assert.Contains(System.IO.Path.GetFileName(file), received.ToString());
+        }
+
+        [Fact]
         public void RtfObject_KeepsTextAndGivesPlainText()
         {
             using (var ll = new ListLabel())
