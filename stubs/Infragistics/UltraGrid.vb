@@ -786,6 +786,14 @@ Namespace Infragistics.Win.UltraWinGrid
             If e.ColumnIndex < 0 Then Return
             Dim col = ModelColumn(MyBase.Columns(e.ColumnIndex))
             If col Is Nothing Then Return
+            Dim combo = TryCast(col.EditorComponent, UltraComboEditor)
+            If combo IsNot Nothing AndAlso combo.DataSource Is Nothing AndAlso e.Value IsNot Nothing Then
+                Dim item = combo.Items.FirstOrDefault(Function(i) UltraComboEditor.SameValue(i.DataValue, e.Value))
+                If item IsNot Nothing Then
+                    e.Value = item.DisplayText
+                    e.FormattingApplied = True
+                End If
+            End If
             Dim ap = col.CellAppearance
             e.CellStyle.Alignment = ap.ToContentAlignment(e.CellStyle.Alignment)
             If ap.ForeColor <> Color.Empty Then e.CellStyle.ForeColor = ap.ForeColor
