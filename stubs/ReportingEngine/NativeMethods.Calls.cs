@@ -31,7 +31,6 @@ namespace evrilix.Reporting
         internal static int LlDebugOutput32(int a0, string a1) => LlDebugOutput64(a0, a1);
         internal static int LlDebugOutput64(int a0, string a1) => Unavailable;
         internal static int LlDefineChartFieldExt32(int a0, string a1, string a2, int a3, int a4) => LlDefineChartFieldExt64(a0, a1, a2, a3, a4);
-        internal static int LlDefineChartFieldExt64(int a0, string a1, string a2, int a3, int a4) => Unavailable;
         internal static int LlDefineChartFieldStart32(int a0) => LlDefineChartFieldStart64(a0);
         internal static int LlDefineField32(int a0, string a1, string a2) => LlDefineField64(a0, a1, a2);
         internal static int LlDefineFieldExt32(int a0, string a1, string a2, int a3, IntPtr a4) => LlDefineFieldExt64(a0, a1, a2, a3, a4);
@@ -105,7 +104,6 @@ namespace evrilix.Reporting
         internal static int LlGetAvailableInternalFunctions32(int a0, ref object a1) => LlGetAvailableInternalFunctions64(a0, ref a1);
         internal static int LlGetAvailableInternalFunctions64(int a0, ref object a1) => Unavailable;
         internal static int LlGetChartFieldContents32(int a0, string a1, StringBuilder a2, int a3) => LlGetChartFieldContents64(a0, a1, a2, a3);
-        internal static int LlGetChartFieldContents64(int a0, string a1, StringBuilder a2, int a3) => Unavailable;
         internal static int LlGetDebug32() => LlGetDebug64();
         internal static int LlGetDebug64() => Unavailable;
         internal static int LlGetDebugSinkProxyCategory32(LogCategory a0, IntPtr a1, out object a2) => LlGetDebugSinkProxyCategory64(a0, a1, out a2);

@@ -35,6 +35,7 @@ namespace evrilix.Reporting
             public readonly Dictionary<string, string> Strings = new Dictionary<string, string>();
             public readonly Dictionary<string, KeyValuePair<string, int>> Fields = new Dictionary<string, KeyValuePair<string, int>>();
             public readonly Dictionary<string, KeyValuePair<string, int>> Variables = new Dictionary<string, KeyValuePair<string, int>>();
+            public readonly Dictionary<string, KeyValuePair<string, int>> ChartFields = new Dictionary<string, KeyValuePair<string, int>>();
             public readonly List<string> Tables = new List<string>();
             public readonly List<string> Relations = new List<string>();
             public Node Project;
@@ -135,7 +136,14 @@ namespace evrilix.Reporting
         });
         internal static int LlDefineFieldStart64(int hJob) => With(hJob, j => { j.Fields.Clear(); return 0; });
         internal static int LlDefineVariableStart64(int hJob) => With(hJob, j => { j.Variables.Clear(); return 0; });
-        internal static int LlDefineChartFieldStart64(int hJob) => With(hJob, j => 0);
+        internal static int LlDefineChartFieldStart64(int hJob) => With(hJob, j => { j.ChartFields.Clear(); return 0; });
+        internal static int LlDefineChartFieldExt64(int hJob, string name, string contents, int type, int p) => With(hJob, j =>
+        {
+            if (string.IsNullOrEmpty(name)) return (int)LlError.LL_ERR_PARAMETER;
+            j.ChartFields[name] = new KeyValuePair<string, int>(contents ?? "", type); return 0;
+        });
+        internal static int LlGetChartFieldContents64(int hJob, string name, StringBuilder sb, int len) =>
+            With(hJob, j => j.ChartFields.TryGetValue(name, out var v) ? ToBuffer(v.Key, sb, len) : (int)LlError.LL_ERR_UNKNOWNFIELD);
         internal static int LlDefineField64(int hJob, string name, string contents) => Define(hJob, true, name, contents, 1);
         internal static int LlDefineFieldExt64(int hJob, string name, string contents, int type, IntPtr p) => Define(hJob, true, name, contents, type);
         internal static int LlDefineFieldExtHandle64(int hJob, string name, IntPtr h, int type, IntPtr p) => Define(hJob, true, name, h.ToString(), type);

@@ -73,11 +73,15 @@ namespace Reporting.Tests
                 ll.Fields.Add("A.Aktiv", true);
                 ll.Fields.Add("A.Datum", new DateTime(2000, 1, 1));
                 ll.Variables.Add("V.Fahrer", "Meier");
+                ll.Variables.Add("V.Dauer", new TimeSpan(1, 12, 0, 0));
+                ll.Core.ChartFields.Add("C.Umsatz", 99.5);
                 Assert.Equal("42", ll.Core.LlGetFieldContents("A.Zahl"));
                 Assert.Equal("1.5", ll.Core.LlGetFieldContents("A.Preis"));
                 Assert.Equal(LlFieldType.Boolean, ll.Core.LlGetFieldType("A.Aktiv"));
                 Assert.Equal("2451544.5", ll.Core.LlGetFieldContents("A.Datum"));
                 Assert.Equal("Meier", ll.Core.LlGetVariableContents("V.Fahrer"));
+                Assert.Equal("1.5", ll.Core.LlGetVariableContents("V.Dauer"));
+                Assert.Equal("99.5", ll.Core.LlGetChartFieldContents("C.Umsatz"));
                 Assert.ThrowsAny<ListLabelException>(() => ll.Core.LlGetFieldContents("A.Fehlt"));
             }
         }
