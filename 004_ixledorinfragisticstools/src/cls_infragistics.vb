@@ -1146,7 +1146,7 @@ Partial Public Class cls_infragistics
                         While reader.Read
                             'je nach art des controls unterschidliche reaktion
                             If reader("control").ToString = "ultrawingrid" Then
-                                CType(reader("name"), Infragistics.Win.UltraWinGrid.UltraGrid).DisplayLayout.Bands.Item(CType(reader("band2"), Integer)).Columns.Item(reader("name2").ToString).Header.Caption = reader("text2").ToString
+                                CType(Application.OpenForms(_form).Controls.Find(reader("name").ToString, True)(0), Infragistics.Win.UltraWinGrid.UltraGrid).DisplayLayout.Bands.Item(CType(reader("band2"), Integer)).Columns.Item(reader("name2").ToString).Header.Caption = reader("text2").ToString
                             End If
                         End While
                     End Using

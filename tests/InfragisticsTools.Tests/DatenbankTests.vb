@@ -132,6 +132,18 @@ Public Class DatenbankTests
     End Sub
 
     <Fact>
+    Public Sub ControlCaptions_FindTheGridByNameOnTheOpenForm()
+        u.Ausfuehren("INSERT INTO tbl_sys_inscriptions (control, name, band2, name2, text2, language, form, sorting) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7)", "ultrawingrid", "udg_fahrten", 0, "Betrag", "Amount", "Englisch", "frm_test", 1)
+        u.Ausfuehren("INSERT INTO tbl_sys_inscriptions (control, name, band2, name2, text2, language, form, sorting) VALUES (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7)", "ultralabel", "ul_x", 0, "", "", "Englisch", "frm_test", 2)
+        Dim g = u.Grid()
+        u.Form.Name = "frm_test"
+        u.Form.Show()
+        cls_infragistics.puss_control_label_language("Data Source=" & u.Datei, "frm_test", "Englisch")
+        Assert.Equal("Amount", Umgebung.Spalte(g, "Betrag").HeaderText)
+        u.Form.Hide()
+    End Sub
+
+    <Fact>
     Public Sub ObjectPosition_SavedLoaded_DefaultsWhenMissing()
         Dim r = cls_infragistics.gpf_Object_Position_Size_Save(u.Verbindung(), "frm_test", "udg_fahrten", "Position", 40, 60, user, client)
         Assert.True(r.status)
