@@ -42,6 +42,7 @@ namespace evrilix.Reporting
             public string ProjectFile;
             public bool Printing;
             public int Page, Mode;
+            public string UsedText;
             public readonly List<string> Printed = new List<string>();
             public LlCallbackHandler Callback;
             public readonly Dictionary<string, IDesignerObject> Extensions = new Dictionary<string, IDesignerObject>();
@@ -157,9 +158,16 @@ namespace evrilix.Reporting
         internal static int LlGetVariableContents64(int hJob, string name, StringBuilder sb, int len) => Contents(hJob, false, name, sb, len);
         internal static int LlGetFieldType64(int hJob, string name) => With(hJob, j => j.Fields.TryGetValue(name, out var v) ? v.Value : (int)LlError.LL_ERR_UNKNOWNFIELD);
         internal static int LlGetVariableType64(int hJob, string name) => With(hJob, j => j.Variables.TryGetValue(name, out var v) ? v.Value : (int)LlError.LL_ERR_UNKNOWNVARIABLE);
-        internal static int LlPrintIsFieldUsed64(int hJob, string name) => With(hJob, j => 1);
-        internal static int LlPrintIsVariableUsed64(int hJob, string name) => With(hJob, j => 1);
-        internal static int LlPrintIsChartFieldUsed64(int hJob, string name) => With(hJob, j => 1);
+        /// <summary>While a project is loaded for printing, a name is used when one of its property values names it; else every name is.</summary>
+        private static int Used(int hJob, string name) => With(hJob, j =>
+        {
+            if (!j.Printing || j.Project == null) return 1;
+            if (j.UsedText == null) j.UsedText = string.Join("\n", AllNodes(j.Project).SelectMany(n => n.Props.Values));
+            return System.Text.RegularExpressions.Regex.IsMatch(j.UsedText, @"(?<![\w.@])" + System.Text.RegularExpressions.Regex.Escape(name ?? "") + @"(?![\w])") ? 1 : 0;
+        });
+        internal static int LlPrintIsFieldUsed64(int hJob, string name) => Used(hJob, name);
+        internal static int LlPrintIsVariableUsed64(int hJob, string name) => Used(hJob, name);
+        internal static int LlPrintIsChartFieldUsed64(int hJob, string name) => Used(hJob, name);
         internal static int LlDbAddTableEx64(int hJob, string table, string display, int options) => With(hJob, j =>
         {
             if (string.IsNullOrEmpty(table)) j.Tables.Clear(); else if (!j.Tables.Contains(table)) j.Tables.Add(table);
@@ -481,7 +489,7 @@ namespace evrilix.Reporting
                     if (!File.Exists(file)) return (int)LlError.LL_ERR_CFGNOTFOUND;
                     j.Project = ReadProject(file); j.ProjectFile = file; opened = j;
                 }
-                j.Printing = true; j.Page = 1; j.Mode = mode; j.Printed.Clear();
+                j.Printing = true; j.Page = 1; j.Mode = mode; j.Printed.Clear(); j.UsedText = null;
                 return 0;
             });
             if (opened != null) AskReplacements(opened, opened.Project, 1);

@@ -23,8 +23,9 @@ namespace Reporting.Tests
             var t = ds.Tables.Add("Fahrt");
             t.Columns.Add("Kennzeichen", typeof(string));
             t.Columns.Add("km", typeof(int));
-            t.Rows.Add("B-XY 1", 120);
-            t.Rows.Add("HH-Z 22", 75);
+            t.Columns.Add("Ziel", typeof(string));
+            t.Rows.Add("B-XY 1", 120, "Kiel");
+            t.Rows.Add("HH-Z 22", 75, "Ulm");
             return ds;
         }
 
@@ -34,6 +35,9 @@ namespace Reporting.Tests
             using (var p = new ProjectList(ll))
             {
                 p.Open(file, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                var line = new TableLineData(new SubItemTable(new ObjectReportContainer(p.Objects).SubItems).Lines.Data);
+                new TableFieldText(line.Fields) { Contents = "Fahrt.Kennzeichen" };
+                new TableFieldText(line.Fields) { Contents = "Str$(Fahrt.km)" };
                 p.Save(file);
             }
             return file;
@@ -49,7 +53,7 @@ namespace Reporting.Tests
                 ll.AutoDefineField += (s, e) => { defined++; if (e.Name == "Fahrt.km") e.Value = (int)e.Value * 1000; };
                 ll.Export(new ExportConfiguration(LlExportTarget.Text, export, Project(ll)) { ProjectType = LlProject.List });
             }
-            Assert.Equal(4, defined);
+            Assert.Equal(6, defined);   // every column is offered; the project prints Kennzeichen and km only
             Assert.Equal(new[] { "Fahrt.Kennzeichen=B-XY 1\tFahrt.km=120000", "Fahrt.Kennzeichen=HH-Z 22\tFahrt.km=75000" }, File.ReadAllLines(export));
         }
 

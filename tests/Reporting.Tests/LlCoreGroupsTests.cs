@@ -143,7 +143,12 @@ namespace Reporting.Tests
             string project = Path.Combine(dir, "liste.lst"), preview = Path.Combine(dir, "liste.ll"), text = Path.Combine(dir, "liste.txt");
             using (var ll = new ListLabel { DataSource = new AdoDataProvider(t) })
             {
-                using (var p = new ProjectList(ll)) { p.Open(project, LlDomFileMode.Create, LlDomAccessMode.ReadWrite); p.Save(project); }
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(project, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                    new Paragraph(new ObjectText(p.Objects).Paragraphs) { Contents = "Fahrt.Nr" };
+                    p.Save(project);
+                }
                 ll.Core.LlPreviewSetTempPath(dir);
                 ll.Print(LlProject.List, project, LlPrintMode.Preview);
 

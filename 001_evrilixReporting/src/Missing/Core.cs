@@ -73,7 +73,7 @@ namespace evrilix.Reporting
         public bool AutoShowSelectFile { get; set; } = true;
         public bool AutoShowPrintOptions { get; set; } = true;
         public bool AutoDesignerPreview { get; set; } = true;
-        public bool CheckUsedIdentifiers { get; set; }
+        public bool CheckUsedIdentifiers { get; set; } = true;
         public bool EnableCallbacks { get; set; } = true;
         public int GenericMaximumRecordCount { get; set; }
         public int MaximumDataDefinitionRecursionDepth { get; set; } = 10;
