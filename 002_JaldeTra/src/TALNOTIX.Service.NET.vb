@@ -63,9 +63,11 @@ Public Class JaldeTra
 
     ''' <summary>
     ''' Created together with the service object, before OnStart runs. WithEvents is needed so
-    ''' taltabex_service_stop can handle its service_stop event.
+    ''' taltabex_service_stop can handle its service_stop event. With the service's own name,
+    ''' prs_service_stop also stops it through the service manager: under mono-service Me.Stop()
+    ''' only runs OnStop and the process goes on.
     ''' </summary>
-    WithEvents cls_taltabex As New GallaFen.TaltaBex
+    WithEvents cls_taltabex As New GallaFen.TaltaBex("TALNOTIX.Service.NET")
 
     Public Sub New()
         InitializeComponent()
