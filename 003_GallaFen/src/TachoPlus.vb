@@ -504,7 +504,7 @@ Public Class TachoPlus
 
         Private Sub prs_set_message_read(ByVal fileid As String)
             Try
-                pusf_message_set_read(fileid, user)
+                pusf_SetReadFileFromGateway(fileid, user)
 
             Catch ex As Exception
                 Throw ex

@@ -41,7 +41,7 @@ Public Class Umgebung
             wc.UploadString(_url & "_state", seed)
         End Using
         User = New Account With {.account = "1234", .key = "geheim", .url_www = _url & "?", .url_live = _url & "?",
-            .dir_config = P("cfg"), .dir_debug = P("Log"), .dir_talnotix = Dir, .zip = "1", .debug = "0", .deleteInvalidOrderState = "0"}
+            .dir_config = P("cfg"), .dir_debug = P("Log"), .dir_talnotix = Dir, .zip = "1", .debug = "1", .deleteInvalidOrderState = "0"}
     End Sub
 
     Private Shared Function Prozessordner() As String
@@ -61,7 +61,7 @@ Public Class Umgebung
         File.WriteAllText(Path.Combine(P("cfg"), "TALNOTIX_EMU_" & name & ".xml"),
             "<Emulation><dir_to_gps>" & P("ToGPS") & "</dir_to_gps><dir_to_emu>" & P("ToEmu") & "</dir_to_emu><dir_log>" & P("Log") &
             "</dir_log><dir_archiv_success>" & P("Success") & "</dir_archiv_success><dir_archiv_error>" & P("Error") &
-            "</dir_archiv_error><active_archiv_success>1</active_archiv_success><active_archiv_error>1</active_archiv_error>" &
+            "</dir_archiv_error><active_log>1</active_log><active_archiv_success>1</active_archiv_success><active_archiv_error>1</active_archiv_error>" &
             "<Positionwatcher_interval>60000</Positionwatcher_interval><Fmswatcher_interval>5</Fmswatcher_interval><Status_interval>5</Status_interval></Emulation>")
         User.emulation = nr
         Dim list As New List(Of IEmulation)
@@ -90,6 +90,11 @@ Public Class Umgebung
 
     Public Function Dateien(ordner As String) As String()
         Return Directory.GetFiles(P(ordner)).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray
+    End Function
+
+    ''' <summary>Die Debug-Protokolle der Emulation, als Meldung für fehlgeschlagene Prüfungen.</summary>
+    Public Function Protokoll() As String
+        Return String.Join(vbLf, Directory.GetFiles(P("Log")).Select(Function(f) File.ReadAllText(f)))
     End Function
 
     Public Function State() As JObject
