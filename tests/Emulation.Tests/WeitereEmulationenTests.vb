@@ -72,4 +72,40 @@ Public Class WeitereEmulationenTests
             Assert.Equal("1", st("messages")(0)("read").ToString)
         End Using
     End Sub
+
+    Private Shared Function BnsKopf(id As String, fzg As String) As String
+        Return "<header><header_data><message_id>" & id & "</message_id><schema_id>1</schema_id><client_id>1</client_id><receiver><vehicle_data><vehicle_id>" & fzg &
+            "</vehicle_id><vehicle_system_id>" & fzg & "</vehicle_system_id><license>KFZ " & fzg & "</license></vehicle_data></receiver></header_data></header>"
+    End Function
+
+    Private Shared Function BnsStopp(id As String, art As String, firma As String, ort As String) As String
+        Return "<stop_data><stop_address><address_data><company_name>" & firma & "</company_name><street>Hafenstr. 1</street><postcode>20457</postcode><city>" & ort &
+            "</city><country>DE</country><latitude>53.54</latitude><longitude>9.98</longitude></address_data></stop_address><positions><consignment_position_data>" &
+            "<consignment_id>7</consignment_id><gross_weight>100.5</gross_weight></consignment_position_data></positions><stop_id>" & id & "</stop_id><stop_type>" & art & "</stop_type></stop_data>"
+    End Function
+
+    <Fact>
+    Public Sub BNS_Freitext_Fahrt_Position_und_Status()
+        Using u As New Umgebung(Zwei & ",""messages"":[{""id"":""5"",""deviceid"":""12"",""data"":""Stau"",""dir"":""from"",""read"":""0""}]" &
+                ",""jobs"":[{""jobid"":""9"",""deviceid"":""11"",""gpxpackage"":""<gpx><extensions><TourID>500</TourID></extensions></gpx>""}]" &
+                ",""statuschanges"":[{""name"":""3"",""desc"":""Beladen"",""time"":""2026-12-15 09:10:00"",""jobid"":""9"",""deviceid"":""11"",""extensions"":{""jobstatusid"":""801"",""read"":""0"",""pos"":"""",""jobid"":""9""}}]}")
+            Schreibe(u, "text.xml", "<freetext>" & BnsKopf("1001", "11") & "<text>Bitte melden</text></freetext>")
+            Schreibe(u, "fahrt.xml", "<trip>" & BnsKopf("2001", "12") & "<trip_id>501</trip_id><trip_start>2026-12-16T08:00:00</trip_start><stops>" &
+                     BnsStopp("1", "1", "Lager", "Hamburg") & BnsStopp("2", "2", "Kunde", "Bremen") & "</stops></trip>")
+            Schreibe(u, "kaputt.xml", "<trip>" & BnsKopf("2002", "12") & "<trip_id>502</trip_id></trip>")
+            u.Lade("12", "BNS")
+            u.Starte("pus_Filewatcher", "pus_From_Device", "pus_Position", "pus_Order_State")
+
+            Dim praefixe = {"message_status_1001.xml", "trip_12_", "freetext_12_", "position_11_", "position_12_", "trip_status_11_"}
+            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 2 AndAlso u.Dateien("ToGPS").SequenceEqual({"GPS_1_kaputt.xml"}) AndAlso
+                praefixe.All(Function(p) u.Dateien("ToEmu").Any(Function(f) f.StartsWith(p)))), u.Protokoll() & String.Join(" ", u.Dateien("ToGPS").Concat(u.Dateien("ToEmu"))))
+            Dim st = u.State()
+            Assert.Equal("11 Bitte melden", st("messages").Where(Function(m) m("dir").ToString = "to").Select(Function(m) m("deviceid").ToString & " " & m("data").ToString).Single)
+            Dim job = st("jobs").Last
+            Assert.Equal({"501", "12", "2026-12-16 08:00:00"}, {job("uniqueid").ToString, job("deviceid").ToString, job("duetime").ToString})
+            Assert.Contains("<StationID>2</StationID>", job("gpxpackage").ToString)
+            Assert.Contains("<trip_id_reference>500</trip_id_reference>", File.ReadAllText(Directory.GetFiles(u.P("ToEmu"), "trip_status_11_*")(0)))
+            Assert.Contains("<text>Stau</text>", File.ReadAllText(Directory.GetFiles(u.P("ToEmu"), "freetext_12_*")(0)))
+        End Using
+    End Sub
 End Class
