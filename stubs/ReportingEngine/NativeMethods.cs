@@ -4,7 +4,7 @@
 // its own, and runs a print loop that records every printed record and writes the export target (or a preview file)
 // as plain text. Beside that: expressions over fields and variables, preview files (storage), RTF objects, repository
 // items handed to the host's repository, designer objects of the host drawn where a project holds them, and a designer
-// session without a window. It answers "unlicensed" where the code asks about a licence (option 184 stays 0).
+// session without a window (it edits the host's designer objects that the project holds and inserts new ones). It answers "unlicensed" where the code asks about a licence (option 184 stays 0).
 // Every other engine call is listed in NativeMethods.Calls.cs and answers LL_ERR_BAD_DLLS.
 namespace evrilix.Reporting
 {
@@ -540,9 +540,10 @@ namespace evrilix.Reporting
             using (var page = new System.Drawing.Bitmap(2100, 2970))
             using (var g = System.Drawing.Graphics.FromImage(page))
             {
-                foreach (var node in AllNodes(j.Project).Where(n => n.Type == "LLX" && n.Props.ContainsKey("ObjectTypeLLX")).ToList())
+                foreach (var node in ExtensionNodes(j))
                 {
-                    if (!j.Extensions.TryGetValue(node.Props["ObjectTypeLLX"], out var extension)) continue;
+                    if (!j.Extensions.TryGetValue(node.Props["ObjectTypeLLX"], out var prototype)) continue;
+                    var extension = Instance(prototype, node, new NotifySink());
                     node.Objects.TryGetValue("Position", out var pos);
                     Func<string, int> v = k => pos != null && pos.Props.TryGetValue(k, out var x) && int.TryParse(x, out var i) ? i / 100 : 0;
                     var rect = new RECT { left = v("Left"), top = v("Top"), right = v("Left") + v("Width"), bottom = v("Top") + v("Height") };
@@ -555,14 +556,89 @@ namespace evrilix.Reporting
 
         private static IEnumerable<Node> AllNodes(Node n) => new[] { n }.Concat(n.Objects.Values.SelectMany(AllNodes)).Concat(n.Subs.SelectMany(AllNodes));
 
-        // ---- designer: no window here; a session opens (or creates) the project, keeps the prohibitions and saves the project ----
-        internal static int LlDefineLayout64(int hJob, IntPtr wnd, string title, int projectType, string file) => With(hJob, j =>
+        // ---- designer: no window here; a session opens (or creates) the project, keeps the prohibitions, edits the objects of the
+        // host's designer extensions that the project holds (not those prohibited by name), inserts one object of each other
+        // extension (when the host's creation succeeds) and saves the project ----
+        internal static int LlDefineLayout64(int hJob, IntPtr wnd, string title, int projectType, string file)
         {
-            if (string.IsNullOrEmpty(file)) return (int)LlError.LL_ERR_PARAMETER;
-            j.Project = File.Exists(file) ? ReadProject(file) : NewProject(projectType);
-            j.ProjectFile = file;
+            Job job = null;
+            int rc = With(hJob, j =>
+            {
+                if (string.IsNullOrEmpty(file)) return (int)LlError.LL_ERR_PARAMETER;
+                j.Project = File.Exists(file) ? ReadProject(file) : NewProject(projectType);
+                j.ProjectFile = file;
+                job = j; return 0;
+            });
+            if (rc < 0) return rc;
+            foreach (var extension in job.Extensions.ToList())   // outside the lock: the host's events may call the engine
+            {
+                var held = ExtensionNodes(job).Where(n => n.Props["ObjectTypeLLX"] == extension.Key).ToList();
+                foreach (var node in held.Where(n => !job.Prohibited.Contains("object " + (n.Props.TryGetValue("Name", out var name) ? name : ""))))
+                {
+                    var sink = new NotifySink();
+                    var copy = Instance(extension.Value, node, sink);
+                    copy.Edit(wnd, new PointInt());
+                    if (sink.Changed) SaveParameters(copy, node);
+                }
+                if (held.Count > 0) continue;
+                var created = Instance(extension.Value, null, new NotifySink());
+                if (created.FirstCreation(wnd) != 0) continue;   // the host did not create it
+                var newNode = new Node { Type = "LLX" };
+                newNode.Props["ObjectTypeLLX"] = newNode.Props["Name"] = extension.Key;
+                SaveParameters(created, newNode);
+                lock (Sync)
+                {
+                    if (!job.Project.Objects.TryGetValue("Objects", out var objects)) job.Project.Objects["Objects"] = objects = new Node { Type = "Objects" };
+                    objects.Subs.Add(newNode);
+                }
+            }
             return LlProjectSave64(hJob, file);
-        });
+        }
+
+        private static IEnumerable<Node> ExtensionNodes(Job j) => AllNodes(j.Project).Where(n => n.Type == "LLX" && n.Props.ContainsKey("ObjectTypeLLX")).ToList();
+
+        /// <summary>A copy of a registered extension for one object, with the object's stored parameters, as the engine makes it.</summary>
+        private static IDesignerObject Instance(IDesignerObject prototype, Node node, NotifySink sink)
+        {
+            prototype.Clone(out object copy);
+            var o = (IDesignerObject)copy;
+            o.SetNtfySink(sink);
+            if (node != null && node.Props.TryGetValue("Parameters", out var p)) o.SetParameters(new ParameterStream(Convert.FromBase64String(p)));
+            return o;
+        }
+
+        private static void SaveParameters(IDesignerObject o, Node node)
+        {
+            var stream = new ParameterStream(null);
+            o.GetParameters(stream);
+            lock (Sync) node.Props["Parameters"] = Convert.ToBase64String(stream.Data.ToArray());
+        }
+
+        /// <summary>The engine's notification sink of an extension object: notes a change.</summary>
+        private sealed class NotifySink : IDesignerObjectNotifySink, IDesignerObjectNotifySink2
+        {
+            public bool Changed;
+            public int UpdateView(int flags, bool immediate) { Changed |= (flags & 2) != 0; return 0; }
+            public int ResetIdleIterationCounter() => 0;
+        }
+
+        /// <summary>The engine's stream of an extension object's parameters.</summary>
+        private sealed class ParameterStream : ILlStream
+        {
+            public readonly MemoryStream Data;
+            public ParameterStream(byte[] data) { Data = data == null ? new MemoryStream() : new MemoryStream(data); }
+            public int Read(IntPtr buffer, int count, out int read)
+            {
+                var b = new byte[count]; read = Data.Read(b, 0, count);
+                Marshal.Copy(b, 0, buffer, read); return 0;
+            }
+            public int Write(IntPtr buffer, int count, out int written)
+            {
+                var b = new byte[count]; Marshal.Copy(buffer, b, 0, count);
+                Data.Write(b, 0, count); written = count; return 0;
+            }
+            public int Seek(long offset, int origin, out long position) { position = Data.Seek(offset, (SeekOrigin)origin); return 0; }
+        }
         internal static int LlDesignerProhibitAction64(int hJob, int action) => With(hJob, j => { j.Prohibited.Add("action " + action); return 0; });
         internal static int LlDesignerProhibitFunction64(int hJob, string function) => With(hJob, j => { j.Prohibited.Add("function " + function); return 0; });
         internal static int LlDesignerProhibitEditingObject64(int hJob, string name) => With(hJob, j => { j.Prohibited.Add("object " + name); return 0; });

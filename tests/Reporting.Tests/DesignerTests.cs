@@ -45,6 +45,37 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void Design_CreatesAndEditsDesignerObjects_PrintDrawsTheEditedOne()
+        {
+            var t = new DataTable("Fahrt");
+            t.Columns.Add("Nr", typeof(int));
+            t.Rows.Add(1);
+            string project = Path.Combine(dir, "objekte.lst"), log = "";
+            var stempel = new DesignerObject { ObjectName = "Stempel" };
+            stempel.CreateDesignerObject += (s, e) => { log += "C"; ((DesignerObject)s).ObjectProperties["Text"] = "Eingang"; e.Created = true; };
+            stempel.EditDesignerObject += (s, e) => { log += "E" + ((DesignerObject)s).ObjectProperties["Text"]; ((DesignerObject)s).ObjectProperties["Text"] = "Erledigt"; e.HasChanged = true; };
+            stempel.DrawDesignerObject += (s, e) => log += "D" + ((DesignerObject)s).ObjectProperties["Text"];
+            var abgelehnt = new DesignerObject { ObjectName = "Abgelehnt" };
+            abgelehnt.CreateDesignerObject += (s, e) => { log += "A"; e.Created = false; };
+            using (var ll = new ListLabel { AutoProjectFile = project, DataSource = new AdoDataProvider(t) })
+            {
+                ll.DesignerObjects.Add(stempel);
+                ll.DesignerObjects.Add(abgelehnt);
+                ll.Design();   // inserts Stempel
+                ll.Design();   // edits Stempel
+                ll.DesignerWorkspace.ReadOnlyObjects.Add("Stempel");
+                ll.Design();   // read-only: not edited
+                ll.Print(LlProject.List, project);
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(project, LlDomFileMode.Open, LlDomAccessMode.ReadOnly);
+                    Assert.Single(p.Objects);
+                }
+            }
+            Assert.Equal("CAEEingangAADErledigt", log);
+        }
+
+        [Fact]
         public void Design_SavesTheProject_AndNeedsAFile()
         {
             string project = Path.Combine(dir, "neu.lst");
