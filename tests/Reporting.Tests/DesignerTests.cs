@@ -62,7 +62,7 @@ namespace Reporting.Tests
                 ll.DesignerObjects.Add(stempel);
                 ll.DesignerObjects.Add(abgelehnt);
                 ll.Design();   // inserts Stempel
-                ll.Design();   // edits Stempel
+                using (var control = new DesignerControl { ParentComponent = ll }) control.CreateControl();   // edits Stempel
                 ll.DesignerWorkspace.ReadOnlyObjects.Add("Stempel");
                 ll.Design();   // read-only: not edited
                 ll.Print(LlProject.List, project);
