@@ -380,6 +380,7 @@ namespace evrilix.Reporting
             int rc = WithNode(hObj, n =>
             {
                 var c = new Node { Type = type ?? "" };
+                if (n.Type == "DrillDownLinks") c.Props["DrillDownType"] = c.Type;   // a drilldown link's kind (0 relation, 1 parameterized)
                 n.Subs.Insert(Math.Max(0, Math.Min(index, n.Subs.Count)), c);
                 r = HandleFor(c); return 0;
             });

@@ -71,15 +71,20 @@ namespace Reporting.Tests
         public void ImportWithDependencies_ReplacesFileReferencesByRepositoryItems()
         {
             var repo = new MemoryRepository();
-            string project = Path.Combine(dir, "Anhang.lst"), pdf = Path.Combine(dir, "agb.pdf");
+            string project = Path.Combine(dir, "Anhang.lst"), pdf = Path.Combine(dir, "agb.pdf"), details = Path.Combine(dir, "Details.lst");
             File.WriteAllText(pdf, "%PDF-1.4");
             using (var ll = new ListLabel { FileRepository = repo })
             using (var util = new RepositoryImportUtil(repo))
             {
                 using (var p = new ProjectList(ll))
                 {
+                    p.Open(details, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                    new ObjectText(p.Objects) { Name = "Halte" };
+                    p.Save(details);
                     p.Open(project, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
                     new ObjectPdf(p.Objects).Definition.Source.FileInfo.FileName = pdf;
+                    var field = new TableFieldText(new TableLineData(new SubItemTable(new ObjectReportContainer(p.Objects).SubItems).Lines.Data).Fields);
+                    new DrillDownLink(field.DrillDownLinks) { ProjectFileName = details, RelationId = "Fahrt2Halt" };
                     p.Save(project);
                 }
                 string projectId = util.ImportProjectFileWithDependencies(ll, project);
@@ -92,6 +97,12 @@ namespace Reporting.Tests
                 {
                     p.Open(stored, LlDomFileMode.Open, LlDomAccessMode.ReadOnly);
                     Assert.Equal(pdfId, ((ObjectPdf)p.Objects[0]).Definition.Source.FileInfo.FileName);
+                    var table = (SubItemTable)((ObjectReportContainer)p.Objects[1]).SubItems[0];
+                    var link = (DrillDownLink)((TableFieldText)table.Lines.Data[0].Fields[0]).DrillDownLinks[0];
+                    Assert.Equal("Fahrt2Halt", link.RelationId);
+                    File.WriteAllBytes(stored, repo.Contents[link.ProjectFileName]);   // the drilldown project, imported as an item
+                    p.Open(stored, LlDomFileMode.Open, LlDomAccessMode.ReadOnly);
+                    Assert.Equal("Halte", p.Objects[0].Name);
                 }
             }
         }
