@@ -67,6 +67,11 @@ def h_devices_list(st, f, b):
     return text(**r)
 
 
+def h_gpsaccounts_get(st, f, b):
+    # "Account testen" of the tray program: user and pwd were checked above.
+    return text(**{"return": -1, "reason": "", "account": st["account"]})
+
+
 def h_devices_getonepos(st, f, b):
     d = dev(st, f.get("deviceid"))
     return text(**{"return": -1, "reason": "", "lat": d.get("lat", ""), "lon": d.get("lon", "")}) if d \

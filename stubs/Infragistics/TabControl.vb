@@ -151,10 +151,24 @@ Namespace Infragistics.Win.UltraWinTabControl
             AddHandler Strip.SelectedIndexChanged, Sub() If Not _refreshing Then ShowTab(TabOf(Strip.SelectedTab))
         End Sub
         Public ReadOnly Property Tabs As UltraTabsCollection
+        Private _sharedPage As UltraTabSharedControlsPage
+        ''' <summary>Controls added to SharedControls before the page is set (Account.Designer.vb:1698)
+        ''' move over to it.</summary>
         Public Property SharedControlsPage As UltraTabSharedControlsPage
+            Get
+                Return _sharedPage
+            End Get
+            Set(ByVal value As UltraTabSharedControlsPage)
+                If _sharedPage IsNot Nothing AndAlso value IsNot Nothing AndAlso value IsNot _sharedPage Then
+                    value.Controls.AddRange(_sharedPage.Controls.Cast(Of Control).ToArray())
+                End If
+                _sharedPage = value
+            End Set
+        End Property
         Public ReadOnly Property SharedControls As ControlCollection
             Get
-                Return If(SharedControlsPage IsNot Nothing, SharedControlsPage.Controls, Nothing)
+                If _sharedPage Is Nothing Then _sharedPage = New UltraTabSharedControlsPage
+                Return _sharedPage.Controls
             End Get
         End Property
         Public Property ActiveTabAppearance As New Appearance
