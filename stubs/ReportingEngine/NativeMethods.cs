@@ -363,6 +363,7 @@ namespace evrilix.Reporting
             int rc = WithNode(hObj, n =>
             {
                 if (!n.Objects.TryGetValue(name, out var c)) n.Objects[name] = c = new Node { Type = name };
+                if (name == "ChartEngine" && c.Props.Count == 0) { c.Props["DataMode"] = "0"; c.Props["SubTypeIndex"] = "0"; }   // a new chart's engine: simple data, first sub type
                 r = HandleFor(c); return 0;
             });
             h = r; return rc;

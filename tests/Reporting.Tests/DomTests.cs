@@ -28,6 +28,8 @@ namespace Reporting.Tests
                     new Paragraph(text.Paragraphs) { Contents = "\"Fahrtenbuch\"" }.Font.Bold = "True";
                     new ObjectRectangle(p.Objects) { Rounding = "20" };
                     new ObjectLine(p.Objects) { Name = "Linie" };
+                    new ObjectBarcode(p.Objects) { BarColor = "LL.Color.Blue" };
+                    new ObjectChart(LlChartType.Bar2DClustered, p.Objects);
                     var table = new SubItemTable(new ObjectReportContainer(p.Objects).SubItems);
                     new TableFieldText(table.Lines.Header.AddNew().Fields) { Contents = "\"Kennzeichen\"" };
                     new TableFieldText(new TableLineData(table.Lines.Data).Fields) { Contents = "Fahrt.Kennzeichen" };
@@ -42,12 +44,14 @@ namespace Reporting.Tests
                 using (var p = new ProjectList(ll))
                 {
                     p.Open(file, LlDomFileMode.Open, LlDomAccessMode.ReadWrite);
-                    Assert.Equal(new[] { "Text", "Rectangle", "Line", "ReportContainer" }, p.Objects.Select(o => o.ObjectTypeName()).ToArray());
+                    Assert.Equal(new[] { "Text", "Rectangle", "Line", "Barcode", "Chart", "ReportContainer" }, p.Objects.Select(o => o.ObjectTypeName()).ToArray());
+                    Assert.Equal("LL.Color.Blue", ((ObjectBarcode)p.Objects[3]).BarColor);
+                    Assert.Equal("2", ((ObjectChart)p.Objects[4]).Definition.ChartEngine.DataMode);
                     var text = (ObjectText)p.Objects[0];
                     Assert.Equal("10000", text.Position.Left);
                     Assert.Equal("True", text.Paragraphs[0].Font.Bold);
                     Assert.Equal("20", ((ObjectRectangle)p.Objects[1]).Rounding);
-                    var table = (SubItemTable)((ObjectReportContainer)p.Objects[3]).SubItems[0];
+                    var table = (SubItemTable)((ObjectReportContainer)p.Objects[5]).SubItems[0];
                     Assert.Equal("Fahrt.Kennzeichen", ((TableFieldText)table.Lines.Data[0].Fields[0]).Contents);
                     Assert.Equal("Count(Fahrt.Kennzeichen)", ((TableFieldText)table.Lines.Footer[0].Fields[0]).Contents);
                     Assert.Equal("Rueckseite", p.Layers[0].Name);

@@ -18,6 +18,12 @@ namespace Reporting.Tests
                 Assert.Equal(1, (int)ll.Core.LlGetOption(LlOption.AddVarsToFields));
                 Assert.Equal("lsp", ll.Core.LlGetOptionString(LlOptionString.List_PrinterSettingsFileExtension));
                 Assert.Equal(0, (int)other.Core.LlGetOption(LlOption.AddVarsToFields));
+                string path = new string('p', LlCore.DefaultBufferSize + 5);   // longer than the first buffer: asked again with the size
+                ll.Core.LlSetOptionString(LlOptionString.List_PrinterSettingsFileExtension, path);
+                Assert.Equal(path, ll.Core.LlGetOptionString(LlOptionString.List_PrinterSettingsFileExtension));
+                var closed = other.Core;
+                other.Dispose();
+                Assert.ThrowsAny<ListLabelException>(() => closed.LlSetOptionString(LlOptionString.List_PrinterSettingsFileExtension, "lsp"));
             }
         }
 
