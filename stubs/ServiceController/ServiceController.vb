@@ -13,19 +13,11 @@
 Namespace Global.System.ServiceProcess
 
     Friend Class ServiceController
-        Implements Global.System.IDisposable
-
         Private ReadOnly _name As String
 
         Public Sub New(name As String)
             _name = name
         End Sub
-
-        Public ReadOnly Property ServiceName As String
-            Get
-                Return _name
-            End Get
-        End Property
 
         Private ReadOnly Property LockFile As String
             Get
@@ -84,9 +76,6 @@ Namespace Global.System.ServiceProcess
                 If Pid() <> 0 Then Exit Sub
                 Global.System.Threading.Thread.Sleep(100)
             Next
-        End Sub
-
-        Public Sub Dispose() Implements Global.System.IDisposable.Dispose
         End Sub
 
     End Class

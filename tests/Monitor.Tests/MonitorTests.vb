@@ -111,7 +111,7 @@ Public Class MonitorTests
             Assert.True(u.Warte("Die Emulationsdienste wurden erfolgreich gestartet."), u.Ereignisse())
             Dim m As Integer = u.Starte(Monitor)
             Assert.True(u.Warte("wurde gestartet."), u.Ereignisse())
-            u.Konfiguration("0000", "0")
+            u.Konfiguration("0000", "0", echt:=True)
             Dim alt As String = Environment.GetEnvironmentVariable("TALNOTIX_LOCKDIR")
             Environment.SetEnvironmentVariable("TALNOTIX_LOCKDIR", u.LockDir)
             Try

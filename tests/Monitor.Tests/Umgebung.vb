@@ -1,12 +1,14 @@
-' Test surroundings: a temp folder per test (lock files, event log, data), the config files in
-' /usr/share/TaltaBex GmbH/TALNOTIX.Service.NET (fixed path; saved and put back afterwards, under
-' the shared lock file /tmp/TALNOTIX.Konfig.testlock that every test writing there takes), a
-' device list answered on a loopback port, and the services started with mono-service.
+' Test surroundings: a temp folder per test (lock files, event log, data), the config files of
+' /usr/share/TaltaBex GmbH/TALNOTIX.Service.NET (fixed path), a device list answered on a loopback
+' port, and the services started with mono-service. Where unshare -m is allowed, the services see
+' the test's own config folder mounted over /usr/share/TaltaBex GmbH; files written to the real
+' folder are saved and put back afterwards, under the shared lock file /tmp/TALNOTIX.Konfig.testlock.
 Friend Class Umgebung
     Implements IDisposable
 
     Public Shared ReadOnly Konfig As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "TaltaBex GmbH", "TALNOTIX.Service.NET")
     Const SperrDatei As String = "/tmp/TALNOTIX.Konfig.testlock"
+    Shared ReadOnly Privat As Boolean = KannUnshare()
 
     Public ReadOnly Ordner As String = Path.Combine(Path.GetTempPath(), "monitortest_" & Guid.NewGuid().ToString("N"))
     Public ReadOnly LockDir As String = Path.Combine(Ordner, "lock")
@@ -40,15 +42,30 @@ Friend Class Umgebung
         Next
     End Sub
 
-    ''' <summary>Writes a config file; Nothing removes it. The old content comes back in Dispose.</summary>
-    Public Sub Datei(name As String, inhalt As String)
+    Private Shared Function KannUnshare() As Boolean
+        Try
+            Dim pr As Diagnostics.Process = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("unshare", "-m mount --bind /tmp /tmp") With {.UseShellExecute = False})
+            pr.WaitForExit()
+            Return pr.ExitCode = 0
+        Catch
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>Writes a config file for the services (echt: in the real folder, for this process); Nothing removes it.</summary>
+    Public Sub Datei(name As String, inhalt As String, Optional echt As Boolean = False)
         Dim p As String = Path.Combine(Konfig, name)
-        If Not _gesichert.ContainsKey(p) Then _gesichert(p) = If(File.Exists(p), File.ReadAllBytes(p), Nothing)
+        If Privat AndAlso Not echt Then
+            p = Path.Combine(Ordner, "cfg", "TALNOTIX.Service.NET", name)
+            Directory.CreateDirectory(Path.GetDirectoryName(p))
+        ElseIf Not _gesichert.ContainsKey(p) Then
+            _gesichert(p) = If(File.Exists(p), File.ReadAllBytes(p), Nothing)
+        End If
         If inhalt Is Nothing Then File.Delete(p) Else File.WriteAllText(p, inhalt)
     End Sub
 
     ''' <summary>Account, updater and an empty file-exception list; the device list comes from a loopback port.</summary>
-    Public Sub Konfiguration(account As String, restart As String)
+    Public Sub Konfiguration(account As String, restart As String, Optional echt As Boolean = False)
         If _gateway Is Nothing Then
             Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
             l.Start() : _port = CType(l.LocalEndpoint, Net.IPEndPoint).Port : l.Stop()
@@ -60,9 +77,9 @@ Friend Class Umgebung
         End If
         Datei("TALNOTIX_account.xml", String.Format("<?xml version=""1.0"" encoding=""utf-8""?><Account><account>{0}</account><key>k</key>" &
             "<url_live>http://127.0.0.1:{1}/?</url_live><url_www>http://127.0.0.1:{1}/?</url_www><dir_talnotix>{2}/daten</dir_talnotix>" &
-            "<dir_debug>{2}/log</dir_debug><emulation>0</emulation><Filewatcher>0</Filewatcher><Devicewatcher>0</Devicewatcher></Account>", account, _port, Ordner))
-        Datei("TALNOTIX_updater.xml", "<?xml version=""1.0"" encoding=""utf-8""?><Updater><restart>" & restart & "</restart></Updater>")
-        Datei("TALNOTIX_file_exceptions.xml", "<?xml version=""1.0"" encoding=""utf-8""?><FileExceptionList />")
+            "<dir_debug>{2}/log</dir_debug><emulation>0</emulation><Filewatcher>0</Filewatcher><Devicewatcher>0</Devicewatcher></Account>", account, _port, Ordner), echt)
+        Datei("TALNOTIX_updater.xml", "<?xml version=""1.0"" encoding=""utf-8""?><Updater><restart>" & restart & "</restart></Updater>", echt)
+        Datei("TALNOTIX_file_exceptions.xml", "<?xml version=""1.0"" encoding=""utf-8""?><FileExceptionList />", echt)
     End Sub
 
     Private Sub Antworten()
@@ -79,7 +96,13 @@ Friend Class Umgebung
 
     ''' <summary>Starts a service with mono-service as README does, with its lock file in LockDir; returns its process id.</summary>
     Public Function Starte(dienst As String, Optional stunde As String = Nothing) As Integer
-        Dim psi As New Diagnostics.ProcessStartInfo("mono-service", String.Format("-l:{0} -d:{1} {2}", LockDatei(dienst), Ordner, Path.Combine(Programme, dienst & ".exe"))) With {.UseShellExecute = False}
+        Dim befehl As String = String.Format("mono-service -l:{0} -d:{1} {2}", LockDatei(dienst), Ordner, Path.Combine(Programme, dienst & ".exe"))
+        If Privat Then
+            Directory.CreateDirectory(Path.Combine(Ordner, "cfg", "TALNOTIX.Service.NET"))
+            befehl = String.Format("mount --bind ""{0}"" ""{1}"" && exec {2}", Path.Combine(Ordner, "cfg"), Path.GetDirectoryName(Konfig), befehl)
+        End If
+        File.WriteAllText(Path.Combine(Ordner, "start.sh"), befehl & vbLf)
+        Dim psi As New Diagnostics.ProcessStartInfo(If(Privat, "unshare", "sh"), If(Privat, "-m sh ", "") & Path.Combine(Ordner, "start.sh")) With {.UseShellExecute = False}
         psi.EnvironmentVariables("TALNOTIX_LOCKDIR") = LockDir
         psi.EnvironmentVariables("MONO_EVENTLOG_TYPE") = "local:" & Path.Combine(Ordner, "ereignisse")
         If stunde IsNot Nothing Then psi.EnvironmentVariables("TALNOTIX_MONITOR_STUNDE") = stunde
