@@ -66,6 +66,10 @@ Imports System.Xml.Serialization
             _url_www = value
         End Set
     End Property
+    ''' <summary>
+    ''' Address of the REST list of received messages (ReceivedMessagesGet, Winsped); the query follows it.
+    ''' </summary>
+    Public Property url_received As String = "https://api.service.example/v1/dataoverip/message/list/received?"
     Public Property url_ddd() As String
         Get
             Return _url_ddd

@@ -61,7 +61,7 @@ Public Class GlobalFunctions
     ''' </summary>
     Public Shared Function ReceivedMessagesGet(ByVal _Account As Account, ByVal _Send As TaltaBex_API.MessagesDataoverip.ReceivedMessages.Send, ByRef cls_emu As Emulation, ByRef dir_debug As String) As List(Of TaltaBex_API.MessagesDataoverip.ReceivedMessages.Result)
         Try
-            Dim url = String.Format("https://api.service.example/v1/dataoverip/message/list/received?user={0}&password={1}", _Account.account, _Account.key)
+            Dim url = String.Format(_Account.url_received & "user={0}&password={1}", _Account.account, _Account.key)
             With _Send
                 If Not .devices Is Nothing Then
                     url += String.Format("&devices={0}", .devices)

@@ -1580,8 +1580,8 @@ Public Class Winsped
                 End If
                 If _rDoc.return = -1 Then
                     GlobalFunctions.puss_log_data(cls_EMU, "Die Nachricht mit der Nummer " & cls_Export.List.Item(index).Nachrichten_Nummer & " wurde erfolgreich versendet.", dir_debug, )
+                    cls_Import = New Import
                     With cls_Import
-                        cls_Import = New Import
                         .Nummer = "115"
                         .Nachrichten_Nummer = cls_Export.List.Item(index).Nachrichten_Nummer
                         .Fahrzeug_ID = cls_Export.List.Item(index).Fahrzeug_ID

@@ -229,6 +229,22 @@ def h_fms_getlive(st, f, b):
     return {"fms": {k: v for k, v in fms.items() if not want or k in want}, "return": "-1"}
 
 
+def g_received(st, q):
+    """GET .../dataoverip/message/list/received (account url_received): [meta, rows], a row being
+    [id, "utf8" CRLF text, ts, read, deviceid] of the messages from the devices received (ts, UTC) in
+    from <= ts < to; a message without ts is taken as received now."""
+    if q.get("user") != st["account"] or q.get("password") != st["key"]:
+        return [{"error": "Benutzer oder Passwort falsch"}]
+    devs = [d for d in (q.get("devices") or "").split(",") if d]
+    ms = [m for m in st["messages"] if m.get("dir") == "from" and (not devs or m["deviceid"] in devs)]
+    for m in ms:
+        m.setdefault("ts", time.strftime("%Y-%m-%d %H:%M:%S", time.gmtime()))
+    rows = [[int(m["id"]), "utf8\r\n" + m.get("data", ""), m["ts"], m.get("read", "0") == "1", int(m["deviceid"])]
+            for m in ms if q.get("from", "") <= m["ts"] < q.get("to", "9999")
+            and (q.get("newOnly") != "true" or m.get("read", "0") == "0")][:int(q.get("limit") or 1000)]
+    return [{"count": len(rows)}, rows]
+
+
 # ---- non-form endpoints, chosen by the URL path ----
 def p_drivercard(st, q, b):
     if q.get("user") != st["account"] or q.get("password") != st["key"]:
@@ -301,8 +317,13 @@ class Handler(BaseHTTPRequestHandler):
         return self.rfile.read(int(self.headers.get("Content-Length") or 0))
 
     def do_GET(self):
+        url = urlsplit(self.path)
+        h = globals().get("g_" + url.path.strip("/").split("/")[-1])
         with LOCK:
-            self.reply(200, json.dumps(STATE, indent=1), "application/json")
+            if h:
+                self.reply(200, json.dumps(h(STATE, dict(parse_qsl(url.query, keep_blank_values=True)))), "application/json")
+            else:
+                self.reply(200, json.dumps(STATE, indent=1), "application/json")
 
     def do_POST(self):
         body = self.read_body()

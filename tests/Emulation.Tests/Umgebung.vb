@@ -41,7 +41,7 @@ Public Class Umgebung
             wc.UploadString(_url & "_state", seed)
         End Using
         User = New Account With {.account = "1234", .key = "geheim", .url_www = _url & "?", .url_live = _url & "?",
-            .dir_config = P("cfg"), .dir_debug = P("Log"), .dir_talnotix = Dir, .zip = "1", .debug = "1", .deleteInvalidOrderState = "0"}
+            .url_received = _url & "v1/dataoverip/message/list/received?", .dir_config = P("cfg"), .dir_debug = P("Log"), .dir_talnotix = Dir, .zip = "1", .debug = "1", .deleteInvalidOrderState = "0"}
     End Sub
 
     Private Shared Function Prozessordner() As String
@@ -80,8 +80,8 @@ Public Class Umgebung
         Next
     End Sub
 
-    Public Function Warte(bedingung As Func(Of Boolean)) As Boolean
-        For i = 1 To 100
+    Public Function Warte(bedingung As Func(Of Boolean), Optional schritte As Integer = 100) As Boolean
+        For i = 1 To schritte
             If bedingung() Then Return True
             Thread.Sleep(200)
         Next

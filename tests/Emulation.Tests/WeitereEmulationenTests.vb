@@ -108,4 +108,35 @@ Public Class WeitereEmulationenTests
             Assert.Contains("<text>Stau</text>", File.ReadAllText(Directory.GetFiles(u.P("ToEmu"), "freetext_12_*")(0)))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Winsped_Satzdateien_Status_mit_Unterschrift_und_Nachrichten_vom_Geraet()
+        Dim png = Convert.ToBase64String({137, 80, 78, 71, 13, 10, 26, 10})
+        Using u As New Umgebung(Zwei & ",""messages"":[{""id"":""5"",""deviceid"":""12"",""data"":""Bin da"",""dir"":""from"",""read"":""0""}]" &
+                ",""jobs"":[{""jobid"":""9"",""deviceid"":""11"",""gpxpackage"":""<gpx><extensions><TourID>T100</TourID><ReferenzId>R-1</ReferenzId></extensions></gpx>""}]" &
+                ",""statuschanges"":[{""name"":""110"",""time"":""2026-12-15 09:10:00"",""jobid"":""9"",""deviceid"":""11"",""extensions"":{""jobstatusid"":""901"",""read"":""0"",""jobid"":""9""}}," &
+                "{""name"":""60"",""desc"":""Anhang"",""time"":""2026-12-15 09:20:00"",""jobid"":""9"",""deviceid"":""11"",""extensions"":{""jobstatusid"":""902"",""read"":""0"",""jobid"":""9"",""type"":""signature"",""lastName"":""Muster"",""data"":""" & png & """}}]}")
+            Schreibe(u, "nachricht.txt", "20|20261215|1000|11|M-100|Fahrertext=Bitte Rampe 4|" & vbCrLf)
+            Dim station = Function(nr As String, art As String, ort As String) "40|20261215|1000|12|" & nr & "|StationArt=" & art & "|StationLStName1=Firma " & nr &
+                "|StationLStStrasseName=Hafenstr.|StationLStStrasseNummer=1|StationPlz=20457|StationOrt=" & ort & "|StationLkz=D|" & vbCrLf
+            Schreibe(u, "tour.txt", "60|20261215|1000|12|T-200|TourNr=T200|EntBisDat=20261216|EntBisZeit=1800|" & vbCrLf & station("S-1", "10", "Hamburg") & station("S-2", "20", "Bremen"))
+            Schreibe(u, "kaputt.txt", "99|20261215|1000|12|X-1|" & vbCrLf)
+            u.Lade("5", "Winsped")
+            u.Starte("pus_Filewatcher", "pus_Order_State", "pus_From_Device", "pus_Position")
+
+            Dim praefixe = {"Message_Send_", "Sign_9_", "Message_5_", "GeoPos_"}
+            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 2 AndAlso u.Dateien("ToGPS").Length = 1 AndAlso u.Dateien("ToGPS")(0) Like "GPS_?_kaputt.txt" AndAlso
+                praefixe.All(Function(p) u.Dateien("ToEmu").Any(Function(f) f.StartsWith(p))), 150), u.Protokoll() & String.Join(" ", u.Dateien("ToGPS").Concat(u.Dateien("ToEmu"))))
+            Dim st = u.State()
+            Assert.Equal("11 Bitte Rampe 4", st("messages").Where(Function(m) m("dir").ToString = "to").Select(Function(m) m("deviceid").ToString & " " & m("data").ToString).Single)
+            Dim job = st("jobs").Last
+            Assert.Equal({"T-200", "12", "20261216 1800"}, {job("uniqueid").ToString, job("deviceid").ToString, job("duetime").ToString})
+            Assert.Contains("<StationID>S-2</StationID>", job("gpxpackage").ToString)
+            Assert.Equal({137, 80, 78, 71, 13, 10, 26, 10}, File.ReadAllBytes(Directory.GetFiles(Path.Combine(u.P("ToEmu"), "PIX"), "Sign_9_*.png").Single))
+            Assert.Contains("|SIGNFILE=PIX\Sign_9_", File.ReadAllText(Directory.GetFiles(u.P("ToEmu"), "Sign_9_*.txt").Single))
+            Dim antwort = Directory.GetFiles(u.P("ToEmu"), "Message_5_*.txt").Single
+            Assert.Contains("|Fahrertext=Bin da|", File.ReadAllText(antwort))
+            Assert.Equal({"1", "1"}, st("statuschanges").Select(Function(s) s("extensions")("read").ToString))
+        End Using
+    End Sub
 End Class
