@@ -15,7 +15,6 @@ namespace evrilix.Reporting
         internal static IntPtr LlAddDebugSinkForThread32(IntPtr a0) => LlAddDebugSinkForThread64(a0);
         internal static IntPtr LlAddDebugSinkForThread64(IntPtr a0) => IntPtr.Zero;
         internal static int LlAssociatePreviewControl32(int a0, IntPtr a1, int a2) => LlAssociatePreviewControl64(a0, a1, a2);
-        internal static int LlAssociatePreviewControl64(int a0, IntPtr a1, int a2) => Unavailable;
         internal static int LlConvertBLOBToString32(IntPtr a0, int a1, StringBuilder a2, int a3, bool a4) => LlConvertBLOBToString64(a0, a1, a2, a3, a4);
         internal static int LlConvertBLOBToString64(IntPtr a0, int a1, StringBuilder a2, int a3, bool a4) => Unavailable;
         internal static int LlConvertStringToBLOB32(string a0, IntPtr a1, int a2) => LlConvertStringToBLOB64(a0, a1, a2);
@@ -154,7 +153,6 @@ namespace evrilix.Reporting
         internal static int LlLocAddDictionaryEntry64(int a0, int a1, string a2, string a3, int a4) => Unavailable;
         internal static int LlPreviewDeleteFiles32(int a0, string a1, string a2) => LlPreviewDeleteFiles64(a0, a1, a2);
         internal static int LlPreviewDisplay32(int a0, string a1, string a2, IntPtr a3) => LlPreviewDisplay64(a0, a1, a2, a3);
-        internal static int LlPreviewDisplay64(int a0, string a1, string a2, IntPtr a3) => Unavailable;
         internal static int LlPreviewDisplayEx32(int a0, string a1, string a2, IntPtr a3, int a4, IntPtr a5) => LlPreviewDisplayEx64(a0, a1, a2, a3, a4, a5);
         internal static int LlPreviewDisplayEx64(int a0, string a1, string a2, IntPtr a3, int a4, IntPtr a5) => Unavailable;
         internal static int LlPreviewSetTempPath32(int a0, string a1) => LlPreviewSetTempPath64(a0, a1);

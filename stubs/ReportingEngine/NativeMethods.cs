@@ -4,7 +4,8 @@
 // its own, and runs a print loop that records every printed record and writes the export target (or a preview file)
 // as plain text. Beside that: expressions over fields and variables, preview files (storage), RTF objects, repository
 // items handed to the host's repository, designer objects of the host drawn where a project holds them, and a designer
-// session without a window (it edits the host's designer objects that the project holds and inserts new ones). It answers "unlicensed" where the code asks about a licence (option 184 stays 0).
+// session without a window (it edits the host's designer objects that the project holds and inserts new ones). A preview
+// in the host's preview control or the preview window follows the project's drilldown links (asks the host for drilldown jobs). It answers "unlicensed" where the code asks about a licence (option 184 stays 0).
 // Every other engine call is listed in NativeMethods.Calls.cs and answers LL_ERR_BAD_DLLS.
 namespace evrilix.Reporting
 {
@@ -45,6 +46,7 @@ namespace evrilix.Reporting
             public string UsedText;
             public readonly List<string> Printed = new List<string>();
             public LlCallbackHandler Callback;
+            public IntPtr PreviewControl;
             public readonly Dictionary<string, IDesignerObject> Extensions = new Dictionary<string, IDesignerObject>();
             public readonly List<string> Prohibited = new List<string>();
         }
@@ -514,7 +516,14 @@ namespace evrilix.Reporting
         internal static int LlPrintAbort64(int hJob) => With(hJob, j => { j.Printing = false; return 0; });
         internal static int LlPrintUpdateBox64(int hJob) => With(hJob, j => 0);
         internal static int LlPrintSetBoxText64(int hJob, string text, int percent) => With(hJob, j => 0);
-        internal static int LlPrintEnd64(int hJob, int pages) => With(hJob, j =>
+        internal static int LlPrintEnd64(int hJob, int pages)
+        {
+            int rc = PrintEnd(hJob, pages);
+            Job job; lock (Sync) Jobs.TryGetValue(hJob, out job);
+            if (rc == 0 && job != null && (job.Mode & 0x3) == 1 && job.PreviewControl != IntPtr.Zero && job.Project != null) Drilldown(job, job.Project, job.Printed.ToList());
+            return rc;
+        }
+        private static int PrintEnd(int hJob, int pages) => With(hJob, j =>
         {
             if (!j.Printing) return (int)LlError.LL_ERR_NOT_YET_PRINTING;
             j.Printing = false;
@@ -646,6 +655,47 @@ namespace evrilix.Reporting
         internal static int LlDesignerProhibitEditingObject64(int hJob, string name) => With(hJob, j => { j.Prohibited.Add("object " + name); return 0; });
         internal static int LlDesignerAddAction64(int hJob, int id, int flags, string text, string hierarchy, string tooltip, int icon, IntPtr p) =>
             With(hJob, j => { j.Strings["Action" + id] = text; return 0; });
+
+        // ---- drilldown: a preview in the host's preview control (LlAssociatePreviewControl) or in the preview window
+        // (LlPreviewDisplay, no window here) follows each relation drilldown link of its project for the first record: it asks the
+        // host to start the drilldown job (LlDrilldownJobInfo) and, when the host took it, to finalize it as its tab closes ----
+        internal static int LlAssociatePreviewControl64(int hJob, IntPtr control, int flags) => With(hJob, j => { j.PreviewControl = control; return 0; });
+        internal static int LlPreviewDisplay64(int hJob, string projectFile, string path, IntPtr wnd)
+        {
+            Job job = null; List<string> records = null;
+            int rc = With(hJob, j =>
+            {
+                string file = string.IsNullOrEmpty(path) ? PreviewFile(j, projectFile) : Path.Combine(path, Path.GetFileNameWithoutExtension(projectFile) + ".ll");
+                if (!File.Exists(file)) return (int)LlError.LL_ERR_NO_PREVIEWFILES;
+                records = File.ReadAllLines(file).Skip(2).Where(l => l != "page").ToList();
+                job = j; return 0;
+            });
+            if (rc == 0 && File.Exists(projectFile)) Drilldown(job, ReadProject(projectFile), records);
+            return rc;
+        }
+
+        private static void Drilldown(Job j, Node project, IList<string> records)
+        {
+            if (j.Callback == null || records.Count == 0) return;
+            var first = records[0].Split('\t').Select(f => f.Split(new[] { '=' }, 2)).Where(f => f.Length == 2).ToDictionary(f => f[0], f => f[1]);
+            foreach (var link in AllNodes(project).Where(n => n.Props.TryGetValue("DrillDownType", out var t) && t == "0" && n.Props.ContainsKey("ProjectFileName")).ToList())
+            {
+                Func<string, string> p = k => link.Props.TryGetValue(k, out var v) ? v : "";
+                var info = new LlDrilldownJobInfo
+                {
+                    Size = Marshal.SizeOf(typeof(LlDrilldownJobInfo)), RelationName = p("RelationID"), ParentTableName = p("ParentTableID"), TableName = p("ChildTableID"),
+                    ParentKey = p("ParentKeyField"), ChildKey = p("ChildKeyField"), KeyValue = first.TryGetValue(p("ParentKeyField"), out var key) ? key : "",
+                    ProjectFileName = p("ProjectFileName"), PreviewFileName = PreviewFile(j, p("ProjectFileName")), JobId = (int)++_nextHandle
+                };
+                foreach (var function in new[] { LlDrilldownJob.Start, LlDrilldownJob.Finalize })
+                {
+                    info.Function = (int)function;
+                    IntPtr ptr = Marshal.AllocHGlobal(info.Size);
+                    try { Marshal.StructureToPtr(info, ptr, false); if (j.Callback(ListLabel.DrilldownCallbackType, ptr, IntPtr.Zero) == 0) break; }
+                    finally { Marshal.DestroyStructure(ptr, typeof(LlDrilldownJobInfo)); Marshal.FreeHGlobal(ptr); }
+                }
+            }
+        }
 
         // ---- preview files (storage) ----
         internal const int RecordsPerPage = 40;

@@ -58,6 +58,31 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void PreviewControl_AsksForDrilldownJobs_PreviewWindowDeniesThem()
+        {
+            string project = Path.Combine(dir, "fahrten.lst"), details = Path.Combine(dir, "halte.lst");
+            var jobs = new System.Collections.Generic.List<string>();
+            using (var ll = new ListLabel { DataSource = new AdoDataProvider(Fahrten()), DataMember = "Fahrt" })
+            using (var control = new System.Windows.Forms.Control())
+            {
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(project, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                    var field = new TableFieldText(new TableLineData(new SubItemTable(new ObjectReportContainer(p.Objects).SubItems).Lines.Data).Fields) { Contents = "Fahrt.Ziel" };
+                    new DrillDownLink(field.DrillDownLinks) { RelationId = "Fahrt2Halt", ParentKeyField = "Fahrt.Kennzeichen", ChildKeyField = "Halt.Kennzeichen", ProjectFileName = details };
+                    p.Save(project);
+                }
+                ll.Core.DrilldownJob += (s, e) => jobs.Add((LlDrilldownJob)e.JobInfo.Function + " " + e.JobInfo.RelationName + "=" + e.JobInfo.KeyValue + " " + Path.GetFileName(e.JobInfo.PreviewFileName));
+                ll.Core.LlPreviewSetTempPath(dir);
+                ll.Core.LlAssociatePreviewControl(control.Handle, 1);
+                ll.Print(LlProject.List, project, LlPrintMode.Preview);
+                ll.Core.LlPreviewDisplay(project, dir, IntPtr.Zero);
+                Assert.ThrowsAny<ListLabelException>(() => ll.Core.LlPreviewDisplay(details, dir, IntPtr.Zero));   // never printed
+            }
+            Assert.Equal(new[] { "Start Fahrt2Halt=B-XY 1 halte.ll", "Finalize Fahrt2Halt=B-XY 1 halte.ll" }, jobs);
+        }
+
+        [Fact]
         public void Print_UnknownDataMember_Throws()
         {
             using (var ll = new ListLabel { DataSource = new AdoDataProvider(Fahrten()), DataMember = "Tour" })

@@ -34,9 +34,18 @@ namespace evrilix.Reporting
 
         private readonly LlCallbackHandler _callback;
 
+        /// <summary>Callback type of the engine's drilldown job (a preview asks the host to start or finalize one; LlDrilldownJobInfo).</summary>
+        internal const int DrilldownCallbackType = 0x1F1;
+
         /// <summary>Questions of the engine while it works (raised as this instance's events).</summary>
         private int OnEngineCallback(int callbackType, IntPtr parameter, IntPtr userParameter)
         {
+            if (callbackType == DrilldownCallbackType && parameter != IntPtr.Zero)
+            {
+                if (Core.IsDrilldownDenied) return 0;
+                Core.OnDrilldownJob(this, new DrilldownJobEventArgs((LlDrilldownJobInfo)System.Runtime.InteropServices.Marshal.PtrToStructure(parameter, typeof(LlDrilldownJobInfo))));
+                return 1;
+            }
             if (callbackType != LlFileNameReplacement.CallbackType || parameter == IntPtr.Zero) return 0;
             var data = (LlFileNameReplacement)System.Runtime.InteropServices.Marshal.PtrToStructure(parameter, typeof(LlFileNameReplacement));
             var e = new QueryFileNameReplacementEventArgs(data.Path, (LlItemPathReplaceFileType)data.ItemType, (LlProjectLoadType)data.LoadType);
@@ -475,7 +484,12 @@ namespace evrilix.Reporting
         public bool IsPreprocessing { get; private set; }
     }
 
-    public class DrilldownJobEventArgs : EventArgs { }
+    public class DrilldownJobEventArgs : EventArgs
+    {
+        public DrilldownJobEventArgs(LlDrilldownJobInfo jobInfo) { JobInfo = jobInfo; }
+        /// <summary>The drilldown job the engine asks for (Function: LlDrilldownJob).</summary>
+        public LlDrilldownJobInfo JobInfo { get; private set; }
+    }
     public delegate void DrilldownJobHandler(object sender, DrilldownJobEventArgs e);
 
     public class SaveFilenameEventArgs : EventArgs { public string FileName { get; set; } }
