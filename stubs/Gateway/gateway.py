@@ -245,6 +245,34 @@ def g_received(st, q):
     return [{"count": len(rows)}, rows]
 
 
+def h_task_set(st, f, b):
+    """Saves the task (geoobject of type task; Base64 fields kept as sent). The reply is zlib data behind a
+    4-character prefix, bytes as Latin-1 characters with NUL, ';' and ':' as @@1@@, @@3@@, @@4@@."""
+    import zlib
+    tasks = st.setdefault("tasks", [])
+    t = next((t for t in tasks if f.get("taskid") and t.get("taskid") == f["taskid"]), None)
+    if t is None:
+        t = {"geoobjectid": next_id(tasks, "geoobjectid")}
+        tasks.append(t)
+    t.update({k: v for k, v in f.items() if k not in ("module", "action", "user", "pwd", "nozlib")})
+    z = zlib.compress(text(**{"return": -1, "reason": "", "id": t["geoobjectid"]}).encode()).decode("latin-1")
+    return ("ZLIB" + z.replace("\0", "@@1@@").replace(";", "@@3@@").replace(":", "@@4@@")).encode("latin-1")
+
+
+def h_geoobject_list(st, f, b):
+    ts = [t for t in st.get("tasks", []) if f.get("type") in (None, "task")]
+    r = {"return": -1, "anzahl": len(ts)}
+    r.update(("geoobjectid%d" % i, t["geoobjectid"]) for i, t in enumerate(ts, 1))
+    return text(**r)
+
+
+def h_geoobject_delete(st, f, b):
+    ids = (f.get("geoobjectid") or "").split(",")
+    n = len(st.get("tasks", []))
+    st["tasks"] = [t for t in st.get("tasks", []) if t["geoobjectid"] not in ids]
+    return text(**{"return": -1, "reason": "", "anzahl": n - len(st["tasks"])})
+
+
 # ---- non-form endpoints, chosen by the URL path ----
 def p_drivercard(st, q, b):
     if q.get("user") != st["account"] or q.get("password") != st["key"]:

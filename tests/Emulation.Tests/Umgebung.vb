@@ -57,12 +57,12 @@ Public Class Umgebung
     End Function
 
     ''' <summary>Schreibt TALNOTIX_EMU_name.xml und lädt die Emulation nr wie der Dienst.</summary>
-    Public Sub Lade(nr As String, name As String)
+    Public Sub Lade(nr As String, name As String, Optional einstellungen As String = "")
         File.WriteAllText(Path.Combine(P("cfg"), "TALNOTIX_EMU_" & name & ".xml"),
             "<Emulation><dir_to_gps>" & P("ToGPS") & "</dir_to_gps><dir_to_emu>" & P("ToEmu") & "</dir_to_emu><dir_log>" & P("Log") &
             "</dir_log><dir_archiv_success>" & P("Success") & "</dir_archiv_success><dir_archiv_error>" & P("Error") &
             "</dir_archiv_error><active_log>1</active_log><active_archiv_success>1</active_archiv_success><active_archiv_error>1</active_archiv_error>" &
-            "<Positionwatcher_interval>60000</Positionwatcher_interval><Fmswatcher_interval>5</Fmswatcher_interval><Status_interval>5</Status_interval></Emulation>")
+            "<Positionwatcher_interval>60000</Positionwatcher_interval><Fmswatcher_interval>5</Fmswatcher_interval><Status_interval>5</Status_interval>" & einstellungen & "</Emulation>")
         User.emulation = nr
         Dim list As New List(Of IEmulation)
         Assert.True(pusf_fill_emulationlist(User, New FileExceptionList, pusf_get_ApplianceList(User), list))

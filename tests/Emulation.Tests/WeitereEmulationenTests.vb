@@ -139,4 +139,49 @@ Public Class WeitereEmulationenTests
             Assert.Equal({"1", "1"}, st("statuschanges").Select(Function(s) s("extensions")("read").ToString))
         End Using
     End Sub
+
+    Private Shared Function Zuordnung(typ As String, ParamArray paare() As String) As String
+        Return "<IndividualAssignTotal><AssignList><IndividualAssignListType><Type>" & typ & "</Type><IndividualAssignList>" &
+            String.Concat(paare.Select(Function(p) "<IndividualAssign><Emulation>" & p.Split("="c)(0) & "</Emulation><TaltaBex>" & p.Split("="c)(1) & "</TaltaBex></IndividualAssign>")) &
+            "</IndividualAssignList><Text_template>Halt {Ort}</Text_template><CSV_Column_List>" & String.Concat(paare.Select(Function(p) "<string>" & p.Split("="c)(0) & "</string>")) &
+            "</CSV_Column_List></IndividualAssignListType></AssignList></IndividualAssignTotal>"
+    End Function
+
+    <Fact>
+    Public Sub Individual_CSV_werden_Touren_und_Aufgaben_und_alte_Aufgaben_fallen_weg()
+        Using u As New Umgebung(Zwei & ",""tasks"":[{""geoobjectid"":""77"",""name"":""alt""}]}")
+            Dim cfg = u.P("cfg")
+            File.WriteAllText(Path.Combine(cfg, "TALNOTIX_EMU_Individual_Type.xml"), "<ArrayOfEmulation_type><emulation_type><number>1</number><name>Touren</name><selected>true</selected></emulation_type>" &
+                "<emulation_type><number>2</number><name>Aufgaben</name><selected>true</selected></emulation_type></ArrayOfEmulation_type>")
+            File.WriteAllText(Path.Combine(cfg, "TALNOTIX_EMU_Individual_AssignList_Tour.xml"), Zuordnung("1", "Tour=TourID", "Fahrzeug=DeviceID", "Station=StationID", "Strasse=street", "Ort=city", "Termin=due"))
+            File.WriteAllText(Path.Combine(cfg, "TALNOTIX_EMU_Individual_AssignList_Task.xml"), Zuordnung("2", "Nr=uniqueid", "Name=name", "Ort=city", "Lat=lat", "Lon=lon"))
+            Directory.CreateDirectory(Path.Combine(u.P("ToGPS"), "Touren"))
+            Directory.CreateDirectory(Path.Combine(u.P("ToGPS"), "Aufgaben"))
+            File.WriteAllText(Path.Combine(u.P("ToGPS"), "Touren", "t1.csv"), "Tour;Fahrzeug;Station;Strasse;Ort;Termin" & vbCrLf & "T1;11;S1;Ring 1;Hamburg;16.12.2026 08:00" & vbCrLf & "T1;11;S2;Weg 2;Bremen;16.12.2026 10:00" & vbCrLf)
+            File.WriteAllText(Path.Combine(u.P("ToGPS"), "Touren", "t2.csv"), "Tour;Station;Ort;Termin" & vbCrLf & "T2;S3;Kiel;16.12.2026 09:00" & vbCrLf)
+            File.WriteAllText(Path.Combine(u.P("ToGPS"), "Touren", "kaputt.csv"), "Tour;Station;Termin" & vbCrLf & "T3;S4;morgen" & vbCrLf)
+            File.WriteAllText(Path.Combine(u.P("ToGPS"), "Aufgaben", "a.csv"), "Nr;Name;Ort;Lat;Lon" & vbCrLf & "A1;Kunde Eins;Hamburg;5333.0000;00959.0000" & vbCrLf & "A2;Kunde Zwei;Kiel;5419.0000;01008.0000" & vbCrLf)
+            u.Lade("99", "Individual", "<AutomaticJobDelete>true</AutomaticJobDelete><AutomaticJobDeleteTime>" & Now.Hour & "</AutomaticJobDeleteTime>")
+            u.Starte("pus_Status")
+            Assert.True(u.Warte(Function() Not u.State()("tasks").Any), u.Protokoll())
+            ' task_set.request liest das Konto aus der festen Kontodatei, nicht aus der Emulation.
+            Dim konto = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "TaltaBex GmbH", "TALNOTIX.Service.NET", "TALNOTIX_account.xml")
+            Dim alt As String = If(File.Exists(konto), File.ReadAllText(konto), Nothing)
+            Directory.CreateDirectory(Path.GetDirectoryName(konto))
+            File.WriteAllText(konto, "<Account><account>1234</account><key>geheim</key><url_www>" & u.User.url_www & "</url_www></Account>")
+            Try
+                u.Starte("pus_Filewatcher")
+                Assert.True(u.Warte(Function() u.State()("tasks").Count = 2))
+            Finally
+                If alt Is Nothing Then File.Delete(konto) Else File.WriteAllText(konto, alt)
+            End Try
+
+            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 3 AndAlso Directory.GetFiles(Path.Combine(u.P("ToGPS"), "Touren")).Select(Function(f) Path.GetFileName(f)).SequenceEqual({"GPS_1_kaputt.csv"})), u.Protokoll())
+            Dim st = u.State()
+            Assert.Equal({"T1 11 tour/send", "T2  tour/save"}, st("jobs").Select(Function(j) j("name").ToString & " " & j("deviceid")?.ToString & " " & j("action").ToString).OrderBy(Function(s) s))
+            Assert.Contains("<StationID>S2</StationID>", st("jobs").Single(Function(j) j("name").ToString = "T1")("gpxpackage").ToString)
+            Dim namen = st("tasks").Select(Function(t) Text.Encoding.UTF8.GetString(Convert.FromBase64String(t("name").ToString)) & " " & t("lat").ToString)
+            Assert.Equal({"Kunde Eins 5333.0000", "Kunde Zwei 5419.0000"}, namen)
+        End Using
+    End Sub
 End Class
