@@ -184,4 +184,25 @@ Public Class WeitereEmulationenTests
             Assert.Equal({"Kunde Eins 5333.0000", "Kunde Zwei 5419.0000"}, namen)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' task/set-Antworten laufen durch prsf_apiUnzip, das die zlib-Bytes je ein Zeichen über Encoding.Default
+    ''' trägt: das hält nur mit einer Ein-Byte-Codepage, unter Mono durch LC_CTYPE=de_DE.ISO-8859-1 beim Start
+    ''' (Encoding.Default wird Windows-1252). Darum läuft der Aufruf in einem eigenen Prozess mit dieser Einstellung.
+    ''' </summary>
+    <Fact>
+    Public Sub TaskSet_Antwort_wird_mit_Einbyte_Codepage_entpackt()
+        Using u As New Umgebung(Zwei & "}")
+            Dim skript = "var s = new GallaFen.Send(); s.module = ""task""; s.action = ""set""; s.user = ""1234""; s.pwd = ""geheim""; s.name = ""QQ=="";" &
+                "print(GallaFen.GlobalFunctions.prsf_apiUnzip(GallaFen.GlobalFunctions.pusf_send(""" & u.User.url_www & """, s)));"
+            Dim psi As New ProcessStartInfo("csharp", "-r:""" & GetType(Account).Assembly.Location & """ -e '" & skript & "'") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+            psi.EnvironmentVariables("LC_CTYPE") = "de_DE.ISO-8859-1"
+            Using p = Process.Start(psi)
+                Dim ausgabe = p.StandardOutput.ReadToEnd()
+                p.WaitForExit()
+                Assert.Equal("return:=-1;reason:=;id:=1", ausgabe.Trim())
+            End Using
+            Assert.Equal("QQ==", u.State()("tasks")(0)("name").ToString)
+        End Using
+    End Sub
 End Class
