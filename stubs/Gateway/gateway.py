@@ -143,7 +143,7 @@ def h_message_list(st, f, b):
           and (f.get("newonly") != "1" or m.get("read", "0") == "0")][:int(f.get("maxcount") or 1000)]
     r = {"return": -1, "anzahl": len(ms), "anz2": len(ms)}
     for i, m in enumerate(ms, 1):
-        r["id%d" % i], r["daten%d" % i] = m["id"], "utf8" + m.get("data", "")
+        r["id%d" % i], r["daten%d" % i] = m["id"], "utf8\r\n" + m.get("data", "")  # text after a CRLF, as in the REST list
         r["ts%d" % i], r["gel%d" % i] = m.get("ts", now()), m.get("read", "0")
     return text(**r) + ";ende:="
 

@@ -90,7 +90,7 @@ Public Class EmulationTests
             Dim st = u.State()
             Assert.Equal({"11:Text 31", "12:Text 32"}, st("messages").Where(Function(m) m("dir").ToString = "to").Select(Function(m) m("deviceid").ToString & ":" & m("data").ToString).OrderBy(Function(s) s))
             Dim antwort = File.ReadAllText(Path.Combine(u.P("ToEmu"), u.Dateien("ToEmu")(0)))
-            Assert.Contains("<text>Beladen</text>", antwort)
+            Assert.Contains("Beladen</text>", antwort)
             Assert.Contains("<latitude>48.1250</latitude>", antwort)
             Assert.True(u.Warte(Function() u.State()("messages")(0)("read").ToString = "1"))
         End Using

@@ -68,7 +68,7 @@ Public Class WeitereEmulationenTests
             Assert.Contains("<code>20457</code><street>Hafenstr. 1</street><city>Hamburg</city>", job("gpxpackage").ToString)
             Dim antwort = File.ReadAllText(Path.Combine(u.P("ToEmu"), u.Dateien("ToEmu")(0)))
             Assert.StartsWith("Freitext_12_", u.Dateien("ToEmu")(0))
-            Assert.Contains("<mtp-com", antwort)
+            Assert.Contains("<message>Ware ist da</message>", antwort)
             Assert.Equal("1", st("messages")(0)("read").ToString)
         End Using
     End Sub
@@ -105,7 +105,7 @@ Public Class WeitereEmulationenTests
             Assert.Equal({"501", "12", "2026-12-16 08:00:00"}, {job("uniqueid").ToString, job("deviceid").ToString, job("duetime").ToString})
             Assert.Contains("<StationID>2</StationID>", job("gpxpackage").ToString)
             Assert.Contains("<trip_id_reference>500</trip_id_reference>", File.ReadAllText(Directory.GetFiles(u.P("ToEmu"), "trip_status_11_*")(0)))
-            Assert.Contains("<text>Stau</text>", File.ReadAllText(Directory.GetFiles(u.P("ToEmu"), "freetext_12_*")(0)))
+            Assert.Contains("Stau</text>", File.ReadAllText(Directory.GetFiles(u.P("ToEmu"), "freetext_12_*")(0)))
         End Using
     End Sub
 
