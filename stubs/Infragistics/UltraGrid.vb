@@ -728,6 +728,10 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
 
         Protected Overrides Sub OnUserAddedRow(ByVal e As DataGridViewRowEventArgs)
+            ' Mono moves onto the add-row when the bound list got an item from code (BindingSource.AddNew)
+            ' before the grid made its row; that item is the new one, so no second item is added.
+            Dim bound = TryCast(MyBase.DataSource, IList)
+            If bound IsNot Nothing AndAlso bound.Count >= MyBase.Rows.Count Then Return
             MyBase.OnUserAddedRow(e)
             Dim idx = e.Row.Index - 1
             If idx >= 0 Then RaiseEvent AfterRowInsert(Me, New RowEventArgs(RowOf(MyBase.Rows(idx))))

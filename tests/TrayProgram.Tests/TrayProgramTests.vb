@@ -194,3 +194,30 @@ Public Class TrayProgramTests
         File.Delete(logfile)
     End Sub
 End Class
+
+''' <summary>Rules and error paths of the forms, beyond the jobs.</summary>
+Public Class TrayFormRuleTests
+    Implements IClassFixture(Of Tray)
+
+    Private ReadOnly _tray As Tray
+
+    Public Sub New(ByVal tray As Tray)
+        _tray = tray
+    End Sub
+
+    <Fact>
+    Public Sub AccountForm_FirstFileExceptionInAnEmptyList_AddsOneRow()
+        _tray.WriteAccount("0")
+        File.Delete(Path.Combine(Tray.Cfg, "TALNOTIX_file_exceptions.xml"))
+        Dim run = Ui.Run(Sub(u)
+                             Dim s = Ui.StartProgram()
+                             Ui.Click(s, "btn_config")
+                             Dim f = Ui.Open(Of frm_TALNOTIX_Account)()
+                             Ui.Get_(Of Object)(f, "utpc_Files").Tab.Selected = True
+                             Ui.Pump()
+                             Ui.Click(f, "upb_new")
+                             Assert.Equal(1, Start.cls_GPS.FileExceptions.List.Count)
+                         End Sub)
+        Assert.Empty(run.Seen)
+    End Sub
+End Class
