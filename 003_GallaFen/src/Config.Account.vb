@@ -70,6 +70,10 @@ Imports System.Xml.Serialization
     ''' Address of the REST list of received messages (ReceivedMessagesGet, Winsped); the query follows it.
     ''' </summary>
     Public Property url_received As String = "https://api.service.example/v1/dataoverip/message/list/received?"
+    ''' <summary>
+    ''' Address of the version service of the update (pusf_talnotix: currentversion.php, currentversionset.php follow it).
+    ''' </summary>
+    Public Property url_version As String = "http://version.service.example/TALNOTIX/"
     Public Property url_ddd() As String
         Get
             Return _url_ddd

@@ -2230,7 +2230,7 @@ Public Class GlobalFunctions
         Dim webclient = New Dictionary(Of String, String)
         Try
             If _talnotix Is Nothing Then
-                url = "http://version.service.example/TALNOTIX/currentversion.php"
+                url = user.url_version & "currentversion.php"
             Else
                 With Talnotix1
                     webclient.Add("version", .ftp_version)
@@ -2238,10 +2238,10 @@ Public Class GlobalFunctions
                     webclient.Add("url", .ftp_url)
                     webclient.Add("username", .ftp_user)
                     webclient.Add("password", .ftp_key)
-                    url = "http://version.service.example/TALNOTIX/currentversionset.php?"
+                    url = user.url_version & "currentversionset.php?"
                 End With
             End If
-            result = prsf_GetData(user.url_www, webclient)
+            result = prsf_GetData(url, webclient)
             Dim o As Newtonsoft.Json.Linq.JObject
             If Not result Is Nothing Then
                 o = Newtonsoft.Json.Linq.JObject.Parse(result)

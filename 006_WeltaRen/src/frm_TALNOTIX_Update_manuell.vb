@@ -74,7 +74,7 @@ Public Class frm_TALNOTIX_Update_manuell
 
         Dim ftp_client = New FTP(_update.ftp_url, _update.ftp_user, _update.ftp_key)
         ' Start the ASynchronous Work processing
-        Dim file_list As String = ftp_client.Dir(_update.version, 2)
+        Dim file_list As String = ftp_client.Dir(_update.ftp_version, 2)
         Dim result As Boolean
         Dim files As String() = file_list.Split(New String() {";"}, StringSplitOptions.RemoveEmptyEntries)
         Dim percent As Integer = CInt(100 / files.Count)
@@ -98,7 +98,7 @@ Public Class frm_TALNOTIX_Update_manuell
                     If ziel_pfad Is Nothing Then
                         file_error = 1
                     Else
-                        result = ftp_client.Download(Path.Combine(_update.version, file_name), ziel_pfad)
+                        result = ftp_client.Download(Path.Combine(_update.ftp_version, file_name), ziel_pfad)
                         If result = False Then
                             file_error = 1
                         End If
@@ -145,6 +145,7 @@ Public Class frm_TALNOTIX_Update_manuell
     Private Sub frm_TALNOTIX_Update_manuell_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         Try
+            cls_GPS.puf_load_account()
 
             cls_GPS.TALNOTIXUpdater = pusf_default_Deserialisieren(Of Updater)(Path.Combine(_path_xml, "TALNOTIX_updater.xml"), cls_GPS.TALNOTIXUpdater)
 
