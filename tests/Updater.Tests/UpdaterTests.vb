@@ -30,6 +30,7 @@ Public Class UpdaterTests
             Dim dienste = u.DienstProzesse()
             u.WarteAuf("Es ist ein Update vorhanden.")
             u.Klick("Updaten")
+            u.WarteAuf("kaputt.dat") ' Fortschritt: die zuletzt geladene Datei
             Dim fehler = u.Meldung()
             Assert.Contains("Fehler bei File(s): ..\ausserhalb.txt; kaputt.dat;", fehler)
             Assert.Contains("Das Update wurde ausgeführt.", u.Meldung())
