@@ -95,11 +95,14 @@ Public Class TrayProgramTests
                             Ui.Click(f, "upb_save")
                             Assert.Contains("<MaxFileSize>300</MaxFileSize>", File.ReadAllText(Cfg("TALNOTIX_account.xml")))
                             Assert.Contains("<extension>txt</extension>", File.ReadAllText(Cfg("TALNOTIX_file_exceptions.xml")))
+                            ' The emulation button opens the Emulation form, modally.
+                            Ui.Click(f, "BtnEmu")
                             ' Schließen after the save starts the service starter and uploads the configuration files.
                             Ui.Click(f, "upb_Abbrechen")
                             Assert.True(Ui.WaitFor(Function() Not MyForms.IsFormLoaded("frm_TALNOTIX_Account")))
                         End Sub)
         Assert.Contains("Das Feld darf nicht leer sein.", run.Seen)
+        Assert.Contains("frm_TALNOTIX_Emulation", run.Seen)
         Dim gw = _tray.GatewayState()
         Assert.Contains("1234_TALNOTIX_account.xml", gw)
         Assert.Contains("dataoverip", gw)
@@ -219,5 +222,45 @@ Public Class TrayFormRuleTests
                              Assert.Equal(1, Start.cls_GPS.FileExceptions.List.Count)
                          End Sub)
         Assert.Empty(run.Seen)
+    End Sub
+
+    <Fact>
+    Public Sub AccountForm_ClosedWithoutSaving_StartsAndUploadsNothing()
+        _tray.WriteAccount("0")
+        Dim before = _tray.GatewayState().Split({"dataoverip"}, StringSplitOptions.None).Length
+        Ui.Run(Sub(u)
+                   Dim s = Ui.StartProgram()
+                   Ui.Click(s, "btn_config")
+                   Ui.Click(Ui.Open(Of frm_TALNOTIX_Account)(), "upb_Abbrechen")
+                   Assert.False(MyForms.IsFormLoaded("frm_TALNOTIX_Account"))
+               End Sub)
+        Assert.Equal(before, _tray.GatewayState().Split({"dataoverip"}, StringSplitOptions.None).Length)
+    End Sub
+
+    <Fact>
+    Public Sub DeviceList_DropBesideTheCards_CopiesNothing()
+        _tray.WriteAccount("0")
+        Dim file = Path.Combine(_tray.Work, "daneben.txt")
+        IO.File.WriteAllText(file, "x")
+        Dim run = Ui.Run(Sub(u)
+                             Dim s = Ui.StartProgram()
+                             Ui.Click(s, "btn_devices")
+                             Dim f = Ui.Open(Of frm_TALNOTIX_devices_dock)()
+                             Dim grid = Ui.Get_(Of Infragistics.Win.UltraWinGrid.UltraGrid)(f, "udg_devices")
+                             Dim p = grid.PointToScreen(New System.Drawing.Point(grid.Width \ 2, grid.Height - 5))
+                             Ui.Raise(f, "udg_devices_DragDrop", New DragEventArgs(New DataObject(DataFormats.FileDrop, {file}), 0, p.X, p.Y, DragDropEffects.Copy, DragDropEffects.Copy))
+                         End Sub)
+        Assert.Contains("Die Datei wurde nicht übertragen, da sie nicht auf ein Device gezogen wurde.", run.Seen)
+        Assert.False(Directory.GetFiles(Path.Combine(_tray.Work, "daten", "TALNOTIX"), "daneben.txt", SearchOption.AllDirectories).Any())
+    End Sub
+
+    <Fact>
+    Public Sub Balloon_OfAnEmulationWithoutMailForm_OpensNothing()
+        _tray.WriteAccount("2")
+        Ui.Run(Sub(u)
+                   Dim s = Ui.StartProgram()
+                   Ui.Raise(s, "nfi_TALNOTIX_BalloonTipClicked", EventArgs.Empty)
+                   Assert.False(MyForms.IsFormLoaded("frm_TALNOTIX_Email"))
+               End Sub)
     End Sub
 End Class
