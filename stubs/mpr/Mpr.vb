@@ -1,6 +1,6 @@
 ' Stand-in for the Windows network library mpr.dll (WNetGetConnectionA), which Mono cannot load.
-' A mapped network drive "Z:" is looked for as a network mount on /mnt/z in /proc/mounts
-' (cifs, smb3 or nfs); its source //server/share is returned as \\server\share.
+' A mapped network drive "Z:" is looked for in /proc/mounts as a share mounted on /mnt/z (source
+' //server/share, as cifs mounts it); the source is returned as \\server\share.
 Public Module mpr
     Private Const ERROR_MORE_DATA As Integer = 234
     Private Const ERROR_NOT_CONNECTED As Integer = 2250
@@ -9,7 +9,7 @@ Public Module mpr
         Dim mountpoint As String = "/mnt/" & lpszLocalName.TrimEnd(":"c).ToLowerInvariant()
         For Each line As String In IO.File.ReadAllLines("/proc/mounts")
             Dim f() As String = line.Split(" "c)
-            If f.Length > 2 AndAlso f(1) = mountpoint AndAlso (f(2).StartsWith("cifs") OrElse f(2).StartsWith("smb") OrElse f(2).StartsWith("nfs")) Then
+            If f.Length > 2 AndAlso f(1) = mountpoint AndAlso f(0).StartsWith("//") Then
                 Dim unc As String = f(0).Replace("/", "\")
                 If unc.Length + 1 > cbRemoteName Then
                     cbRemoteName = unc.Length + 1
