@@ -732,7 +732,13 @@ Namespace Infragistics.Win.UltraWinGrid
             ' before the grid made its row; that item is the new one, so no second item is added.
             Dim bound = TryCast(MyBase.DataSource, IList)
             If bound IsNot Nothing AndAlso bound.Count >= MyBase.Rows.Count Then Return
-            MyBase.OnUserAddedRow(e)
+            ' Mono's own handling of a bound add-row fails (its row removal reads past the cells), so the
+            ' item is added through the binding here.
+            If bound IsNot Nothing Then
+                CType(BindingContext(MyBase.DataSource, MyBase.DataMember), CurrencyManager).AddNew()
+            Else
+                MyBase.OnUserAddedRow(e)
+            End If
             Dim idx = e.Row.Index - 1
             If idx >= 0 Then RaiseEvent AfterRowInsert(Me, New RowEventArgs(RowOf(MyBase.Rows(idx))))
         End Sub

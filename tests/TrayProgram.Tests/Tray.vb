@@ -88,9 +88,13 @@ Public Class Tray
             "<FileExceptions><order>1</order><extension>pdf</extension><filename>*</filename><destinationpath>" & Work & "/pdf</destinationpath><movecopy>copy</movecopy><devicename>0</devicename></FileExceptions>" &
             "<FileExceptions><order>2</order><extension>csv</extension><filename>auftrag*</filename><destinationpath>" & Work & "/csv</destinationpath><movecopy>move</movecopy><devicename>1</devicename></FileExceptions></FileExceptionList>")
         Dim emu = Path.Combine(Work, "emu")
-        File.WriteAllText(Path.Combine(Cfg, "TALNOTIX_EMU_CLogistic.xml"), "<?xml version=""1.0""?><Emulation><dir_to_gps>" & emu & "/ToGPS</dir_to_gps>" &
-            "<dir_to_emu>" & emu & "/ToEmu</dir_to_emu><dir_db>" & emu & "/DB</dir_db><dir_log>" & emu & "/Log</dir_log>" &
-            "<dir_archiv_success>" & emu & "/Success</dir_archiv_success><dir_archiv_error>" & emu & "/Error</dir_archiv_error></Emulation>")
+        ' Both emulations the tests use watch one error folder: the icon threads of earlier starts run on
+        ' in the test process, and one on an empty folder resets the error state every second.
+        For Each name In {"CLogistic", "NorviFen"}
+            File.WriteAllText(Path.Combine(Cfg, "TALNOTIX_EMU_" & name & ".xml"), "<?xml version=""1.0""?><Emulation><dir_to_gps>" & emu & "/ToGPS</dir_to_gps>" &
+                "<dir_to_emu>" & emu & "/ToEmu</dir_to_emu><dir_db>" & emu & "/DB</dir_db><dir_log>" & emu & "/Log</dir_log>" &
+                "<dir_archiv_success>" & emu & "/Success</dir_archiv_success><dir_archiv_error>" & emu & "/Error</dir_archiv_error></Emulation>")
+        Next
     End Sub
 
     ''' <summary>The gateway stand-in's state as JSON text.</summary>

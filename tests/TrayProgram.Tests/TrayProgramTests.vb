@@ -225,6 +225,28 @@ Public Class TrayFormRuleTests
     End Sub
 
     <Fact>
+    Public Sub AccountForm_EnterInANewRule_MovesToAnotherNewRule()
+        _tray.WriteAccount("0")
+        Dim run = Ui.Run(Sub(u)
+                             Dim s = Ui.StartProgram()
+                             Ui.Click(s, "btn_config")
+                             Dim f = Ui.Open(Of frm_TALNOTIX_Account)()
+                             Ui.Get_(Of Object)(f, "utpc_Files").Tab.Selected = True
+                             Ui.Pump()
+                             Dim grid As DataGridView = Ui.Get_(Of Infragistics.Win.UltraWinGrid.UltraGrid)(f, "udg_Data")
+                             Ui.Click(f, "upb_new")
+                             grid.CurrentCell = grid.Rows(2).Cells(1)
+                             grid.BeginEdit(True)
+                             grid.CurrentCell.Value = "txt"
+                             grid.EndEdit()
+                             GetType(DataGridView).GetMethod("ProcessDataGridViewKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New KeyEventArgs(Keys.Enter)})
+                             Ui.Pump()
+                             Assert.Equal(4, Start.cls_GPS.FileExceptions.List.Count)
+                         End Sub)
+        Assert.Empty(run.Seen)
+    End Sub
+
+    <Fact>
     Public Sub AccountForm_ClosedWithoutSaving_StartsAndUploadsNothing()
         _tray.WriteAccount("0")
         Dim before = _tray.GatewayState().Split({"dataoverip"}, StringSplitOptions.None).Length
