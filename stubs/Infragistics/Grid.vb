@@ -418,6 +418,8 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
         Default Public ReadOnly Property Item(ByVal index As Integer) As UltraGridBand
             Get
+                ' An unbound grid still has its root band (no columns yet).
+                If index = 0 AndAlso _list.Count = 0 Then Return _layout.EnsureBand(0, "")
                 Return _list(index)
             End Get
         End Property

@@ -343,11 +343,13 @@ Namespace Infragistics.Win.UltraWinGrid
                     _binding = False
                 End Try
                 SyncLayout()
-                InitializeAllRows(False)
+                ' As in the grid stood in for, the bound rows are initialized when they are first shown.
+                _initPending = True
             End Set
         End Property
 
         Private _list As IBindingList
+        Private _initPending As Boolean
 
         ''' <summary>After a change of the list (once the DataGridView has shown it) the rows are initialized again.</summary>
         Private Sub List_ListChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs)
@@ -823,6 +825,10 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
             Dim selected = _layout.Override.SelectedRowAppearance.ForeColor
             If selected <> Color.Empty AndAlso DefaultCellStyle.SelectionForeColor <> selected Then DefaultCellStyle.SelectionForeColor = selected
+            If _initPending Then
+                _initPending = False
+                InitializeAllRows(False)
+            End If
             MyBase.OnPaint(e)
         End Sub
 
