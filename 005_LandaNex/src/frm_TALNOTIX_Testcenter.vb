@@ -59,9 +59,9 @@ Public Class frm_TALNOTIX_Testcenter
                     ' job request later sends as pwd.
                     .key = pusf_Md5(ute_password.Text)
                     .zip = "1"
-                    .url_live = "https://live.api.example/?"
-                    .url_www = "https://talnotix.api.example/?"
-                    .dir_talnotix = "C:\TALNOTIX\"
+                    .url_live = My.Settings.TestcenterUrlLive
+                    .url_www = My.Settings.TestcenterUrlWww
+                    .dir_talnotix = My.Settings.TestcenterDirTalnotix
                 End With
             End If
             ' The device list must be loaded before TALNOTIX is created, because TALNOTIX gets the same
@@ -88,6 +88,7 @@ Public Class frm_TALNOTIX_Testcenter
                 .to = Now
                 .limit = 1000
             End With
+            udg_result.DataSource = pusf_get_filelist(cls_account)
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
@@ -162,17 +163,17 @@ Public Class frm_TALNOTIX_Testcenter
 
     Private Sub upb_PTV_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles upb_PTV.Click
         Dim cls_PTV As New PTV.cls_PTV(cls_account, Nothing, Nothing)
-        cls_PTV.prs_Tour_XML_Template_Create("C:\temp\test.bcr", Nothing)
+        cls_PTV.prs_Tour_XML_Template_Create(IO.Path.Combine(My.Settings.TestcenterDirTemp, "test.bcr"), Nothing)
     End Sub
 
     Private Sub UltraButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UltraButton2.Click
         Dim cls_Individual As New Individual.cls_Individual(cls_account, Nothing, Nothing)
         Dim cls_IndivAssignTask As New IndividualAssignTotal
-        cls_IndivAssignTask = pusf_default_Deserialisieren("C:\ProgramData\Example Telematik GmbH\TALNOTIX.Service.NET\TALNOTIX_EMU_Individual_AssignList_Task.xml", cls_IndivAssignTask)
+        cls_IndivAssignTask = pusf_default_Deserialisieren(IO.Path.Combine(Start.cls_GPS.User.dir_config, "TALNOTIX_EMU_Individual_AssignList_Task.xml"), cls_IndivAssignTask)
         cls_Individual.cls_IndividualAssignTask = cls_IndivAssignTask
         cls_Individual.Coordinate_format = "1"
         cls_Individual.Coordinate_delimiter = vbNullString
-        cls_Individual.puss_send_task("C:\temp\KDRTest2.csv")
+        cls_Individual.puss_send_task(IO.Path.Combine(My.Settings.TestcenterDirTemp, "KDRTest2.csv"))
     End Sub
 
     Private Sub UltraButton3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UltraButton3.Click
@@ -211,8 +212,8 @@ Public Class frm_TALNOTIX_Testcenter
             ' The default folders are set only when the emulation config gives no target folder,
             ' and dir_to_gps is set only in this branch.
             If .dir_to_emu = vbNullString Then
-                .dir_to_emu = "C:\Support\Example Telematik GmbH\EMU\In"      'Verzeichnis, wohin die MGR-Datei geschrieben werden soll
-                .dir_to_gps = "C:\Support\Example Telematik GmbH\EMU\Out"
+                .dir_to_emu = IO.Path.Combine(My.Settings.TestcenterDirSupport, "In")      'Verzeichnis, wohin die MGR-Datei geschrieben werden soll
+                .dir_to_gps = IO.Path.Combine(My.Settings.TestcenterDirSupport, "Out")
             End If
         End With
         Dim fi_winsepd As New IO.FileInfo(IO.Path.Combine(cls_Winsped.cls_EMU.dir_to_gps, "OUT_20220920114655.TXT"))
@@ -291,7 +292,7 @@ Public Class frm_TALNOTIX_Testcenter
                                 ' file already exists, the loop waits a second and builds the name
                                 ' again, so an existing attachment is never overwritten.
                                 Do
-                                    File_Name_Buf = "C:\Tmp\Anhang" & GetDateTimeLongAsStringWithoutCharacter(DateOrTime.OnlyTime) & "_" & cls_Send_Job_list.jobid & ".jpg"
+                                    File_Name_Buf = IO.Path.Combine(My.Settings.TestcenterDirTemp, "Anhang") & GetDateTimeLongAsStringWithoutCharacter(DateOrTime.OnlyTime) & "_" & cls_Send_Job_list.jobid & ".jpg"
                                     If System.IO.File.Exists(File_Name_Buf) Then
                                         System.Threading.Thread.Sleep(1000)
                                         Continue Do

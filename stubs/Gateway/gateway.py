@@ -107,6 +107,11 @@ def h_talnotix_list_talnotix(st, f, b):
     return out
 
 
+def h_talnotix_list(st, f, b):
+    # pusf_get_filelist: mode = isread filter ("0" unread, "1" read)
+    return h_talnotix_list_talnotix(st, dict(f, isread=f.get("mode")), b)
+
+
 def h_talnotix_get(st, f, b):
     x = [x for x in st["files"] if str(x["id"]) == f.get("dataid")]
     return x[0].get("data", "").encode() if x else text(**{"return": 0, "reason": "Datei unbekannt"})
@@ -167,6 +172,10 @@ h_tour_save = h_job_save = h_tour_send
 
 
 def h_job_list(st, f, b):
+    if f.get("uniqueid") is None and f.get("deviceid"):
+        # without uniqueid: the device's jobs (up to count) as jobid1..n
+        j = [j for j in st["jobs"] if j.get("deviceid") == f["deviceid"]][:int(f.get("count") or 100)]
+        return text(**dict({"return": -1}, **{"jobid%d" % i: x["jobid"] for i, x in enumerate(j, 1)}))
     j = [j for j in st["jobs"] if j.get("uniqueid") == f.get("uniqueid")]
     return text(**{"return": -1, "jobid1": j[-1]["jobid"] if j else ""})
 
