@@ -1,0 +1,72 @@
+Imports System.Configuration
+
+''' <summary>Das Testcenter, geöffnet wie sein Knopf im Kontoformular es öffnet, gegen den Gateway-Stand-in.</summary>
+Public Class TestcenterTests
+
+    Private Shared Function T(Of X)(f As Form, name As String) As X
+        Return CType(Programm.Feld(f, name), X)
+    End Function
+
+    ' Die Einstellungen des Programms (App.config zeigt auf 127.0.0.1:8080) auf diesen Testlauf richten.
+    Private Shared Sub Einstellung(name As String, wert As String)
+        Dim t = GetType(Start).Assembly.GetType("LandaNex.My.MySettings")
+        CType(t.GetProperty("Default", Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), SettingsBase)(name) = wert
+    End Sub
+
+    <Fact>
+    Public Sub Laden_Position_Dateiliste_gelesen_Download_und_Auftragsanhaenge()
+        Dim md5 = GlobalFunctions.pusf_Md5("kennwort")
+        Dim anhang = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("JPEG"))
+        Using pr As New Programm("{""key"": """ & md5 & """, ""devices"": [{""id"": ""100"", ""name"": ""LKW 1"", ""lat"": ""5230.5000"", ""lon"": ""01322.2500""}, {""id"": ""102186"", ""name"": ""LKW 2""}]," &
+                                 """files"": [{""id"": ""1"", ""deviceid"": ""100"", ""filename"": ""auftrag.txt"", ""data"": ""Hallo"", ""read"": ""0""}, {""id"": ""2"", ""deviceid"": ""100"", ""filename"": ""tour.txt"", ""data"": ""Welt"", ""read"": ""0""}]," &
+                                 """jobs"": [{""jobid"": ""7"", ""deviceid"": ""102186""}], ""statuschanges"": [{""jobid"": ""7"", ""deviceid"": ""102186"", ""name"": ""erledigt"", ""time"": ""2026-12-15 10:00:00"", ""extensions"": {""jobstatusid"": ""1"", ""read"": ""0"", ""data"": """ & anhang & """}}]}", md5)
+            Einstellung("TestcenterUrlWww", pr.Url & "?")
+            Einstellung("TestcenterUrlLive", pr.Url & "?")
+            Einstellung("TestcenterDirTalnotix", pr.P("TALNOTIX"))
+            Einstellung("TestcenterDirTemp", pr.P("temp"))
+            Directory.CreateDirectory(pr.P("temp"))
+            Directory.CreateDirectory(pr.P("TALNOTIX/LKW 1 (100)/IN/TEMPIN"))
+            Dim tc As frm_TALNOTIX_Testcenter = Nothing
+            Dim geraete = 0, dateien = 0
+            Dim klick = Function(name As String) Programm.Tu(Sub() Programm.Klick(Programm.Feld(tc, name)))
+            ' BtnCheck "Testcenter" ist nur in der Domäne des Herstellers sichtbar: sein Click läuft hier direkt.
+            pr.Ablauf(Programm.Tu(Sub() Programm.Klick(Programm.Feld(pr.StartForm, "btn_config"))),
+                      Programm.Sobald(Of frm_TALNOTIX_Account)(Sub(a) Programm.Ausloesen(Programm.Feld(a, "BtnCheck"))),
+                      Programm.Sobald(Of frm_TALNOTIX_Testcenter)(Sub(f)
+                                                                     tc = f
+                                                                     T(Of UltraTextEditor)(tc, "ute_password").Text = "falsch"
+                                                                 End Sub),
+                      klick("upb_load"), pr.Meldung(),
+                      Programm.Tu(Sub()
+                                      T(Of UltraTextEditor)(tc, "ute_password").Text = "kennwort"
+                                      Programm.Klick(Programm.Feld(tc, "upb_load"))
+                                      geraete = T(Of UltraGrid)(tc, "udg_device").Rows.Count
+                                      T(Of UltraGrid)(tc, "udg_device").ActiveRow = T(Of UltraGrid)(tc, "udg_device").Rows(0)
+                                  End Sub),
+                      klick("UltraButton1"), pr.Meldung(), pr.Meldung(), pr.Meldung(),
+                      Programm.Tu(Sub()
+                                      Programm.Klick(Programm.Feld(tc, "upb_execute"))
+                                      dateien = T(Of UltraGrid)(tc, "udg_result").Rows.Count
+                                      T(Of UltraGrid)(tc, "udg_result").ActiveRow = T(Of UltraGrid)(tc, "udg_result").Rows(0)
+                                  End Sub),
+                      klick("upb_set_read"), pr.Meldung(),
+                      klick("upb_download_selected"),
+                      klick("BtnJobGetstatus"),
+                      Programm.KeineMeldung(),
+                      Programm.Tu(Sub() tc.Close()),
+                      Programm.Tu(Sub() Application.OpenForms.OfType(Of frm_TALNOTIX_Account).First().Close()))
+            Assert.Contains("Fehler beim laden der Accountdaten", pr.Meldungen(0))
+            Assert.Equal(2, geraete)
+            Assert.Equal("|5230.5000 - 01322.2500", pr.Meldungen(1))
+            Assert.Equal(3, pr.Meldungen.Skip(1).Take(3).Count(Function(m) m.Contains(" - ")))
+            Assert.Equal(2, dateien)
+            Dim st = pr.Zustand()
+            Assert.Equal("1", CStr(st("files")(0)("read")))
+            Dim alle = String.Join(", ", Directory.GetFiles(pr.Dir, "*", SearchOption.AllDirectories))
+            Assert.True(Directory.GetFiles(pr.P("TALNOTIX"), "auftrag.txt", SearchOption.AllDirectories).Length = 1, alle)
+            Assert.Equal("Hallo", File.ReadAllText(Directory.GetFiles(pr.P("TALNOTIX"), "auftrag.txt", SearchOption.AllDirectories).Single()))
+            Assert.True(Directory.GetFiles(pr.P("temp"), "Anhang*_7.jpg").Length = 1, alle)
+            Assert.Equal("JPEG", File.ReadAllText(Directory.GetFiles(pr.P("temp"), "Anhang*_7.jpg").Single()))
+        End Using
+    End Sub
+End Class
