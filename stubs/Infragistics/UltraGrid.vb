@@ -211,6 +211,11 @@ Namespace Infragistics.Win.UltraWinGrid
         End Function
     End Class
 
+    ''' <summary>A row of a grid bound to a list of strings.</summary>
+    Public Class StringListItem
+        Public Property Value As String
+    End Class
+
     Public Class SelectedRowsCollection
         Implements IEnumerable(Of UltraGridRow)
         Private ReadOnly _rows As List(Of UltraGridRow)
@@ -332,6 +337,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 _list = TryCast(If(value Is Nothing, Nothing, ListBindingHelper.GetList(value)), IBindingList)
                 If _list IsNot Nothing Then AddHandler _list.ListChanged, AddressOf List_ListChanged
                 _dataSource = value
+                ' A list of strings shows one column "Value", as in the grid stood in for.
+                If TypeOf value Is IEnumerable(Of String) Then value = CType(value, IEnumerable(Of String)).Select(Function(x) New StringListItem With {.Value = x}).ToList()
                 _binding = True
                 Try
                     _rowMap.Clear()
