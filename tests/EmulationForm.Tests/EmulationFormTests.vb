@@ -177,4 +177,61 @@ Public Class EmulationFormTests
             Assert.NotEqual(ablage(0), ablage(1))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Individuell_CSV_Spalten_Vorlage_Zuordnung_und_Logo()
+        Using pr As New Programm
+            Dim csv = pr.P("vorlage.csv")
+            File.WriteAllText(csv, "Auftrag;Kunde;Ort" & vbCrLf & "1;Meier;Berlin" & vbCrLf)
+            Dim logo = pr.P("logo.png")
+            Using b As New Drawing.Bitmap(8, 8)
+                b.Save(logo, Drawing.Imaging.ImageFormat.Png)
+            End Using
+            Dim felder As New List(Of String)
+            Dim vorlage = "", bild As Drawing.Image = Nothing
+            Dim typ = Function() T(Of UltraGrid)(pr.Emu, "udg_individual_type")
+            Dim zu = Function() T(Of UltraGrid)(pr.Emu, "udg_individual_assign")
+            ' Typ wählen (der Anwender klickt die Zeile an), CSV-Vorlage laden, Logo wählen, speichern
+            pr.Emulation("99", Programm.Tu(Sub() typ().ActiveRow = typ().Rows(1)), Programm.Tu(Sub() typ().ActiveRow = typ().Rows(0)),
+                         Programm.Tu(Sub() Programm.Ausloesen(T(Of UltraTextEditor)(pr.Emu, "ute_csv_import").Controls.OfType(Of Button).First())),
+                         pr.Meldung("Yes"), Programm.Waehle(csv), pr.Meldung(),
+                         Programm.Tu(Sub() felder.AddRange(T(Of UltraGrid)(pr.Emu, "udg_individual_texteditor").Rows.Cast(Of UltraGridRow).Select(Function(r) CStr(r.Cells("value").Value)))),
+                         Programm.Tu(Sub() Programm.Klick(T(Of UltraTextEditor)(pr.Emu, "ute_individual_emulationpicture").Controls.OfType(Of Button).First())),
+                         Programm.Waehle(logo),
+                         Programm.Tu(Sub()
+                                         bild = T(Of Infragistics.Win.UltraWinEditors.UltraPictureBox)(pr.Emu, "upb_Logo").Image
+                                         Programm.Klick(Programm.Feld(pr.Emu, "upb_save"))
+                                     End Sub))
+            ' zwei Zuordnungen der Tour (wie über die Zeile zum Hinzufügen angelegt)
+            Dim datei = Path.Combine(Programm.Cfg, "TALNOTIX_EMU_Individual_AssignList_Tour.xml")
+            Dim gesamt = GlobalFunctions.pusf_default_Deserialisieren(datei, New IndividualAssignTotal)
+            For Each n In {"1", "2"}
+                gesamt.puf_get_IndividualAssignList("1").IndividualAssignList.Add(New IndividualAssignTotal.IndividualAssignListType.IndividualAssign With {.Sequence = n, .TaltaBex = If(n = "1", "name", "city"), .Emulation = "", .Texteditor = "True"})
+            Next
+            GlobalFunctions.pusf_default_Serialisieren(datei, gesamt)
+            ' Feldname "Kunde" in den Vorlagentext ziehen und übernehmen; derselbe GPS-Wert zweimal ist der Fehler, den das Formular meldet
+            pr.Emulation("99", Programm.Tu(Sub() typ().ActiveRow = typ().Rows(1)), Programm.Tu(Sub() typ().ActiveRow = typ().Rows(0)),
+                         Programm.Tu(Sub()
+                                         Dim g = T(Of UltraGrid)(pr.Emu, "udg_individual_texteditor")
+                                         Programm.Zeige(Programm.Feld(pr.Emu, "upb_texteditor_apply"))
+                                         zu().ActiveRow = zu().Rows(1)
+                                         zu().ActiveRow = zu().Rows(0)
+                                         g.ActiveRow = g.Rows(1)
+                                         Dim rtb = T(Of RichTextBox)(pr.Emu, "rtb_individual_texteditor")
+                                         rtb.Text = "Kunde: "
+                                         GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(rtb,
+                                             {New DragEventArgs(New DataObject(g.Selected.Rows), 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move)})
+                                         Programm.Klick(Programm.Feld(pr.Emu, "upb_texteditor_apply"))
+                                         vorlage = CStr(zu().ActiveRow.Cells("Emulation").Value)
+                                     End Sub),
+                         Programm.Tu(Sub() zu().Rows(1).Cells("TaltaBex").Value = "name"), pr.Meldung(),
+                         Programm.Tu(Sub() Programm.Klick(Programm.Feld(pr.Emu, "upb_save"))))
+            Assert.Equal({"Auftrag", "Kunde", "Ort"}, felder)
+            Assert.NotNull(bild)
+            Assert.Contains("<picture_path>" & logo & "</picture_path>", File.ReadAllText(Path.Combine(Programm.Cfg, "TALNOTIX_Emulation_List.xml")))
+            Assert.Equal("Kunde: {Kunde} ", vorlage)
+            Assert.Contains("doppelt", pr.Meldungen(2))
+            Assert.Contains("Kunde: {Kunde} ", File.ReadAllText(datei))
+        End Using
+    End Sub
 End Class

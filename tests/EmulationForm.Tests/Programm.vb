@@ -288,11 +288,7 @@ Public Class Programm
 
     ' Klickt wie der Anwender: erst die Reiter wählen, auf denen das Steuerelement liegt.
     Public Shared Sub Klick(c As Object)
-        Dim p = TryCast(c, Control)
-        While p IsNot Nothing
-            If TypeOf p Is Infragistics.Win.UltraWinTabControl.UltraTabPageControl AndAlso CType(p, Infragistics.Win.UltraWinTabControl.UltraTabPageControl).Tab IsNot Nothing Then CType(p, Infragistics.Win.UltraWinTabControl.UltraTabPageControl).Tab.Selected = True
-            p = p.Parent
-        End While
+        Zeige(c)
         If TypeOf c Is Button Then
             CType(c, Button).PerformClick()
         ElseIf TypeOf c Is ToolStripItem Then
@@ -300,6 +296,15 @@ Public Class Programm
         Else
             GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
         End If
+    End Sub
+
+    ' Wählt die Reiter, auf denen das Steuerelement liegt.
+    Public Shared Sub Zeige(c As Object)
+        Dim p = TryCast(c, Control)
+        While p IsNot Nothing
+            If TypeOf p Is Infragistics.Win.UltraWinTabControl.UltraTabPageControl AndAlso CType(p, Infragistics.Win.UltraWinTabControl.UltraTabPageControl).Tab IsNot Nothing Then CType(p, Infragistics.Win.UltraWinTabControl.UltraTabPageControl).Tab.Selected = True
+            p = p.Parent
+        End While
     End Sub
 
     Private Shared Function FindeRoot() As String
