@@ -49,7 +49,8 @@ Public Class TestcenterTests
                                       dateien = T(Of UltraGrid)(tc, "udg_result").Rows.Count
                                       T(Of UltraGrid)(tc, "udg_result").ActiveRow = T(Of UltraGrid)(tc, "udg_result").Rows(0)
                                   End Sub),
-                      klick("upb_set_read"), pr.Meldung(),
+                      klick("upb_set_read"), pr.Meldung(), klick("upb_set_unread"), pr.Meldung(), klick("upb_set_read"), pr.Meldung(),
+                      klick("UltraButton3"), klick("upb_TachoPlusExecute"),
                       klick("upb_download_selected"),
                       klick("BtnJobGetstatus"),
                       Programm.KeineMeldung(),
@@ -62,6 +63,11 @@ Public Class TestcenterTests
             Assert.Equal(2, dateien)
             Dim st = pr.Zustand()
             Assert.Equal("1", CStr(st("files")(0)("read")))
+            Dim aufrufe As List(Of String) = st("calls").Select(Function(c) CStr(c("module")) & "/" & CStr(c("action"))).ToList()
+            Assert.Equal(2, Enumerable.Count(aufrufe, Function(a) a = "talnotix/set_read"))
+            Assert.Equal(1, Enumerable.Count(aufrufe, Function(a) a = "talnotix/set_unread"))
+            Assert.Equal(2, Enumerable.Count(aufrufe, Function(a) a = "timesheet/get"))
+            Assert.Contains("talnotix/list_talnotix", aufrufe)
             Dim alle = String.Join(", ", Directory.GetFiles(pr.Dir, "*", SearchOption.AllDirectories))
             Assert.True(Directory.GetFiles(pr.P("TALNOTIX"), "auftrag.txt", SearchOption.AllDirectories).Length = 1, alle)
             Assert.Equal("Hallo", File.ReadAllText(Directory.GetFiles(pr.P("TALNOTIX"), "auftrag.txt", SearchOption.AllDirectories).Single()))
