@@ -6,21 +6,6 @@ Public Class AstrataDakoTests
     Private Const Zwei As String = "{""devices"":[{""id"":""11"",""name"":""LKW 1"",""lat"":""4807.5000"",""lon"":""01131.0000""}," &
         "{""id"":""12"",""name"":""LKW 2"",""lat"":""5233.0000"",""lon"":""01323.0000""}]}"
 
-    Private Shared Function Wurzel() As String
-        Dim root = AppDomain.CurrentDomain.BaseDirectory
-        While Not File.Exists(Path.Combine(root, "stubs", "Dako", "dako.py"))
-            root = Path.GetDirectoryName(root.TrimEnd("/"c))
-        End While
-        Return root
-    End Function
-
-    Private Shared Function FreierPort() As Integer
-        Dim l As New System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0)
-        l.Start()
-        FreierPort = CType(l.LocalEndpoint, System.Net.IPEndPoint).Port
-        l.Stop()
-    End Function
-
     ''' <summary>Startet einen Stand-in als Prozess und wartet auf seine erste Ausgabezeile.</summary>
     Private Shared Function StandIn(programm As String, args As String) As Process
         StandIn = Process.Start(New ProcessStartInfo(programm, args) With {.UseShellExecute = False, .RedirectStandardOutput = True})

@@ -1,5 +1,4 @@
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Threading
 Imports Newtonsoft.Json.Linq
 
@@ -26,20 +25,7 @@ Public Class Umgebung
         For Each d In {"ToGPS", "ToEmu", "Log", "Success", "Error", "cfg"}
             Directory.CreateDirectory(Path.Combine(Dir, d))
         Next
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim port = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Dim root = AppDomain.CurrentDomain.BaseDirectory
-        While Not File.Exists(Path.Combine(root, "stubs", "Gateway", "gateway.py"))
-            root = Path.GetDirectoryName(root.TrimEnd("/"c))
-        End While
-        _gw = Process.Start(New ProcessStartInfo("python3", """" & Path.Combine(root, "stubs", "Gateway", "gateway.py") & """ " & port) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        _gw.StandardOutput.ReadLine()
-        _url = "http://127.0.0.1:" & port & "/"
-        Using wc As New WebClient With {.Encoding = Text.Encoding.UTF8}
-            wc.UploadString(_url & "_state", seed)
-        End Using
+        _gw = Gateway(_url, seed)
         User = New Account With {.account = "1234", .key = "geheim", .url_www = _url & "?", .url_live = _url & "?",
             .url_received = _url & "v1/dataoverip/message/list/received?", .dir_config = P("cfg"), .dir_debug = P("Log"), .dir_talnotix = Dir, .zip = "1", .debug = "1", .deleteInvalidOrderState = "0"}
     End Sub
@@ -110,7 +96,7 @@ Public Class Umgebung
             Catch
             End Try
         Next
-        If Not _gw.HasExited Then _gw.Kill()
+        Beende(_gw)
         Try
             Directory.Delete(Dir, True)
         Catch

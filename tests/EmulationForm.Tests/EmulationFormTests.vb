@@ -90,7 +90,7 @@ Public Class EmulationFormTests
     <Fact>
     Public Sub FTP_Test_gegen_den_FTP_Server_und_Dako_Verbindungstest()
         Using pr As New Programm
-            Dim port = Programm.FreierPort(), dport = Programm.FreierPort()
+            Dim port = FreierPort(), dport = FreierPort()
             Directory.CreateDirectory(pr.P("ftp"))
             Directory.CreateDirectory(pr.P("dako"))
             Using ftp = Programm.Dienst("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p " & port & " -u nutzer -P kennwort -d """ & pr.P("ftp") & """", port),

@@ -15,7 +15,7 @@ Imports System.Threading
 Public Class Programm
     Implements IDisposable
 
-    Public Shared ReadOnly Root As String = FindeRoot()
+    Public Shared ReadOnly Root As String = Wurzel()
     Public Shared ReadOnly Cfg As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "TaltaBex GmbH", "TALNOTIX.Service.NET")
     Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "emuform_" & Guid.NewGuid.ToString("N"))
     Public ReadOnly Url As String
@@ -27,11 +27,7 @@ Public Class Programm
 
     Public Sub New(Optional seed As String = Nothing, Optional schluessel As String = "geheim")
         Directory.CreateDirectory(Path.Combine(Dir, "TALNOTIX"))
-        _gw = Process.Start(New ProcessStartInfo("python3", """" & Path.Combine(Root, "stubs", "Gateway", "gateway.py") & """ 0") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Url = "http://127.0.0.1:" & _gw.StandardOutput.ReadLine().Split(":"c).Last() & "/"
-        Using wc As New WebClient With {.Encoding = Text.Encoding.UTF8}
-            wc.UploadString(Url & "_state", If(seed, "{""devices"": [{""id"": ""100"", ""name"": ""LKW 1""}, {""id"": ""200"", ""name"": ""LKW 2""}]}"))
-        End Using
+        _gw = Gateway(Url, If(seed, "{""devices"": [{""id"": ""100"", ""name"": ""LKW 1""}, {""id"": ""200"", ""name"": ""LKW 2""}]}"))
         If Directory.Exists(Cfg) Then Directory.Move(Cfg, _beiseite)
         Directory.CreateDirectory(Cfg)
         File.WriteAllText(Path.Combine(Cfg, "TALNOTIX_account.xml"), "<Account><account>1234</account><key>" & schluessel & "</key><url_www>" & Url & "?</url_www><url_live>" & Url &
@@ -43,14 +39,6 @@ Public Class Programm
         emu.FTPEncrypt()
         GlobalFunctions.pusf_default_Serialisieren(Path.Combine(Cfg, name), emu)
     End Sub
-
-    Public Shared Function FreierPort() As Integer
-        Dim l As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim port = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Return port
-    End Function
 
     ''' <summary>Startet einen Server (FTP, Dako-Stand-in) und wartet, bis er auf port annimmt; Dispose beendet ihn.</summary>
     Public Shared Function Dienst(exe As String, args As String, port As Integer) As IDisposable
@@ -74,7 +62,7 @@ Public Class Programm
             _p = p
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
-            If Not _p.HasExited Then _p.Kill() : _p.WaitForExit(5000)
+            Beende(_p, 5000)
         End Sub
     End Class
 
@@ -307,19 +295,8 @@ Public Class Programm
         End While
     End Sub
 
-    Private Shared Function FindeRoot() As String
-        Dim r = AppDomain.CurrentDomain.BaseDirectory
-        While Not File.Exists(Path.Combine(r, "stubs", "Gateway", "gateway.py"))
-            r = Path.GetDirectoryName(r.TrimEnd("/"c))
-        End While
-        Return r
-    End Function
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            If Not _gw.HasExited Then _gw.Kill() : _gw.WaitForExit(5000)
-        Catch
-        End Try
+        Beende(_gw, 5000)
         Directory.Delete(Cfg, True)
         If Directory.Exists(_beiseite) Then Directory.Move(_beiseite, Cfg)
         Try

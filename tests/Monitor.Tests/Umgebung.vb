@@ -67,8 +67,7 @@ Friend Class Umgebung
     ''' <summary>Account, updater and an empty file-exception list; the device list comes from a loopback port.</summary>
     Public Sub Konfiguration(account As String, restart As String, Optional echt As Boolean = False)
         If _gateway Is Nothing Then
-            Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-            l.Start() : _port = CType(l.LocalEndpoint, Net.IPEndPoint).Port : l.Stop()
+            _port = FreierPort()
             _gateway = New Net.HttpListener()
             _gateway.Prefixes.Add("http://127.0.0.1:" & _port & "/")
             _gateway.Start()

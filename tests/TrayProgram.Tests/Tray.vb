@@ -25,10 +25,7 @@ Public Class Tray
     Private ReadOnly _procs As New List(Of Process)
 
     Public Sub New()
-        Dim repo = AppDomain.CurrentDomain.BaseDirectory
-        While Not File.Exists(Path.Combine(repo, "TALNOTIX.sln"))
-            repo = Path.GetDirectoryName(repo.TrimEnd("/"c))
-        End While
+        Dim repo = Wurzel()
         Directory.CreateDirectory(Work)
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
         _saved = Path.Combine(Work, "cfg-saved")
@@ -37,7 +34,7 @@ Public Class Tray
         For Each f In Directory.GetFiles(Cfg)
             File.Move(f, Path.Combine(_saved, Path.GetFileName(f)))
         Next
-        Dim port = FreePort()
+        Dim port = FreierPort()
         Gateway = "http://127.0.0.1:" & port & "/?"
         File.WriteAllText(Path.Combine(Work, "gw.json"), "{""account"": ""1234"", ""key"": """ & Key & """, ""devices"": [{""id"": ""101"", ""name"": ""LKW 1""}, {""id"": ""102"", ""name"": ""LKW 2""}]}")
         Start(If(File.Exists("/usr/bin/python3"), "/usr/bin/python3", "python3"), """" & Path.Combine(repo, "stubs", "Gateway", "gateway.py") & """ " & port & " """ & Path.Combine(Work, "gw.json") & """")
@@ -56,13 +53,6 @@ Public Class Tray
     Private Sub Start(ByVal exe As String, ByVal args As String)
         _procs.Add(Process.Start(New ProcessStartInfo(exe, args) With {.UseShellExecute = False}))
     End Sub
-
-    Private Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-    End Function
 
     Private Shared Sub WaitPort(ByVal port As Integer)
         For i = 1 To 100

@@ -1,5 +1,4 @@
 Imports System.Net
-Imports System.Threading
 
 ''' <summary>
 ''' Startet den manuellen Updater (bin/TALNOTIX.ServiceStop.NET.exe) wie die Anwender (Mono, MONO_IOMAP=all,
@@ -12,17 +11,15 @@ Imports System.Threading
 Public Class Umgebung
     Implements IDisposable
 
-    Public Shared ReadOnly Root As String = FindeRoot()
+    Public Shared ReadOnly Root As String = Wurzel()
     Public Shared ReadOnly Dienste As String() = {"TALNOTIX.Service.NET", "TALNOTIX.ServiceMonitor.NET"}
-    Private Shared ReadOnly RealCfg As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "TaltaBex GmbH", "TALNOTIX.Service.NET")
     Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "upd_" & Guid.NewGuid.ToString("N"))
     Private ReadOnly _gw As Process
     Private _ftp As Process
     Private _app As Process
     Private _form As String
     Private _meldung As String = ""
-    Private _saved As Dictionary(Of String, Byte())
-    Private _createdCfg As Boolean
+    Private ReadOnly _konfig As New Konfigordner
 
     ''' <summary>Versionsdienst mit der Version <paramref name="server"/>, TALNOTIX_updater.xml mit <paramref name="client"/>.</summary>
     Public Sub New(server As String, client As String)
@@ -30,8 +27,8 @@ Public Class Umgebung
             Directory.CreateDirectory(P(d))
         Next
         Sh("ln -s '" & Path.Combine(Root, "bin") & "'/* prog/")
-        _gw = Process.Start(New ProcessStartInfo("python3", "'" & Path.Combine(Root, "stubs", "Gateway", "gateway.py") & "' 0") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim url = "http://127.0.0.1:" & _gw.StandardOutput.ReadLine().Split(":"c).Last() & "/"
+        Dim url As String = Nothing
+        _gw = Gateway(url)
         Try
             Vorbereiten(server, client, url)
         Catch
@@ -83,19 +80,7 @@ Public Class Umgebung
             Next
         End If
         File.WriteAllText(P("app.sh"), app.Append("exec mono TALNOTIX.ServiceStop.NET.exe" & vbLf).ToString())
-        File.WriteAllText(P("mount.sh"), "mount --bind '" & P("cfg") & "' '" & Path.GetDirectoryName(RealCfg) & "' && exec sh '" & P("app.sh") & "'" & vbLf)
-        _createdCfg = Not Directory.Exists(Path.GetDirectoryName(RealCfg))
-        Directory.CreateDirectory(RealCfg)
-        Dim probe = Process.Start(New ProcessStartInfo("unshare", "-m mount --bind '" & P("cfg") & "' '" & P("cfg") & "'") With {.UseShellExecute = False})
-        probe.WaitForExit()
-        If probe.ExitCode = 0 Then
-            _app = Process.Start(New ProcessStartInfo("unshare", "-m sh '" & P("mount.sh") & "'") With {.UseShellExecute = False})
-        Else
-            _saved = Directory.GetFiles(RealCfg).ToDictionary(Function(f) f, Function(f) File.ReadAllBytes(f))
-            For Each f In Directory.GetFiles(RealCfg) : File.Delete(f) : Next
-            For Each f In Directory.GetFiles(P("cfg/TALNOTIX.Service.NET")) : File.Copy(f, Path.Combine(RealCfg, Path.GetFileName(f))) : Next
-            _app = Process.Start(New ProcessStartInfo("sh", "'" & P("app.sh") & "'") With {.UseShellExecute = False})
-        End If
+        _app = _konfig.Starte(P("cfg"), P("app.sh"))
         _form = WarteAuf("TALNOTIX.Service.NET")
     End Sub
 
@@ -181,22 +166,6 @@ Public Class Umgebung
         Return _app.ExitCode
     End Function
 
-    Public Shared Function Warte(bedingung As Func(Of Boolean), Optional sekunden As Integer = 60) As Boolean
-        For i = 1 To sekunden * 4
-            If bedingung() Then Return True
-            Thread.Sleep(250)
-        Next
-        Return False
-    End Function
-
-    Private Shared Function FindeRoot() As String
-        Dim r = AppDomain.CurrentDomain.BaseDirectory
-        While Not File.Exists(Path.Combine(r, "stubs", "Gateway", "gateway.py"))
-            r = Path.GetDirectoryName(r.TrimEnd("/"c))
-        End While
-        Return r
-    End Function
-
     Public Sub Dispose() Implements IDisposable.Dispose
         ' Programm, Dienste und Tray-Programm dieses Tests, dann FTP-Server und Gateway.
         Dim ids = Prozesse(".exe").ToList()
@@ -212,12 +181,8 @@ Public Class Umgebung
             Catch
             End Try
         Next
-        If _saved IsNot Nothing Then
-            For Each f In Directory.GetFiles(RealCfg) : File.Delete(f) : Next
-            For Each kv In _saved : File.WriteAllBytes(kv.Key, kv.Value) : Next
-        End If
+        _konfig.Dispose()
         Try
-            If _createdCfg AndAlso Not Directory.EnumerateFileSystemEntries(RealCfg).Any() Then Directory.Delete(Path.GetDirectoryName(RealCfg), True)
             ' rm, weil es den Verknüpfungen auf bin/ nicht folgt
             Process.Start("rm", "-rf '" & Dir & "'").WaitForExit()
         Catch

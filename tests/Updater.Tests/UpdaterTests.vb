@@ -52,7 +52,7 @@ Public Class UpdaterTests
             u.WarteAuf("Es ist ein Update vorhanden.")
             u.Klick("Abbrechen")
             Assert.Equal(0, u.Ende())
-            Assert.True(Umgebung.Warte(Function() u.Prozesse("TALNOTIX.ServiceProgramm.NET.exe").Any(), 30), "Tray-Programm nicht gestartet")
+            Assert.True(Warte(Function() u.Prozesse("TALNOTIX.ServiceProgramm.NET.exe").Any(), 30), "Tray-Programm nicht gestartet")
         End Using
     End Sub
 End Class

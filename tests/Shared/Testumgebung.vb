@@ -1,0 +1,105 @@
+''' <summary>
+''' Hilfen, die mehrere Testprojekte teilen (eingebunden mit &lt;Compile Include="..\Shared\Testumgebung.vb" /&gt;):
+''' Wurzel des Repositorys, Warten auf eine Bedingung, freier Loopback-Port, Gateway-Stand-in, Prozess beenden.
+''' </summary>
+Public Module Testumgebung
+
+    ''' <summary>Der Ordner mit stubs/ über dem Ordner des Tests.</summary>
+    Public Function Wurzel() As String
+        Dim r = AppDomain.CurrentDomain.BaseDirectory
+        While Not System.IO.File.Exists(System.IO.Path.Combine(r, "stubs", "Gateway", "gateway.py"))
+            r = System.IO.Path.GetDirectoryName(r.TrimEnd("/"c))
+        End While
+        Return r
+    End Function
+
+    ''' <summary>Prüft alle 250 ms, bis die Bedingung gilt (mit <paramref name="ioFehler"/> zählt eine IOException als "noch nicht").</summary>
+    Public Function Warte(bedingung As Func(Of Boolean), Optional sekunden As Integer = 60, Optional ioFehler As Boolean = False) As Boolean
+        For i = 1 To sekunden * 4
+            Try
+                If bedingung() Then Return True
+            Catch ex As System.IO.IOException When ioFehler
+            End Try
+            System.Threading.Thread.Sleep(250)
+        Next
+        Return False
+    End Function
+
+    Public Function FreierPort() As Integer
+        Dim l As New System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0)
+        l.Start()
+        FreierPort = CType(l.LocalEndpoint, System.Net.IPEndPoint).Port
+        l.Stop()
+    End Function
+
+    ''' <summary>Startet stubs/Gateway/gateway.py auf einem freien Loopback-Port mit dem Zustand <paramref name="seed"/>; url endet auf "/".</summary>
+    Public Function Gateway(ByRef url As String, Optional seed As String = Nothing) As System.Diagnostics.Process
+        Dim gw = System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("python3", """" & System.IO.Path.Combine(Wurzel(), "stubs", "Gateway", "gateway.py") & """ 0") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        url = "http://127.0.0.1:" & gw.StandardOutput.ReadLine().Split(":"c).Last() & "/"
+        If seed IsNot Nothing Then
+            Using wc As New System.Net.WebClient With {.Encoding = System.Text.Encoding.UTF8}
+                wc.UploadString(url & "_state", seed)
+            End Using
+        End If
+        Return gw
+    End Function
+
+    ''' <summary>Beendet den Prozess, falls er noch läuft, und wartet bis zu <paramref name="ms"/> Millisekunden.</summary>
+    Public Sub Beende(pr As System.Diagnostics.Process, Optional ms As Integer = 10000)
+        Try
+            If pr IsNot Nothing AndAlso Not pr.HasExited Then pr.Kill() : pr.WaitForExit(ms)
+        Catch
+        End Try
+    End Sub
+End Module
+
+''' <summary>
+''' Der Konfigurationsordner /usr/share/TaltaBex GmbH/TALNOTIX.Service.NET für ein gestartetes Programm: wo unshare erlaubt ist,
+''' wird ein Testordner nur für dieses Programm darübergelegt; sonst werden die Dateien dort gesichert, ersetzt und bei Dispose zurückgelegt.
+''' </summary>
+Public Class Konfigordner
+    Implements IDisposable
+
+    Public Shared ReadOnly Echt As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "TaltaBex GmbH", "TALNOTIX.Service.NET")
+    Private _saved As Dictionary(Of String, Byte())
+    Private _createdCfg As Boolean
+
+    ''' <summary>Startet "sh <paramref name="skript"/>" mit <paramref name="cfg"/> (darin TALNOTIX.Service.NET) an Stelle von /usr/share/TaltaBex GmbH.</summary>
+    Public Function Starte(cfg As String, skript As String) As System.Diagnostics.Process
+        Dim mount = skript & ".mount"
+        System.IO.File.WriteAllText(mount, "mount --bind '" & cfg & "' '" & System.IO.Path.GetDirectoryName(Echt) & "' && exec sh '" & skript & "'" & vbLf)
+        _createdCfg = Not System.IO.Directory.Exists(System.IO.Path.GetDirectoryName(Echt))
+        System.IO.Directory.CreateDirectory(Echt)
+        If KannUnshare(cfg) Then Return Lauf("unshare", "-m sh """ & mount & """")
+        _saved = System.IO.Directory.GetFiles(Echt).ToDictionary(Function(f) f, Function(f) System.IO.File.ReadAllBytes(f))
+        For Each f In System.IO.Directory.GetFiles(Echt) : System.IO.File.Delete(f) : Next
+        For Each f In System.IO.Directory.GetFiles(System.IO.Path.Combine(cfg, "TALNOTIX.Service.NET")) : System.IO.File.Copy(f, System.IO.Path.Combine(Echt, System.IO.Path.GetFileName(f))) : Next
+        Return Lauf("sh", """" & skript & """")
+    End Function
+
+    Private Shared Function Lauf(exe As String, args As String) As System.Diagnostics.Process
+        Return System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(exe, args) With {.UseShellExecute = False})
+    End Function
+
+    Private Shared Function KannUnshare(ordner As String) As Boolean
+        Try
+            Dim pr = Lauf("unshare", "-m mount --bind """ & ordner & """ """ & ordner & """")
+            pr.WaitForExit()
+            Return pr.ExitCode = 0
+        Catch ex As ComponentModel.Win32Exception
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>Legt gesicherte Dateien zurück (erst nach dem Ende der Programme aufrufen).</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If _saved IsNot Nothing Then
+            For Each f In System.IO.Directory.GetFiles(Echt) : System.IO.File.Delete(f) : Next
+            For Each kv In _saved : System.IO.File.WriteAllBytes(kv.Key, kv.Value) : Next
+        End If
+        Try
+            If _createdCfg AndAlso Not System.IO.Directory.EnumerateFileSystemEntries(Echt).Any() Then System.IO.Directory.Delete(System.IO.Path.GetDirectoryName(Echt), True)
+        Catch
+        End Try
+    End Sub
+End Class
