@@ -1,4 +1,3 @@
-Imports System.Net
 Imports System.Threading
 Imports Newtonsoft.Json.Linq
 
@@ -84,9 +83,7 @@ Public Class Umgebung
     End Function
 
     Public Function State() As JObject
-        Using wc As New WebClient With {.Encoding = Text.Encoding.UTF8}
-            Return JObject.Parse(wc.DownloadString(_url & "_state"))
-        End Using
+        Return JObject.Parse(GatewayZustand(_url))
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

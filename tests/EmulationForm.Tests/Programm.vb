@@ -1,4 +1,3 @@
-Imports System.Net
 Imports System.Reflection
 Imports System.Threading
 
@@ -43,15 +42,7 @@ Public Class Programm
     ''' <summary>Startet einen Server (FTP, Dako-Stand-in) und wartet, bis er auf port annimmt; Dispose beendet ihn.</summary>
     Public Shared Function Dienst(exe As String, args As String, port As Integer) As IDisposable
         Dim pr = Process.Start(New ProcessStartInfo(exe, args) With {.UseShellExecute = False})
-        For i = 1 To 100
-            Try
-                Using c As New Sockets.TcpClient("127.0.0.1", port)
-                    Exit For
-                End Using
-            Catch ex As Sockets.SocketException
-                Thread.Sleep(100)
-            End Try
-        Next
+        WartePort(port)
         Return New Beender(pr)
     End Function
 
@@ -71,9 +62,7 @@ Public Class Programm
     End Function
 
     Public Function Zustand() As Newtonsoft.Json.Linq.JObject
-        Using wc As New WebClient With {.Encoding = Text.Encoding.UTF8}
-            Return Newtonsoft.Json.Linq.JObject.Parse(wc.DownloadString(Url & "_state"))
-        End Using
+        Return Newtonsoft.Json.Linq.JObject.Parse(GatewayZustand(Url))
     End Function
 
     ' ---- Ablauf ----

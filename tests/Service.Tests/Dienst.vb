@@ -1,4 +1,3 @@
-Imports System.Net
 Imports Newtonsoft.Json.Linq
 
 ''' <summary>
@@ -41,9 +40,7 @@ Public Class Dienst
     End Sub
 
     Public Function Zustand() As JObject
-        Using wc As New WebClient With {.Encoding = Text.Encoding.UTF8}
-            Return JObject.Parse(wc.DownloadString(Url & "_state"))
-        End Using
+        Return JObject.Parse(GatewayZustand(Url))
     End Function
 
     ''' <summary>Alle Einträge des Ereignisprotokolls (MONO_EVENTLOG_TYPE=local) als ein Text.</summary>

@@ -44,6 +44,26 @@ Public Module Testumgebung
         Return gw
     End Function
 
+    ''' <summary>Der Zustand des Gateway-Stand-ins unter <paramref name="url"/> als JSON-Text.</summary>
+    Public Function GatewayZustand(url As String) As String
+        Using wc As New System.Net.WebClient With {.Encoding = System.Text.Encoding.UTF8}
+            Return wc.DownloadString(url & "_state")
+        End Using
+    End Function
+
+    ''' <summary>Wartet bis zu 10 s, bis ein Server auf dem Loopback-Port annimmt.</summary>
+    Public Sub WartePort(port As Integer)
+        For i = 1 To 100
+            Try
+                Using c As New System.Net.Sockets.TcpClient("127.0.0.1", port)
+                    Return
+                End Using
+            Catch ex As System.Net.Sockets.SocketException
+                System.Threading.Thread.Sleep(100)
+            End Try
+        Next
+    End Sub
+
     ''' <summary>Beendet den Prozess, falls er noch läuft, und wartet bis zu <paramref name="ms"/> Millisekunden.</summary>
     Public Sub Beende(pr As System.Diagnostics.Process, Optional ms As Integer = 10000)
         Try

@@ -1,6 +1,5 @@
 Imports System.Diagnostics
 Imports System.Net
-Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Threading
 
@@ -46,24 +45,12 @@ Public Class Tray
             Directory.CreateDirectory(Path.GetDirectoryName(starter))
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TALNOTIX.ServiceStarter.NET.exe"), starter)
         End If
-        WaitPort(port)
-        WaitPort(25)
+        WartePort(port)
+        WartePort(25)
     End Sub
 
     Private Sub Start(ByVal exe As String, ByVal args As String)
         _procs.Add(Process.Start(New ProcessStartInfo(exe, args) With {.UseShellExecute = False}))
-    End Sub
-
-    Private Shared Sub WaitPort(ByVal port As Integer)
-        For i = 1 To 100
-            Try
-                Using c As New TcpClient("127.0.0.1", port)
-                    Return
-                End Using
-            Catch ex As SocketException
-                Thread.Sleep(100)
-            End Try
-        Next
     End Sub
 
     ''' <summary>Writes the account (1234, gateway stand-in, data under Work, emulation) and the emulation folders.</summary>
