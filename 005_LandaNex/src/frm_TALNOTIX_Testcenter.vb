@@ -163,7 +163,7 @@ Public Class frm_TALNOTIX_Testcenter
 
     Private Sub upb_PTV_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles upb_PTV.Click
         Dim cls_PTV As New PTV.cls_PTV(cls_account, Nothing, Nothing)
-        cls_PTV.prs_Tour_XML_Template_Create(IO.Path.Combine(My.Settings.TestcenterDirTemp, "test.bcr"), Nothing)
+        cls_PTV.prs_Tour_XML_Template_Create(IO.Path.Combine(My.Settings.TestcenterDirTemp, "test.bcr"), New IO.FileInfo(IO.Path.Combine(My.Settings.TestcenterDirTemp, "test.bcr")))
     End Sub
 
     Private Sub UltraButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UltraButton2.Click

@@ -25,6 +25,9 @@ Public Class TestcenterTests
             Einstellung("TestcenterDirTalnotix", pr.P("TALNOTIX"))
             Einstellung("TestcenterDirTemp", pr.P("temp"))
             Directory.CreateDirectory(pr.P("temp"))
+            File.WriteAllText(pr.P("temp/test.bcr"), String.Join(vbCrLf, "[CLIENT]", "REQUEST=PLAN", "ROUTEID=R-1", "ROUTENAME=Tour 1", "STATION1=LOAD,1", "STATION2=UNLOAD,2",
+                "[COORDINATES]", "STATION1=842000,4900000", "STATION2=846000,4948000", "[DESCRIPTION]",
+                "STATION1=D 76131,1001 / Depot,Durlacher Allee 12,30,x,06:00,08:00", "STATION2=D 68159,1002 / Markt,Marktplatz 1,15,x,09:00,11:00", ""))
             Directory.CreateDirectory(pr.P("TALNOTIX/LKW 1 (100)/IN/TEMPIN"))
             Dim tc As frm_TALNOTIX_Testcenter = Nothing
             Dim geraete = 0, dateien = 0
@@ -50,7 +53,7 @@ Public Class TestcenterTests
                                       T(Of UltraGrid)(tc, "udg_result").ActiveRow = T(Of UltraGrid)(tc, "udg_result").Rows(0)
                                   End Sub),
                       klick("upb_set_read"), pr.Meldung(), klick("upb_set_unread"), pr.Meldung(), klick("upb_set_read"), pr.Meldung(),
-                      klick("UltraButton3"), klick("upb_TachoPlusExecute"),
+                      klick("UltraButton3"), klick("upb_TachoPlusExecute"), klick("upb_PTV"),
                       klick("upb_download_selected"),
                       klick("BtnJobGetstatus"),
                       Programm.KeineMeldung(),
@@ -68,6 +71,10 @@ Public Class TestcenterTests
             Assert.Equal(1, Enumerable.Count(aufrufe, Function(a) a = "talnotix/set_unread"))
             Assert.Equal(2, Enumerable.Count(aufrufe, Function(a) a = "timesheet/get"))
             Assert.Contains("talnotix/list_talnotix", aufrufe)
+            ' Die Tourvorlage aus test.bcr geht als tour/save mit ihren beiden Stationen.
+            Dim tour = st("calls").Single(Function(c) CStr(c("module")) = "tour" AndAlso CStr(c("action")) = "save")
+            Assert.Contains("Durlacher Allee", CStr(tour("gpxpackage")))
+            Assert.Contains("Marktplatz", CStr(tour("gpxpackage")))
             Dim alle = String.Join(", ", Directory.GetFiles(pr.Dir, "*", SearchOption.AllDirectories))
             Assert.True(Directory.GetFiles(pr.P("TALNOTIX"), "auftrag.txt", SearchOption.AllDirectories).Length = 1, alle)
             Assert.Equal("Hallo", File.ReadAllText(Directory.GetFiles(pr.P("TALNOTIX"), "auftrag.txt", SearchOption.AllDirectories).Single()))
