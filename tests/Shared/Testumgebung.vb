@@ -7,8 +7,8 @@ Public Module Testumgebung
     ''' <summary>Der Ordner mit stubs/ über dem Ordner des Tests.</summary>
     Public Function Wurzel() As String
         Dim r = AppDomain.CurrentDomain.BaseDirectory
-        While Not System.IO.File.Exists(System.IO.Path.Combine(r, "stubs", "Gateway", "gateway.py"))
-            r = System.IO.Path.GetDirectoryName(r.TrimEnd("/"c))
+        While Not File.Exists(Path.Combine(r, "stubs", "Gateway", "gateway.py"))
+            r = Path.GetDirectoryName(r.TrimEnd("/"c))
         End While
         Return r
     End Function
@@ -18,7 +18,7 @@ Public Module Testumgebung
         For i = 1 To sekunden * 4
             Try
                 If bedingung() Then Return True
-            Catch ex As System.IO.IOException When ioFehler
+            Catch ex As IOException When ioFehler
             End Try
             System.Threading.Thread.Sleep(250)
         Next
@@ -33,8 +33,8 @@ Public Module Testumgebung
     End Function
 
     ''' <summary>Startet stubs/Gateway/gateway.py auf einem freien Loopback-Port mit dem Zustand <paramref name="seed"/>; url endet auf "/".</summary>
-    Public Function Gateway(ByRef url As String, Optional seed As String = Nothing) As System.Diagnostics.Process
-        Dim gw = System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("python3", """" & System.IO.Path.Combine(Wurzel(), "stubs", "Gateway", "gateway.py") & """ 0") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+    Public Function Gateway(ByRef url As String, Optional seed As String = Nothing) As Process
+        Dim gw = Process.Start(New ProcessStartInfo("python3", """" & Path.Combine(Wurzel(), "stubs", "Gateway", "gateway.py") & """ 0") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         url = "http://127.0.0.1:" & gw.StandardOutput.ReadLine().Split(":"c).Last() & "/"
         If seed IsNot Nothing Then
             Using wc As New System.Net.WebClient With {.Encoding = System.Text.Encoding.UTF8}
@@ -65,7 +65,7 @@ Public Module Testumgebung
     End Sub
 
     ''' <summary>Beendet den Prozess, falls er noch läuft, und wartet bis zu <paramref name="ms"/> Millisekunden.</summary>
-    Public Sub Beende(pr As System.Diagnostics.Process, Optional ms As Integer = 10000)
+    Public Sub Beende(pr As Process, Optional ms As Integer = 10000)
         Try
             If pr IsNot Nothing AndAlso Not pr.HasExited Then pr.Kill() : pr.WaitForExit(ms)
         Catch
@@ -80,25 +80,25 @@ End Module
 Public Class Konfigordner
     Implements IDisposable
 
-    Public Shared ReadOnly Echt As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "TaltaBex GmbH", "TALNOTIX.Service.NET")
+    Public Shared ReadOnly Echt As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "TaltaBex GmbH", "TALNOTIX.Service.NET")
     Private _saved As Dictionary(Of String, Byte())
     Private _createdCfg As Boolean
 
     ''' <summary>Startet "sh <paramref name="skript"/>" mit <paramref name="cfg"/> (darin TALNOTIX.Service.NET) an Stelle von /usr/share/TaltaBex GmbH.</summary>
-    Public Function Starte(cfg As String, skript As String) As System.Diagnostics.Process
+    Public Function Starte(cfg As String, skript As String) As Process
         Dim mount = skript & ".mount"
-        System.IO.File.WriteAllText(mount, "mount --bind '" & cfg & "' '" & System.IO.Path.GetDirectoryName(Echt) & "' && exec sh '" & skript & "'" & vbLf)
-        _createdCfg = Not System.IO.Directory.Exists(System.IO.Path.GetDirectoryName(Echt))
-        System.IO.Directory.CreateDirectory(Echt)
+        File.WriteAllText(mount, "mount --bind '" & cfg & "' '" & Path.GetDirectoryName(Echt) & "' && exec sh '" & skript & "'" & vbLf)
+        _createdCfg = Not Directory.Exists(Path.GetDirectoryName(Echt))
+        Directory.CreateDirectory(Echt)
         If KannUnshare(cfg) Then Return Lauf("unshare", "-m sh """ & mount & """")
-        _saved = System.IO.Directory.GetFiles(Echt).ToDictionary(Function(f) f, Function(f) System.IO.File.ReadAllBytes(f))
-        For Each f In System.IO.Directory.GetFiles(Echt) : System.IO.File.Delete(f) : Next
-        For Each f In System.IO.Directory.GetFiles(System.IO.Path.Combine(cfg, "TALNOTIX.Service.NET")) : System.IO.File.Copy(f, System.IO.Path.Combine(Echt, System.IO.Path.GetFileName(f))) : Next
+        _saved = Directory.GetFiles(Echt).ToDictionary(Function(f) f, Function(f) File.ReadAllBytes(f))
+        For Each f In Directory.GetFiles(Echt) : File.Delete(f) : Next
+        For Each f In Directory.GetFiles(Path.Combine(cfg, "TALNOTIX.Service.NET")) : File.Copy(f, Path.Combine(Echt, Path.GetFileName(f))) : Next
         Return Lauf("sh", """" & skript & """")
     End Function
 
-    Private Shared Function Lauf(exe As String, args As String) As System.Diagnostics.Process
-        Return System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo(exe, args) With {.UseShellExecute = False})
+    Private Shared Function Lauf(exe As String, args As String) As Process
+        Return Process.Start(New ProcessStartInfo(exe, args) With {.UseShellExecute = False})
     End Function
 
     Private Shared Function KannUnshare(ordner As String) As Boolean
@@ -114,11 +114,11 @@ Public Class Konfigordner
     ''' <summary>Legt gesicherte Dateien zurück (erst nach dem Ende der Programme aufrufen).</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         If _saved IsNot Nothing Then
-            For Each f In System.IO.Directory.GetFiles(Echt) : System.IO.File.Delete(f) : Next
-            For Each kv In _saved : System.IO.File.WriteAllBytes(kv.Key, kv.Value) : Next
+            For Each f In Directory.GetFiles(Echt) : File.Delete(f) : Next
+            For Each kv In _saved : File.WriteAllBytes(kv.Key, kv.Value) : Next
         End If
         Try
-            If _createdCfg AndAlso Not System.IO.Directory.EnumerateFileSystemEntries(Echt).Any() Then System.IO.Directory.Delete(System.IO.Path.GetDirectoryName(Echt), True)
+            If _createdCfg AndAlso Not Directory.EnumerateFileSystemEntries(Echt).Any() Then Directory.Delete(Path.GetDirectoryName(Echt), True)
         Catch
         End Try
     End Sub
