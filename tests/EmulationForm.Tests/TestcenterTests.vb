@@ -24,11 +24,24 @@ Public Class TestcenterTests
             Einstellung("TestcenterUrlLive", pr.Url & "?")
             Einstellung("TestcenterDirTalnotix", pr.P("TALNOTIX"))
             Einstellung("TestcenterDirTemp", pr.P("temp"))
+            Einstellung("TestcenterDirSupport", pr.P("support"))
+            ' Winsped: die Fahrernachricht aus OUT_20220920114655.TXT, die Quittung kommt nach support/In.
+            Directory.CreateDirectory(pr.P("support/In"))
+            Directory.CreateDirectory(pr.P("support/Out"))
+            File.WriteAllText(pr.P("support/Out/OUT_20220920114655.TXT"), "20|20220920|1146|100|55|Fahrertext=Bitte melden|" & vbCrLf)
+            ' C_log. Fahrerzeitkonto: CLogistic schreibt je Gerät ein Zeitkonto nach dir_to_emu und schläft dann Status_interval Minuten.
+            Directory.CreateDirectory(pr.P("clog"))
+            Programm.EmulationsDatei("TALNOTIX_EMU_CLogistic.xml", New GallaFen.Emulation With {.dir_to_emu = pr.P("clog"), .Status_interval = 1440, .FTP_Password = "ftp"})
             Directory.CreateDirectory(pr.P("temp"))
             File.WriteAllText(pr.P("temp/test.bcr"), String.Join(vbCrLf, "[CLIENT]", "REQUEST=PLAN", "ROUTEID=R-1", "ROUTENAME=Tour 1", "STATION1=LOAD,1", "STATION2=UNLOAD,2",
                 "[COORDINATES]", "STATION1=842000,4900000", "STATION2=846000,4948000", "[DESCRIPTION]",
                 "STATION1=D 76131,1001 / Depot,Durlacher Allee 12,30,x,06:00,08:00", "STATION2=D 68159,1002 / Markt,Marktplatz 1,15,x,09:00,11:00", ""))
             Directory.CreateDirectory(pr.P("TALNOTIX/LKW 1 (100)/IN/TEMPIN"))
+            ' Geo Koord.: Aufgaben aus KDRTest2.csv (Dezimalgrad) über die Zuordnungsliste der Aufgaben im Konfigurationsordner.
+            File.WriteAllText(pr.P("temp/KDRTest2.csv"), "Nr;Name;Lat;Lon" & vbCrLf & "A1;Kunde Eins;53.55;10.5" & vbCrLf & "A2;Kunde Zwei;54.3167;10.1333" & vbCrLf)
+            File.WriteAllText(Path.Combine(Programm.Cfg, "TALNOTIX_EMU_Individual_AssignList_Task.xml"), "<IndividualAssignTotal><AssignList><IndividualAssignListType><Type>2</Type><IndividualAssignList>" &
+                String.Concat({"Nr=uniqueid", "Name=name", "Lat=lat", "Lon=lon"}.Select(Function(z) "<IndividualAssign><Emulation>" & z.Split("="c)(0) & "</Emulation><TaltaBex>" & z.Split("="c)(1) & "</TaltaBex></IndividualAssign>")) &
+                "</IndividualAssignList><CSV_Column_List><string>Nr</string></CSV_Column_List></IndividualAssignListType></AssignList></IndividualAssignTotal>")
             Dim tc As frm_TALNOTIX_Testcenter = Nothing
             Dim geraete = 0, dateien = 0
             Dim klick = Function(name As String) Programm.Tu(Sub() Programm.Klick(Programm.Feld(tc, name)))
@@ -53,7 +66,14 @@ Public Class TestcenterTests
                                       T(Of UltraGrid)(tc, "udg_result").ActiveRow = T(Of UltraGrid)(tc, "udg_result").Rows(0)
                                   End Sub),
                       klick("upb_set_read"), pr.Meldung(), klick("upb_set_unread"), pr.Meldung(), klick("upb_set_read"), pr.Meldung(),
-                      klick("UltraButton3"), klick("upb_TachoPlusExecute"), klick("upb_PTV"),
+                      klick("UltraButton3"), klick("upb_TachoPlusExecute"), klick("upb_PTV"), klick("UltraButton2"), klick("UltraButton4"),
+                      Programm.Tu(Sub()
+                                      ' Der Handler bleibt in der Endlosschleife von pus_Status (wie im Dienst): der Klick läuft
+                                      ' darum auf einem eigenen Hintergrund-Thread statt auf dem des Formulars.
+                                      Dim knopf = Programm.Feld(tc, "BtnFahrerzeitkonto")
+                                      Call New Threading.Thread(Sub() Programm.Ausloesen(knopf)) With {.IsBackground = True}.Start()
+                                  End Sub),
+                      Function() Directory.GetFiles(pr.P("clog"), "Fahrerzeitkonto*.imp").Length = 2,
                       klick("upb_download_selected"),
                       klick("BtnJobGetstatus"),
                       Programm.KeineMeldung(),
@@ -66,15 +86,21 @@ Public Class TestcenterTests
             Assert.Equal(2, dateien)
             Dim st = pr.Zustand()
             Assert.Equal("1", CStr(st("files")(0)("read")))
-            Dim aufrufe As List(Of String) = st("calls").Select(Function(c) CStr(c("module")) & "/" & CStr(c("action"))).ToList()
+            Dim aufrufe As List(Of String) = st("calls").Select(Function(c) CStr(c("module")) & "/" & CStr(c("action")) & If(c("mode") Is Nothing, "", "/" & CStr(c("mode")))).ToList()
             Assert.Equal(2, Enumerable.Count(aufrufe, Function(a) a = "talnotix/set_read"))
             Assert.Equal(1, Enumerable.Count(aufrufe, Function(a) a = "talnotix/set_unread"))
-            Assert.Equal(2, Enumerable.Count(aufrufe, Function(a) a = "timesheet/get"))
+            Assert.Equal(2, Enumerable.Count(aufrufe, Function(a) a = "timesheet/get/gps"))
+            Assert.Equal(2, Enumerable.Count(aufrufe, Function(a) a = "timesheet/get/fms"))
             Assert.Contains("talnotix/list_talnotix", aufrufe)
             ' Die Tourvorlage aus test.bcr geht als tour/save mit ihren beiden Stationen.
             Dim tour = st("calls").Single(Function(c) CStr(c("module")) = "tour" AndAlso CStr(c("action")) = "save")
             Assert.Contains("Durlacher Allee", CStr(tour("gpxpackage")))
             Assert.Contains("Marktplatz", CStr(tour("gpxpackage")))
+            Assert.Equal({"A1 5333.0000 01030.0000", "A2 5419.0020 01007.9980"}, st("tasks").Select(Function(a) Text.Encoding.UTF8.GetString(Convert.FromBase64String(CStr(a("uniqueid")))) & " " & CStr(a("lat")) & " " & CStr(a("lon"))))
+            Assert.False(File.Exists(pr.P("temp/KDRTest2.csv")))
+            Assert.Contains(st("messages"), Function(m) CStr(m("deviceid")) = "100" AndAlso CStr(m("data")) = "Bitte melden")
+            Assert.StartsWith("115|", File.ReadAllText(Directory.GetFiles(pr.P("support/In"), "Message_Send_*.txt").Single()))
+            Assert.Contains("<FahrzeugID>102186</FahrzeugID>", File.ReadAllText(Directory.GetFiles(pr.P("clog"), "Fahrerzeitkonto102186_*.imp").Single()))
             Dim alle = String.Join(", ", Directory.GetFiles(pr.Dir, "*", SearchOption.AllDirectories))
             Assert.True(Directory.GetFiles(pr.P("TALNOTIX"), "auftrag.txt", SearchOption.AllDirectories).Length = 1, alle)
             Assert.Equal("Hallo", File.ReadAllText(Directory.GetFiles(pr.P("TALNOTIX"), "auftrag.txt", SearchOption.AllDirectories).Single()))
