@@ -163,10 +163,11 @@ Partial Public Class frm_TALNOTIX_Emulation
                 _lpv_new = True
                 ' The new row is saved at once and flagged in _lpv_new, so abort knows to remove
                 ' it again instead of restoring a snapshot.
-                _bs_lists.AddNew()
+                ' Position is set to the new item (Mono's BindingSource.AddNew leaves it where it
+                ' was), so the template and abort work on that item.
+                _bs_lists.Position = _bs_lists.IndexOf(_bs_lists.AddNew())
                 prs_save()
-                ' Relies on AddNew having moved _bs_lists.Position to the new item, and on grid
-                ' row order matching the list order.
+                ' Relies on grid row order matching the list order.
                 udg_translation.ActiveRow = udg_translation.Rows(_bs_lists.Position)
                 udg_translation.ActiveRow.ShowEditTemplate()
                 _bs_lists.ResetBindings(False)

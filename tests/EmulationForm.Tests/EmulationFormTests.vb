@@ -137,6 +137,7 @@ Public Class EmulationFormTests
                                     Programm.Klick(Programm.Feld(pr.Emu, "upb_translation_save"))
                                 End Sub)}
             Dim schritte = neu(0, "uce_Devices", "100", "FZ-1")
+            schritte.AddRange(neu(0, "uce_Devices", "200", "FZ-2"))
             schritte.AddRange(neu(1, "uce_gps", 5, "erledigt"))
             schritte.Add(Programm.Tu(Sub() Programm.Klick(Programm.Feld(pr.Emu, "upb_translator_delete"))))
             schritte.Add(pr.Meldung("Yes"))
@@ -153,6 +154,7 @@ Public Class EmulationFormTests
             Dim fahrzeuge = File.ReadAllText(Path.Combine(Programm.Cfg, "TALNOTIX_EMU_CLogistic_Devices.xml"))
             Assert.Contains("<TaltaBex>100</TaltaBex>", fahrzeuge)
             Assert.Contains("<Emulation>FZ-1</Emulation>", fahrzeuge)
+            Assert.Contains("<Emulation>FZ-2</Emulation>", fahrzeuge)
             Assert.DoesNotContain("erledigt", File.ReadAllText(Path.Combine(Programm.Cfg, "TALNOTIX_EMU_CLogistic_Tourstatus.xml")))
             Assert.Equal("Löschen|Wollen Sie den Datensatz wirklich löschen?", pr.Meldungen(0))
             Assert.Contains("noch nicht aktiviert", pr.Meldungen(1))
