@@ -140,13 +140,6 @@ Public Class WeitereEmulationenTests
         End Using
     End Sub
 
-    Private Shared Function Zuordnung(typ As String, ParamArray paare() As String) As String
-        Return "<IndividualAssignTotal><AssignList><IndividualAssignListType><Type>" & typ & "</Type><IndividualAssignList>" &
-            String.Concat(paare.Select(Function(p) "<IndividualAssign><Emulation>" & p.Split("="c)(0) & "</Emulation><TaltaBex>" & p.Split("="c)(1) & "</TaltaBex></IndividualAssign>")) &
-            "</IndividualAssignList><Text_template>Halt {Ort}</Text_template><CSV_Column_List>" & String.Concat(paare.Select(Function(p) "<string>" & p.Split("="c)(0) & "</string>")) &
-            "</CSV_Column_List></IndividualAssignListType></AssignList></IndividualAssignTotal>"
-    End Function
-
     <Fact>
     Public Sub Individual_CSV_werden_Touren_und_Aufgaben_und_alte_Aufgaben_fallen_weg()
         Using u As New Umgebung(Zwei & ",""tasks"":[{""geoobjectid"":""77"",""name"":""alt""}]}")

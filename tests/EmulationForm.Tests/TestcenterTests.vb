@@ -39,9 +39,7 @@ Public Class TestcenterTests
             Directory.CreateDirectory(pr.P("TALNOTIX/LKW 1 (100)/IN/TEMPIN"))
             ' Geo Koord.: Aufgaben aus KDRTest2.csv (Dezimalgrad) über die Zuordnungsliste der Aufgaben im Konfigurationsordner.
             File.WriteAllText(pr.P("temp/KDRTest2.csv"), "Nr;Name;Lat;Lon" & vbCrLf & "A1;Kunde Eins;53.55;10.5" & vbCrLf & "A2;Kunde Zwei;54.3167;10.1333" & vbCrLf)
-            File.WriteAllText(Path.Combine(Programm.Cfg, "TALNOTIX_EMU_Individual_AssignList_Task.xml"), "<IndividualAssignTotal><AssignList><IndividualAssignListType><Type>2</Type><IndividualAssignList>" &
-                String.Concat({"Nr=uniqueid", "Name=name", "Lat=lat", "Lon=lon"}.Select(Function(z) "<IndividualAssign><Emulation>" & z.Split("="c)(0) & "</Emulation><TaltaBex>" & z.Split("="c)(1) & "</TaltaBex></IndividualAssign>")) &
-                "</IndividualAssignList><CSV_Column_List><string>Nr</string></CSV_Column_List></IndividualAssignListType></AssignList></IndividualAssignTotal>")
+            File.WriteAllText(Path.Combine(Programm.Cfg, "TALNOTIX_EMU_Individual_AssignList_Task.xml"), Zuordnung("2", "Nr=uniqueid", "Name=name", "Lat=lat", "Lon=lon"))
             Dim tc As frm_TALNOTIX_Testcenter = Nothing
             Dim geraete = 0, dateien = 0
             Dim klick = Function(name As String) Programm.Tu(Sub() Programm.Klick(Programm.Feld(tc, name)))

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Hilfen, die mehrere Testprojekte teilen (eingebunden mit &lt;Compile Include="..\Shared\Testumgebung.vb" /&gt;):
-''' Wurzel des Repositorys, Warten auf eine Bedingung, freier Loopback-Port, Gateway-Stand-in, Prozess beenden.
+''' Wurzel des Repositorys, Warten auf eine Bedingung, freier Loopback-Port, Gateway-Stand-in, Zuordnungsliste, Prozess beenden.
 ''' </summary>
 Public Module Testumgebung
 
@@ -63,6 +63,14 @@ Public Module Testumgebung
             End Try
         Next
     End Sub
+
+    ''' <summary>Eine Zuordnungsliste der individuellen Emulation (TALNOTIX_EMU_Individual_AssignList_*.xml) vom Typ <paramref name="typ"/>; je Paar "CSV-Spalte=TaltaBex-Feld".</summary>
+    Public Function Zuordnung(typ As String, ParamArray paare() As String) As String
+        Return "<IndividualAssignTotal><AssignList><IndividualAssignListType><Type>" & typ & "</Type><IndividualAssignList>" &
+            String.Concat(paare.Select(Function(p) "<IndividualAssign><Emulation>" & p.Split("="c)(0) & "</Emulation><TaltaBex>" & p.Split("="c)(1) & "</TaltaBex></IndividualAssign>")) &
+            "</IndividualAssignList><Text_template>Halt {Ort}</Text_template><CSV_Column_List>" & String.Concat(paare.Select(Function(p) "<string>" & p.Split("="c)(0) & "</string>")) &
+            "</CSV_Column_List></IndividualAssignListType></AssignList></IndividualAssignTotal>"
+    End Function
 
     ''' <summary>Beendet den Prozess, falls er noch läuft, und wartet bis zu <paramref name="ms"/> Millisekunden.</summary>
     Public Sub Beende(pr As Process, Optional ms As Integer = 10000)
