@@ -162,7 +162,6 @@ namespace evrilix.Reporting
         internal static int LlPrintCopyPrinterConfiguration32(int a0, string a1, int a2) => LlPrintCopyPrinterConfiguration64(a0, a1, a2);
         internal static int LlPrintCopyPrinterConfiguration64(int a0, string a1, int a2) => Unavailable;
         internal static int LlPrintDbGetCurrentTable32(int a0, StringBuilder a1, int a2, bool a3) => LlPrintDbGetCurrentTable64(a0, a1, a2, a3);
-        internal static int LlPrintDbGetCurrentTable64(int a0, StringBuilder a1, int a2, bool a3) => Unavailable;
         internal static int LlPrintDbGetCurrentTableFilter32(int a0, ref object a1, ref object a2) => LlPrintDbGetCurrentTableFilter64(a0, ref a1, ref a2);
         internal static int LlPrintDbGetCurrentTableFilter64(int a0, ref object a1, ref object a2) => Unavailable;
         internal static int LlPrintDbGetCurrentTableRelation32(int a0, StringBuilder a1, int a2) => LlPrintDbGetCurrentTableRelation64(a0, a1, a2);

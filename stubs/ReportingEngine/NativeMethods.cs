@@ -2,7 +2,7 @@
 // Plain managed code, no DllImport. It keeps jobs with their options, defined fields, variables, tables and relations,
 // a DOM tree per project (objects, sub-objects, properties), saves and opens project files in a plain text format of
 // its own, and runs a print loop that records every printed record and writes the export target (or a preview file)
-// as plain text. Beside that: expressions over fields and variables, preview files (storage), RTF objects, repository
+// as plain text; with the host's data source (ILlDataProvider) it prints the project's tables and sub-tables through it. Beside that: expressions over fields and variables, preview files (storage), RTF objects, repository
 // items handed to the host's repository, designer objects of the host drawn where a project holds them, and a designer
 // session without a window (it edits the host's designer objects that the project holds and inserts new ones). A preview
 // in the host's preview control or the preview window follows the project's drilldown links (asks the host for drilldown jobs). It answers "unlicensed" where the code asks about a licence (option 184 stays 0).
@@ -38,7 +38,7 @@ namespace evrilix.Reporting
             public readonly Dictionary<string, KeyValuePair<string, int>> Variables = new Dictionary<string, KeyValuePair<string, int>>();
             public readonly Dictionary<string, KeyValuePair<string, int>> ChartFields = new Dictionary<string, KeyValuePair<string, int>>();
             public readonly List<string> Tables = new List<string>();
-            public readonly List<string> Relations = new List<string>();
+            public readonly Dictionary<string, string[]> Relations = new Dictionary<string, string[]>();   // relation → child table, parent table
             public Node Project;
             public string ProjectFile;
             public bool Printing;
@@ -49,6 +49,10 @@ namespace evrilix.Reporting
             public IntPtr PreviewControl;
             public readonly Dictionary<string, IDesignerObject> Extensions = new Dictionary<string, IDesignerObject>();
             public readonly List<string> Prohibited = new List<string>();
+            public int ProjectType;
+            public DataProviders.ILlDataProvider DataProvider;   // the host's data source for the next print (LlOption.DataProvider)
+            public readonly List<string> PrintPath = new List<string>();   // the tables being printed, outermost first
+            public List<string> RowNames;   // the names defined for the row being printed
         }
 
         private static readonly object Sync = new object();
@@ -103,6 +107,7 @@ namespace evrilix.Reporting
         internal static int LlJobClose64(int hJob) { lock (Sync) return Jobs.Remove(hJob) ? 0 : (int)LlError.LL_ERR_BAD_JOBHANDLE; }
         internal static int LlSetOption64(int hJob, int option, IntPtr value) => With(hJob, j =>
         {
+            if (option == (int)LlOption.DataProvider) { j.DataProvider = value == IntPtr.Zero ? null : (DataProviders.ILlDataProvider)Marshal.GetObjectForIUnknown(value); return 0; }
             if (option != (int)LlOption.DesignerObject) { j.Options[option] = value; return 0; }
             var extension = (IDesignerObject)Marshal.GetObjectForIUnknown(value);   // a designer object of the host (LLX)
             extension.SetLLJob(hJob, 0);
@@ -135,6 +140,7 @@ namespace evrilix.Reporting
         {
             if (string.IsNullOrEmpty(name)) return (int)LlError.LL_ERR_PARAMETER;
             (field ? j.Fields : j.Variables)[name] = new KeyValuePair<string, int>(contents ?? "", type);
+            if (j.RowNames != null && !j.RowNames.Contains(name)) j.RowNames.Add(name);
             return 0;
         });
         internal static int LlDefineFieldStart64(int hJob) => With(hJob, j => { j.Fields.Clear(); return 0; });
@@ -172,11 +178,11 @@ namespace evrilix.Reporting
         internal static int LlPrintIsChartFieldUsed64(int hJob, string name) => Used(hJob, name);
         internal static int LlDbAddTableEx64(int hJob, string table, string display, int options) => With(hJob, j =>
         {
-            if (string.IsNullOrEmpty(table)) j.Tables.Clear(); else if (!j.Tables.Contains(table)) j.Tables.Add(table);
+            if (string.IsNullOrEmpty(table)) { j.Tables.Clear(); j.Relations.Clear(); } else if (!j.Tables.Contains(table)) j.Tables.Add(table);
             return 0;
         });
         internal static int LlDbAddTableRelationEx64(int hJob, string table, string parent, string relation, string display, string key, string parentKey) =>
-            With(hJob, j => { if (!j.Relations.Contains(relation)) j.Relations.Add(relation); return 0; });
+            With(hJob, j => { j.Relations[relation] = new[] { table, parent }; return 0; });
         internal static int LlDbAddTableSortOrderEx64(int hJob, string table, string sortOrder, string display, string field) => With(hJob, j => 0);
         internal static int LlDbSetMasterTable64(int hJob, string table) => With(hJob, j => { j.Strings["MasterTable"] = table; return 0; });
 
@@ -493,7 +499,7 @@ namespace evrilix.Reporting
                     if (!File.Exists(file)) return (int)LlError.LL_ERR_CFGNOTFOUND;
                     j.Project = ReadProject(file); j.ProjectFile = file; opened = j;
                 }
-                j.Printing = true; j.Page = 1; j.Mode = mode; j.Printed.Clear(); j.UsedText = null;
+                j.Printing = true; j.Page = 1; j.Mode = mode; j.ProjectType = projectType & 0xF; j.Printed.Clear(); j.UsedText = null;
                 return 0;
             });
             if (opened != null) AskReplacements(opened, opened.Project, 1);
@@ -501,11 +507,13 @@ namespace evrilix.Reporting
         }
         internal static int LlPrintStart64(int hJob, int projectType, string file, int mode, int reserved) => Start(hJob, projectType, file, mode);
         internal static int LlPrintWithBoxStart64(int hJob, int projectType, string file, int mode, int box, IntPtr wnd, string title) => Start(hJob, projectType, file, mode);
-        private static int Record(int hJob, bool fields) => With(hJob, j =>
+        /// <summary>Records the defined fields (variables); a row of a data print: its table's name and the names defined for the row.</summary>
+        private static int Record(int hJob, bool fields, string table = null) => With(hJob, j =>
         {
             if (!j.Printing) return (int)LlError.LL_ERR_NOT_YET_PRINTING;
             var set = fields ? j.Fields : j.Variables;
-            j.Printed.Add(string.Join("\t", set.Select(f => f.Key + "=" + f.Value.Key)));
+            var names = table == null ? set.Keys.ToList() : j.RowNames.Where(set.ContainsKey).ToList();
+            j.Printed.Add((table == null ? "" : table + "\t") + string.Join("\t", names.Select(n => n + "=" + set[n].Key)));
             return 0;
         });
         internal static int LlPrint64(int hJob) => Record(hJob, false);
@@ -518,8 +526,10 @@ namespace evrilix.Reporting
         internal static int LlPrintSetBoxText64(int hJob, string text, int percent) => With(hJob, j => 0);
         internal static int LlPrintEnd64(int hJob, int pages)
         {
-            int rc = PrintEnd(hJob, pages);
-            Job job; lock (Sync) Jobs.TryGetValue(hJob, out job);
+            Job job; DataProviders.ILlDataProvider provider = null; int rc = 0;
+            lock (Sync) if (Jobs.TryGetValue(hJob, out job) && job.Printing) { provider = job.DataProvider; job.DataProvider = null; }
+            try { if (provider != null) PrintData(hJob, job, provider); }   // outside the lock: the data source defines fields
+            finally { rc = PrintEnd(hJob, pages); }
             if (rc == 0 && job != null && (job.Mode & 0x3) == 1 && job.PreviewControl != IntPtr.Zero && job.Project != null) Drilldown(job, job.Project, job.Printed.ToList());
             return rc;
         }
@@ -543,6 +553,54 @@ namespace evrilix.Reporting
             }
             return 0;
         });
+
+        // ---- data print (a data source handed on as LlOption.DataProvider): each table of the project (a "Table" object: its TableId, else
+        // the first table added) opens through OpenTable; for each row MoveNext, DefineRow (with the relations to parent tables not
+        // printed above it as parent path) and a record; then each sub-table of the table (a "Table" below it) opens through
+        // OpenChildTable of the current row by the relation from the table to the sub-table's one, its records after their parent's ----
+        private static void PrintData(int hJob, Job j, DataProviders.ILlDataProvider root)
+        {
+            string first; List<Node> tables;
+            lock (Sync) { first = j.Tables.FirstOrDefault(); tables = j.Project == null ? new List<Node>() : TableNodes(j.Project).ToList(); }
+            if (tables.Count == 0) PrintTable(hJob, j, root, null, first, null);
+            foreach (var table in tables) PrintTable(hJob, j, root, null, TableId(table) ?? first, table);
+        }
+
+        private static IEnumerable<Node> TableNodes(Node n) => n.Objects.Values.Concat(n.Subs).SelectMany(c => c.Type == "Table" ? new[] { c } : TableNodes(c));
+        private static string TableId(Node table) => table.Props.TryGetValue("TableId", out var id) && id != "" ? id : null;
+
+        private static void PrintTable(int hJob, Job j, DataProviders.ILlDataProvider source, string relation, string table, Node tableNode)
+        {
+            object opened = null;
+            if (table == null || (relation == null ? source.OpenTable(table, out opened) : source.OpenChildTable(relation, out opened)) != 0) return;
+            if (!(opened is DataProviders.ILlDataProvider node)) return;
+            string[] parents;
+            lock (Sync) { parents = j.Relations.Where(r => r.Value[0] == table && !j.PrintPath.Contains(r.Value[1])).Select(r => r.Key).ToArray(); j.PrintPath.Add(table); }
+            var mode = DataProviders.DataDefinitionModes.BaseIdentifiers | DataProviders.DataDefinitionModes.RealDataForPrint | (parents.Length > 0 ? DataProviders.DataDefinitionModes.ParentIdentifiers : 0);
+            try
+            {
+                while (node.MoveNext() == 0)
+                {
+                    lock (Sync) j.RowNames = new List<string>();
+                    object parentPath = parents;
+                    node.DefineRow((int)mode, ref parentPath);
+                    Record(hJob, j.ProjectType == (int)LlProject.List, table);
+                    foreach (var sub in tableNode == null ? new List<Node>() : TableNodes(tableNode).ToList())
+                    {
+                        string child = TableId(sub), childRelation;
+                        lock (Sync) childRelation = j.Relations.Where(r => r.Value[0] == child && r.Value[1] == table).Select(r => r.Key).FirstOrDefault();
+                        if (childRelation != null) PrintTable(hJob, j, node, childRelation, child, sub);
+                    }
+                }
+            }
+            finally
+            {
+                node.Dispose();
+                lock (Sync) { j.PrintPath.RemoveAt(j.PrintPath.Count - 1); j.RowNames = null; }
+            }
+        }
+        internal static int LlPrintDbGetCurrentTable64(int hJob, StringBuilder sb, int len, bool completePath) =>
+            With(hJob, j => ToBuffer(completePath ? string.Join(".", j.PrintPath) : j.PrintPath.LastOrDefault(), sb, len));
 
         /// <summary>Draws the project's objects of registered designer extensions on a page (A4, 1/10 mm), as the renderer does.</summary>
         private static void DrawExtensions(Job j, int destination)

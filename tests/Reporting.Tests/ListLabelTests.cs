@@ -43,18 +43,74 @@ namespace Reporting.Tests
             return file;
         }
 
-        [Fact]
-        public void Export_DataSet_WritesOneRecordPerRow()
+        private static DataSet Depots()
         {
-            string export = Path.Combine(dir, "fahrten.txt");
+            var ds = new DataSet();
+            var depot = ds.Tables.Add("Depot");
+            depot.Columns.Add("Nr", typeof(int));
+            depot.Columns.Add("Ort", typeof(string));
+            depot.Rows.Add(7, "Würzburg");
+            depot.Rows.Add(9, "Passau");
+            var fahrzeug = ds.Tables.Add("Fahrzeug");
+            fahrzeug.Columns.Add("Kennzeichen", typeof(string));
+            fahrzeug.Columns.Add("DepotNr", typeof(int));
+            fahrzeug.Rows.Add("WÜ-A 1", 7);
+            fahrzeug.Rows.Add("PA-B 2", 9);
+            fahrzeug.Rows.Add("WÜ-C 3", 7);
+            ds.Relations.Add("Depot2Fahrzeug", depot.Columns["Nr"], fahrzeug.Columns["DepotNr"]);
+            return ds;
+        }
+
+        /// <summary>A list project with one table (TableId, else the DataMember table) printing the fields; returns the table.</summary>
+        private static SubItemTable Table(CollectionSubItemCoreBase subItems, string tableId, params string[] fields)
+        {
+            var table = new SubItemTable(subItems) { TableId = tableId };
+            var line = new TableLineData(table.Lines.Data);
+            foreach (string field in fields) new TableFieldText(line.Fields) { Contents = field };
+            return table;
+        }
+
+        [Fact]
+        public void Export_RelationalDataSource_PrintsChildRowsUnderTheirParentAndParentFields()
+        {
+            string depots = Path.Combine(dir, "depots.lst"), fahrzeuge = Path.Combine(dir, "fahrzeuge.lst");
+            string depotsExport = Path.Combine(dir, "depots.txt"), fahrzeugeExport = Path.Combine(dir, "fahrzeuge.txt");
+            var tables = new System.Collections.Generic.List<string>();
             int defined = 0;
-            using (var ll = new ListLabel { DataSource = new AdoDataProvider(Fahrten()), DataMember = "Fahrt" })
+            using (var ll = new ListLabel { DataSource = new AdoDataProvider(Depots()), DataMember = "Depot" })
             {
-                ll.AutoDefineField += (s, e) => { defined++; if (e.Name == "Fahrt.km") e.Value = (int)e.Value * 1000; };
-                ll.Export(new ExportConfiguration(LlExportTarget.Text, export, Project(ll)) { ProjectType = LlProject.List });
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(depots, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                    var depot = Table(new ObjectReportContainer(p.Objects).SubItems, "Depot", "Depot.Nr", "Depot.Ort");
+                    Table(depot.SubItems, "Fahrzeug", "Fahrzeug.Kennzeichen");
+                    p.Save(depots);
+                }
+                ll.AutoDefineField += (s, e) => { defined++; if (e.Name == "Depot.Nr") e.Value = (int)e.Value * 10; };
+                ll.AutoDefineNewLine += (s, e) => tables.Add(ll.Core.LlPrintDbGetCurrentTable(true));
+                ll.Export(new ExportConfiguration(LlExportTarget.Text, depotsExport, depots) { ProjectType = LlProject.List });
+                Assert.Equal(new[] { "Depot", "Depot.Fahrzeug", "Depot.Fahrzeug", "Depot", "Depot.Fahrzeug" }, tables);
+                Assert.Equal(10, defined);   // every column of each row is offered; the project prints three of them
+
+                ll.DataMember = "Fahrzeug";
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(fahrzeuge, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                    Table(new ObjectReportContainer(p.Objects).SubItems, "", "Fahrzeug.Kennzeichen", "Depot.Ort");
+                    p.Save(fahrzeuge);
+                }
+                ll.Export(new ExportConfiguration(LlExportTarget.Text, fahrzeugeExport, fahrzeuge) { ProjectType = LlProject.List });
             }
-            Assert.Equal(6, defined);   // every column is offered; the project prints Kennzeichen and km only
-            Assert.Equal(new[] { "Fahrt.Kennzeichen=B-XY 1\tFahrt.km=120000", "Fahrt.Kennzeichen=HH-Z 22\tFahrt.km=75000" }, File.ReadAllLines(export));
+            Assert.Equal(new[]
+            {
+                "Depot\tDepot.Nr=70\tDepot.Ort=Würzburg", "Fahrzeug\tFahrzeug.Kennzeichen=WÜ-A 1", "Fahrzeug\tFahrzeug.Kennzeichen=WÜ-C 3",
+                "Depot\tDepot.Nr=90\tDepot.Ort=Passau", "Fahrzeug\tFahrzeug.Kennzeichen=PA-B 2",
+            }, File.ReadAllLines(depotsExport));
+            Assert.Equal(new[]
+            {
+                "Fahrzeug\tFahrzeug.Kennzeichen=WÜ-A 1\tDepot.Ort=Würzburg", "Fahrzeug\tFahrzeug.Kennzeichen=PA-B 2\tDepot.Ort=Passau",
+                "Fahrzeug\tFahrzeug.Kennzeichen=WÜ-C 3\tDepot.Ort=Würzburg",
+            }, File.ReadAllLines(fahrzeugeExport));
         }
 
         [Fact]

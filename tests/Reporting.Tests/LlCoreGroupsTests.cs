@@ -163,7 +163,7 @@ namespace Reporting.Tests
                 Assert.Equal(1, LlCore.LlStgsysGetJobCount(stg));
                 Assert.Equal("liste", LlCore.LlStgsysGetJobOptionStringEx(stg, "ProjectName"));
                 Assert.Equal(2, LlCore.LlStgsysGetPageCount(stg));
-                Assert.Equal("Fahrt.Nr=41\nFahrt.Nr=42\nFahrt.Nr=43\nFahrt.Nr=44\nFahrt.Nr=45", LlCore.LlStgsysGetPageOptionString(stg, 2, LlStgsysOption.PageText));
+                Assert.Equal("Fahrt\tFahrt.Nr=41\nFahrt\tFahrt.Nr=42\nFahrt\tFahrt.Nr=43\nFahrt\tFahrt.Nr=44\nFahrt\tFahrt.Nr=45", LlCore.LlStgsysGetPageOptionString(stg, 2, LlStgsysOption.PageText));
                 Assert.ThrowsAny<ListLabelException>(() => LlCore.LlStgsysSetJob(stg, 2));
                 LlCore.LlStgsysConvert(stg, text, "TXT");
                 LlCore.LlStgsysStorageClose(stg);

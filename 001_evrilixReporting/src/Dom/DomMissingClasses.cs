@@ -178,6 +178,8 @@ namespace evrilix.Reporting.Dom
         internal SubItemTable(DomItem item) : base(item) { }
         public SubItemTable(CollectionSubItemCoreBase collection) : base("Table", collection, collection.Count) { }
         public PropertyTableLines Lines => new PropertyTableLines(GetObject("Lines"));
+        /// <summary>The sub-tables of the table: printed under each of its rows, with the rows of the relation's child table.</summary>
+        public CollectionSubItemBases SubItems { get { var c = new CollectionSubItemBases(GetObject("SubItems")); c.InitializeList(); return c; } }
     }
 
     public class SubItemStaticTable : SubItemTableBase

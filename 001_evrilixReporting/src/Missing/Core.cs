@@ -124,7 +124,9 @@ namespace evrilix.Reporting
         /// <summary>Raised for each variable that is defined automatically from the data source.</summary>
         public event AutoDefineElementHandler AutoDefineVariable;
 
-        /// <summary>Defines the columns of a row as fields (variables for AutoMasterMode.AsVariables) named Table.Column.</summary>
+        /// <summary>Defines the columns of a row as fields (variables for AutoMasterMode.AsVariables) named Table.Column (prefix.Column for a prefix);
+        /// for ParentIdentifiers also the columns of the parent rows through the relations of parentPath, under the parent table's name,
+        /// depth levels up (a negative depth: up to MaximumDataDefinitionRecursionDepth).</summary>
         internal void DefineData(IDataProvider provider, ITableRow row, int depth, string prefix = "", int level = 0,
             DataDefinitionModes mode = default(DataDefinitionModes), string[] parentPath = null, System.Collections.ObjectModel.ReadOnlyCollection<string> usedIdentifiers = null)
         {
@@ -132,6 +134,13 @@ namespace evrilix.Reporting
             string tableName = string.IsNullOrEmpty(prefix) ? row.TableName : prefix;
             if (AutoMasterMode == LlAutoMasterMode.AsVariables) Core.Variables.AddFromInterface(row, tableName, AutoDefineVariable);
             else Core.Fields.AddFromInterface(row, tableName, AutoDefineField);
+            if ((mode & DataDefinitionModes.ParentIdentifiers) == 0 || parentPath == null || depth == 0 || level >= MaximumDataDefinitionRecursionDepth || !row.SupportsGetParentRow) return;
+            foreach (string relationName in parentPath)
+            {
+                ITableRelation relation = provider.GetRelation(relationName);
+                if (relation != null && relation.ChildTableName == row.TableName)
+                    DefineData(provider, row.GetParentRow(relation), depth - 1, relation.ParentTableName, level + 1, mode, parentPath, usedIdentifiers);
+            }
         }
 
         /// <summary>The table of DataMember (or the first table) of the data source.</summary>
@@ -142,7 +151,8 @@ namespace evrilix.Reporting
             return table;
         }
 
-        /// <summary>Prints a project: one record per row of the DataMember table (fields for lists, variables for labels and cards).</summary>
+        /// <summary>Prints a project: the engine reads the rows through the data source's ILlDataProvider (the DataMember table first
+        /// unless the project names its tables; fields for lists, variables for labels and cards).</summary>
         public void Print(LlProject projectType, string projectFile, LlPrintMode printMode = LlPrintMode.Normal)
         {
             IDataProvider provider = GetDataProvider();
@@ -150,31 +160,23 @@ namespace evrilix.Reporting
             ITable table = GetDataMemberTable(provider);
             bool list = (projectType & (LlProject)0xF) == LlProject.List;
             var mode = AutoMasterMode;
+            var autoProjectType = AutoProjectType;
             if (!list) AutoMasterMode = LlAutoMasterMode.AsVariables;
+            AutoProjectType = projectType;
             try
             {
                 RegisterDesignerObjects();
+                Core.LlDbAddTable(string.Empty);   // this print's tables: the DataMember table first (the engine's default table), the others and the relations
                 Core.LlDbAddTable(table.TableName);
+                PassDataStructureFromRelationalDataSource(provider, true);
+                SetObjectOption(LlOption.DataProvider, new DataProviderInterfaceProxyRoot(this));
                 Core.LlPrintStart(projectType, projectFile, printMode);
-                try
-                {
-                    int rows = 0;
-                    foreach (ITableRow row in table.Rows)
-                    {
-                        DefineData(provider, row, 0);
-                        OnAutoDefineNewLine(new AutoDefineNewLineEventArgs(false));
-                        if (list) Core.LlPrintFields(); else Core.LlPrint();
-                        if (GenericMaximumRecordCount > 0 && ++rows >= GenericMaximumRecordCount) break;
-                    }
-                }
-                finally
-                {
-                    Core.LlPrintEnd(0);
-                }
+                Core.LlPrintEnd(0);
             }
             finally
             {
                 AutoMasterMode = mode;
+                AutoProjectType = autoProjectType;
             }
         }
 
@@ -199,17 +201,21 @@ namespace evrilix.Reporting
         internal void PassDataStructureFromRelationalDataSource(IDataProvider provider, bool defineFields)
         {
             foreach (ITable table in provider.Tables) Core.LlDbAddTable(table.TableName);
+            foreach (ITableRelation relation in provider.Relations) Core.LlDbAddTableRelation(relation.ChildTableName, relation.ParentTableName, relation.RelationName);
         }
 
         /// <summary>Hands the designer objects to the engine (as COM objects), which draws them where a project holds them.</summary>
         private void RegisterDesignerObjects()
         {
-            foreach (DesignerObject designerObject in DesignerObjects)
-            {
-                IntPtr unknown = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(designerObject);
-                try { Core.LlSetOption((int)LlOption.DesignerObject, unknown); }
-                finally { System.Runtime.InteropServices.Marshal.Release(unknown); }
-            }
+            foreach (DesignerObject designerObject in DesignerObjects) SetObjectOption(LlOption.DesignerObject, designerObject);
+        }
+
+        /// <summary>Hands an object to the engine as a COM object (an engine option).</summary>
+        private void SetObjectOption(LlOption option, object value)
+        {
+            IntPtr unknown = System.Runtime.InteropServices.Marshal.GetIUnknownForObject(value);
+            try { Core.LlSetOption((int)option, unknown); }
+            finally { System.Runtime.InteropServices.Marshal.Release(unknown); }
         }
 
         /// <summary>Opens the designer with AutoProjectFile (the engine's designer window).</summary>

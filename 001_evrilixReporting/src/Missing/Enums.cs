@@ -5,7 +5,7 @@ namespace evrilix.Reporting
     // Enums and constants the component passes to the engine. The numbers matter only to the engine (here: its stand-in).
     public enum LlProject { Unknown = 0, Label = 1, List = 2, Card = 3, Index = 4, ReverseSide = 5, TableOfContents = 6, Inplace = 65536, DisableProject = 131072 }
     public enum LlPrintMode { Normal = 0, Preview = 1, Export = 2, MultiplePreview = 3 }
-    public enum LlOption { DllInstance = 1, VarsAreCaseSensitive = 2, AddVarsToFields = 3, NoAutoPropertyCorrection = 4, RequestRepository = 5, RibbonDefaultEnabledState = 6, TextClipping = 7, DrillDownParameter = 8, DesignerObject = 9 }
+    public enum LlOption { DllInstance = 1, VarsAreCaseSensitive = 2, AddVarsToFields = 3, NoAutoPropertyCorrection = 4, RequestRepository = 5, RibbonDefaultEnabledState = 6, TextClipping = 7, DrillDownParameter = 8, DesignerObject = 9, DataProvider = 10 }
     public enum LlOptionString { List_PrinterSettingsFileExtension = 1, Label_PrinterSettingsFileExtension = 2, Card_PrinterSettingsFileExtension = 3 }
     public enum LlPrintOption { Copies = 0, Page = 1, Offset = 2, PrintOptionsFlags = 3 }
     public enum LlBoxType { None = 0, Normal = 1, Marquee = 2 }
