@@ -38,10 +38,10 @@ Public Class BrabeRa
             ' Only the exact string "1" enables the restart. Any other value skips it, and the
             ' current hour is not logged either.
             If cls_GPS.TALNOTIXUpdater.restart = "1" Then
-                pusf_WriteToEventLog("TALNOTIX.ServiceMonitor.NET: " & "Stunde: " & Hour(prf_Jetzt()).ToString, EventLogEntryType.Information, "Application")
-                ' The hour is local time (prf_Jetzt), 0 to 23. With an hourly period, one tick per day
-                ' falls inside the 1 a.m. hour, so the restart runs about once a day.
-                If Hour(prf_Jetzt()) = 1 Then
+                pusf_WriteToEventLog("TALNOTIX.ServiceMonitor.NET: " & "Stunde: " & Hour(Now).ToString, EventLogEntryType.Information, "Application")
+                ' Hour(Now) is local time, 0 to 23. With an hourly period, one tick per day falls
+                ' inside the 1 a.m. hour, so the restart runs about once a day.
+                If Hour(Now) = 1 Then
                     ' Stopping a service that is already stopped throws, so only a running or
                     ' pending service gets the stop request.
                     If Not sc.Status = ServiceControllerStatus.Stopped Then

@@ -39,7 +39,7 @@ Public Class MonitorTests
             u.Konfiguration("1234", "1")
             Dim alt As Integer = u.Starte(Dienst)
             Assert.True(u.Warte("Die Emulationsdienste wurden erfolgreich gestartet."), u.Ereignisse())
-            Dim m As Integer = u.Starte(Monitor, "1")
+            Dim m As Integer = u.Starte(Monitor, "01:30:00")
             Assert.True(u.Warte("wurde gestartet."), u.Ereignisse())
             ' Continue runs the hourly check at once.
             Umgebung.Signal(m, "USR1")
@@ -61,7 +61,7 @@ Public Class MonitorTests
             u.Konfiguration("1234", "1")
             Dim s As Integer = u.Starte(Dienst)
             Assert.True(u.Warte("Die Emulationsdienste wurden erfolgreich gestartet."), u.Ereignisse())
-            Dim m As Integer = u.Starte(Monitor, "2")
+            Dim m As Integer = u.Starte(Monitor, "02:30:00")
             Assert.True(u.Warte("wurde gestartet."), u.Ereignisse())
             Umgebung.Signal(m, "USR1")
             Assert.True(u.Warte("wurde angehalten."), u.Ereignisse())
@@ -77,7 +77,7 @@ Public Class MonitorTests
     Public Sub Anhalten_und_Fortsetzen_schreiben_ihre_Eintraege_und_pruefen_sofort()
         Using u As New Umgebung
             u.Konfiguration("1234", "0")
-            Dim m As Integer = u.Starte(Monitor, "1")
+            Dim m As Integer = u.Starte(Monitor)
             Assert.True(u.Warte("wurde gestartet."), u.Ereignisse())
             Umgebung.Signal(m, "USR1")
             Assert.True(u.Warte("Der automatische Updater für den TALNOTIX.Service.NET wurde angehalten."), u.Ereignisse())

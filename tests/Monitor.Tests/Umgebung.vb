@@ -93,8 +93,9 @@ Friend Class Umgebung
         End Try
     End Sub
 
-    ''' <summary>Starts a service with mono-service as README does, with its lock file in LockDir; returns its process id.</summary>
-    Public Function Starte(dienst As String, Optional stunde As String = Nothing) As Integer
+    ''' <summary>Starts a service with mono-service as README does, with its lock file in LockDir; returns its process id.
+    ''' uhrzeit (hh:mm:ss): libfaketime lets the clock of the process start at that time of day and run on.</summary>
+    Public Function Starte(dienst As String, Optional uhrzeit As String = Nothing) As Integer
         Dim befehl As String = String.Format("mono-service -l:{0} -d:{1} {2}", LockDatei(dienst), Ordner, Path.Combine(Programme, dienst & ".exe"))
         If Privat Then
             Directory.CreateDirectory(Path.Combine(Ordner, "cfg", "TALNOTIX.Service.NET"))
@@ -104,7 +105,10 @@ Friend Class Umgebung
         Dim psi As New Diagnostics.ProcessStartInfo(If(Privat, "unshare", "sh"), If(Privat, "-m sh ", "") & Path.Combine(Ordner, "start.sh")) With {.UseShellExecute = False}
         psi.EnvironmentVariables("TALNOTIX_LOCKDIR") = LockDir
         psi.EnvironmentVariables("MONO_EVENTLOG_TYPE") = "local:" & Path.Combine(Ordner, "ereignisse")
-        If stunde IsNot Nothing Then psi.EnvironmentVariables("TALNOTIX_MONITOR_STUNDE") = stunde
+        If uhrzeit IsNot Nothing Then
+            psi.EnvironmentVariables("LD_PRELOAD") = "/usr/lib/x86_64-linux-gnu/faketime/libfaketime.so.1"
+            psi.EnvironmentVariables("FAKETIME") = "@2026-12-16 " & uhrzeit
+        End If
         Diagnostics.Process.Start(psi).WaitForExit()
         Dim id As Integer = 0
         For i As Integer = 1 To 200
