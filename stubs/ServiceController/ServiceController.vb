@@ -7,7 +7,10 @@
 '   Lock file: <lock folder>/<service name>.lock (mono-service -l:), which holds the process id.
 '   Lock folder: the environment variable TALNOTIX_LOCKDIR, else the system temp folder (/tmp).
 '   Status: Running while the process of that id lives, else Stopped.
-'   Stop: SIGTERM to that process, then waits (at most 30 s) until it has ended.
+'   Stop: SIGTERM to that process, then waits (at most 30 s) until it has ended. Once mono-service has
+'   run OnStop and deleted the lock file, the process is ended with SIGKILL, as Windows ends the process
+'   of a stopped service with its background threads: Mono's runtime waits at exit for background
+'   threads it aborts, and loops under On Error Resume Next (the emulations of 003) never end.
 '   Start: mono-service -l:<lock file> -d:<program folder> <program folder>/<service name>.exe,
 '   where the program folder is the folder of the assembly this class is compiled into.
 Namespace Global.System.ServiceProcess
@@ -59,6 +62,7 @@ Namespace Global.System.ServiceProcess
             ' Wartet höchstens 30 Sekunden auf das Ende des Prozesses.
             For i As Integer = 1 To 300
                 If Not Lebt(id) Then Exit Sub
+                If Not Global.System.IO.File.Exists(LockFile) Then Global.System.Diagnostics.Process.Start("kill", "-KILL " & id).WaitForExit()
                 Global.System.Threading.Thread.Sleep(100)
             Next
         End Sub

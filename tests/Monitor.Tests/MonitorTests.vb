@@ -36,7 +36,8 @@ Public Class MonitorTests
     <Fact>
     Public Sub Neustart_um_1_Uhr_startet_den_Dienst_neu()
         Using u As New Umgebung
-            u.Konfiguration("1234", "1")
+            ' With an emulation (1, CLogistic) its background threads run in the service process.
+            u.Konfiguration("1234", "1", emulation:="1")
             Dim alt As Integer = u.Starte(Dienst)
             Assert.True(u.Warte("Die Emulationsdienste wurden erfolgreich gestartet."), u.Ereignisse())
             Dim m As Integer = u.Starte(Monitor, "01:30:00")
@@ -51,6 +52,7 @@ Public Class MonitorTests
             Assert.False(Umgebung.Lebt(alt))
             Assert.NotEqual(0, neu)
             Assert.NotEqual(alt, neu)
+            Assert.Equal({neu}, Umgebung.Prozesse(u.LockDatei(Dienst)))
             Assert.Contains("TALNOTIX.Service.NET: Der Dienst wurde gestoppt.", u.Ereignisse())
         End Using
     End Sub

@@ -65,7 +65,7 @@ Friend Class Umgebung
     End Sub
 
     ''' <summary>Account, updater and an empty file-exception list; the device list comes from a loopback port.</summary>
-    Public Sub Konfiguration(account As String, restart As String, Optional echt As Boolean = False)
+    Public Sub Konfiguration(account As String, restart As String, Optional echt As Boolean = False, Optional emulation As String = "0")
         If _gateway Is Nothing Then
             _port = FreierPort()
             _gateway = New Net.HttpListener()
@@ -76,7 +76,7 @@ Friend Class Umgebung
         End If
         Datei("TALNOTIX_account.xml", String.Format("<?xml version=""1.0"" encoding=""utf-8""?><Account><account>{0}</account><key>k</key>" &
             "<url_live>http://127.0.0.1:{1}/?</url_live><url_www>http://127.0.0.1:{1}/?</url_www><dir_talnotix>{2}/daten</dir_talnotix>" &
-            "<dir_debug>{2}/log</dir_debug><emulation>0</emulation><Filewatcher>0</Filewatcher><Devicewatcher>0</Devicewatcher></Account>", account, _port, Ordner), echt)
+            "<dir_debug>{2}/log</dir_debug><emulation>{3}</emulation><Filewatcher>0</Filewatcher><Devicewatcher>0</Devicewatcher></Account>", account, _port, Ordner, emulation), echt)
         Datei("TALNOTIX_updater.xml", "<?xml version=""1.0"" encoding=""utf-8""?><Updater><restart>" & restart & "</restart></Updater>", echt)
         Datei("TALNOTIX_file_exceptions.xml", "<?xml version=""1.0"" encoding=""utf-8""?><FileExceptionList />", echt)
     End Sub
@@ -171,19 +171,26 @@ Friend Class Umgebung
         Return False
     End Function
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        ' Ends the processes this test started (their command lines name its lock folder).
+    ''' <summary>Ids of the running processes whose command line holds the text (a lock file or the lock folder).</summary>
+    Public Shared Function Prozesse(text As String) As List(Of Integer)
+        Dim ids As New List(Of Integer)
         For Each p As String In Directory.GetDirectories("/proc")
             Dim id As Integer
             If Integer.TryParse(Path.GetFileName(p), id) Then
                 Try
-                    If File.ReadAllText(Path.Combine(p, "cmdline")).Contains(LockDir) Then
-                        Signal(id, "TERM")
-                        If Not WarteEnde(id, 10) Then Signal(id, "KILL")
-                    End If
+                    If File.ReadAllText(Path.Combine(p, "cmdline")).Contains(text) Then ids.Add(id)
                 Catch
                 End Try
             End If
+        Next
+        Return ids
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ' Ends the processes this test started (their command lines name its lock folder).
+        For Each id As Integer In Prozesse(LockDir)
+            Signal(id, "TERM")
+            If Not WarteEnde(id, 10) Then Signal(id, "KILL")
         Next
         If _gateway IsNot Nothing Then _gateway.Close()
         For Each kv In _gesichert
