@@ -27,7 +27,11 @@ Public Class Crypt
         End Using
     End Function
 
+    ''' <summary>
+    ''' A new emulation file holds no encrypted password yet: Nothing or "" decrypts to "".
+    ''' </summary>
     Public Function DecryptData(ByVal encryptedtext As String) As String
+        If String.IsNullOrEmpty(encryptedtext) Then Return ""
         Dim encryptedBytes() As Byte = Convert.FromBase64String(encryptedtext)
         Using ms As New IO.MemoryStream, decStream As New CryptoStream(ms, TripleDes.CreateDecryptor(), CryptoStreamMode.Write)
             decStream.Write(encryptedBytes, 0, encryptedBytes.Length)

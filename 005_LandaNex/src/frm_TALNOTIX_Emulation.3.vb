@@ -117,8 +117,8 @@ Partial Public Class frm_TALNOTIX_Emulation
 
             If Not _emulation Is Nothing Then
                 ' The FTP values must be decrypted before binding, or the FTP editors would show
-                ' them in their stored form. A new emulation file holds no password yet; it starts empty.
-                If _emulation.cls_EMU.FTP_PasswordCrypt Is Nothing Then _emulation.cls_EMU.FTP_Password = "" Else _emulation.cls_EMU.FTPDecrypt()
+                ' them in their stored form.
+                _emulation.cls_EMU.FTPDecrypt()
                 prs_bind_emulation(_emulation.cls_EMU)
             Else
                 ' Without an emulation the form stays open read-only. Save and the data tabs are
