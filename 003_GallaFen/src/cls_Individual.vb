@@ -42,10 +42,6 @@ Public Class Individual
         Public Property filename_individualAssignListTour As String Implements IEmulation.filename_individualAssignListTour
         Public Property filename_individualAssignListStation As String Implements IEmulation.filename_individualAssignListStation
         Public Property filename_individualAssignListTask As String Implements IEmulation.filename_individualAssignListTask
-        ''' <summary>
-        ''' Not part of IEmulation; it is set in the constructor and read by
-        ''' puf_Load_UnitTranslationList.
-        ''' </summary>
         Public Property filename_unitTranslation As String Implements IEmulation.filename_unitTranslation
         Public Property cls_UnitTranslationList As UnitTranslationList = New UnitTranslationList Implements IEmulation.cls_UnitTranslationList
         Public Property cls_FMSStatuslist As FMSStatuslist = New FMSStatuslist Implements IEmulation.cls_FMSStatuslist
