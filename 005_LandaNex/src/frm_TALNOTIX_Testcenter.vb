@@ -292,7 +292,7 @@ Public Class frm_TALNOTIX_Testcenter
                                 ' file already exists, the loop waits a second and builds the name
                                 ' again, so an existing attachment is never overwritten.
                                 Do
-                                    File_Name_Buf = IO.Path.Combine(My.Settings.TestcenterDirTemp, "Anhang") & GetDateTimeLongAsStringWithoutCharacter(DateOrTime.OnlyTime) & "_" & cls_Send_Job_list.jobid & ".jpg"
+                                    File_Name_Buf = IO.Path.Combine(My.Settings.TestcenterDirTmp, "Anhang") & GetDateTimeLongAsStringWithoutCharacter(DateOrTime.OnlyTime) & "_" & cls_Send_Job_list.jobid & ".jpg"
                                     If System.IO.File.Exists(File_Name_Buf) Then
                                         System.Threading.Thread.Sleep(1000)
                                         Continue Do

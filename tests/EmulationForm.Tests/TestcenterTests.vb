@@ -7,7 +7,7 @@ Public Class TestcenterTests
         Return CType(Programm.Feld(f, name), X)
     End Function
 
-    ' Die Einstellungen des Programms (App.config zeigt auf 127.0.0.1:8080) auf diesen Testlauf richten.
+    ' Die Einstellungen des Programms auf diesen Testlauf richten (der Testhost liest die .config des Programms nicht).
     Private Shared Sub Einstellung(name As String, wert As String)
         Dim t = GetType(Start).Assembly.GetType("LandaNex.My.MySettings")
         CType(t.GetProperty("Default", Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), SettingsBase)(name) = wert
@@ -24,6 +24,7 @@ Public Class TestcenterTests
             Einstellung("TestcenterUrlLive", pr.Url & "?")
             Einstellung("TestcenterDirTalnotix", pr.P("TALNOTIX"))
             Einstellung("TestcenterDirTemp", pr.P("temp"))
+            Einstellung("TestcenterDirTmp", pr.P("tmp"))
             Einstellung("TestcenterDirSupport", pr.P("support"))
             ' Winsped: die Fahrernachricht aus OUT_20220920114655.TXT, die Quittung kommt nach support/In.
             Directory.CreateDirectory(pr.P("support/In"))
@@ -33,6 +34,7 @@ Public Class TestcenterTests
             Directory.CreateDirectory(pr.P("clog"))
             Programm.EmulationsDatei("TALNOTIX_EMU_CLogistic.xml", New GallaFen.Emulation With {.dir_to_emu = pr.P("clog"), .Status_interval = 1440, .FTP_Password = "ftp"})
             Directory.CreateDirectory(pr.P("temp"))
+            Directory.CreateDirectory(pr.P("tmp"))
             File.WriteAllText(pr.P("temp/test.bcr"), String.Join(vbCrLf, "[CLIENT]", "REQUEST=PLAN", "ROUTEID=R-1", "ROUTENAME=Tour 1", "STATION1=LOAD,1", "STATION2=UNLOAD,2",
                 "[COORDINATES]", "STATION1=842000,4900000", "STATION2=846000,4948000", "[DESCRIPTION]",
                 "STATION1=D 76131,1001 / Depot,Durlacher Allee 12,30,x,06:00,08:00", "STATION2=D 68159,1002 / Markt,Marktplatz 1,15,x,09:00,11:00", ""))
@@ -102,8 +104,8 @@ Public Class TestcenterTests
             Dim alle = String.Join(", ", Directory.GetFiles(pr.Dir, "*", SearchOption.AllDirectories))
             Assert.True(Directory.GetFiles(pr.P("TALNOTIX"), "auftrag.txt", SearchOption.AllDirectories).Length = 1, alle)
             Assert.Equal("Hallo", File.ReadAllText(Directory.GetFiles(pr.P("TALNOTIX"), "auftrag.txt", SearchOption.AllDirectories).Single()))
-            Assert.True(Directory.GetFiles(pr.P("temp"), "Anhang*_7.jpg").Length = 1, alle)
-            Assert.Equal("JPEG", File.ReadAllText(Directory.GetFiles(pr.P("temp"), "Anhang*_7.jpg").Single()))
+            Assert.True(Directory.GetFiles(pr.P("tmp"), "Anhang*_7.jpg").Length = 1, alle)
+            Assert.Equal("JPEG", File.ReadAllText(Directory.GetFiles(pr.P("tmp"), "Anhang*_7.jpg").Single()))
         End Using
     End Sub
 End Class

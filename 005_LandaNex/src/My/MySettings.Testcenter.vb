@@ -4,13 +4,13 @@ Option Explicit On
 Namespace My
 
     ''' <summary>
-    ''' Gateway addresses and folders of the test center (frm_TALNOTIX_Testcenter); App.config points
-    ''' them at this machine.
+    ''' Gateway addresses and folders of the test center (frm_TALNOTIX_Testcenter). The defaults are the
+    ''' test center's own values; the shipped App.config points them at this machine.
     ''' </summary>
     Partial Friend NotInheritable Class MySettings
 
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),
-         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8080/?")>
+         Global.System.Configuration.DefaultSettingValueAttribute("https://live.api.example/?")>
         Public ReadOnly Property TestcenterUrlLive() As String
             Get
                 Return CType(Me("TestcenterUrlLive"), String)
@@ -18,7 +18,7 @@ Namespace My
         End Property
 
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),
-         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8080/?")>
+         Global.System.Configuration.DefaultSettingValueAttribute("https://talnotix.api.example/?")>
         Public ReadOnly Property TestcenterUrlWww() As String
             Get
                 Return CType(Me("TestcenterUrlWww"), String)
@@ -26,7 +26,7 @@ Namespace My
         End Property
 
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),
-         Global.System.Configuration.DefaultSettingValueAttribute("/tmp/TALNOTIX/")>
+         Global.System.Configuration.DefaultSettingValueAttribute("C:\TALNOTIX\")>
         Public ReadOnly Property TestcenterDirTalnotix() As String
             Get
                 Return CType(Me("TestcenterDirTalnotix"), String)
@@ -34,7 +34,7 @@ Namespace My
         End Property
 
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),
-         Global.System.Configuration.DefaultSettingValueAttribute("/tmp")>
+         Global.System.Configuration.DefaultSettingValueAttribute("C:\temp")>
         Public ReadOnly Property TestcenterDirTemp() As String
             Get
                 Return CType(Me("TestcenterDirTemp"), String)
@@ -42,7 +42,15 @@ Namespace My
         End Property
 
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),
-         Global.System.Configuration.DefaultSettingValueAttribute("/tmp/Support/EMU")>
+         Global.System.Configuration.DefaultSettingValueAttribute("C:\Tmp")>
+        Public ReadOnly Property TestcenterDirTmp() As String
+            Get
+                Return CType(Me("TestcenterDirTmp"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("C:\Support\Example Telematik GmbH\EMU")>
         Public ReadOnly Property TestcenterDirSupport() As String
             Get
                 Return CType(Me("TestcenterDirSupport"), String)
