@@ -2082,8 +2082,9 @@ Public Class GlobalFunctions
             Next
             '###### gelöschte Fahrzeuge archivieren
             Dim isValue As Integer = 0
-            ' Any folder directly under dir_talnotix that is not an appliance path, ALLOUT, LOG or
-            ' ARCHIVES is taken for a removed vehicle and moved to ARCHIVES under its own name.
+            ' Any folder directly under dir_talnotix that is not an appliance path, ALLOUT, LOG,
+            ' ARCHIVES or " GROUPOUT" is taken for a removed vehicle and moved to ARCHIVES under its
+            ' own name.
             ' The comparison is exact and case-sensitive. A new top-level folder must be added to
             ' this check, or it is moved away on the next run.
             For Each SourceDir In IO.Directory.GetDirectories(cls_GPS.User.dir_talnotix)
@@ -2093,7 +2094,7 @@ Public Class GlobalFunctions
                         isValue += 1
                     End If
                 Next
-                If SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "ALLOUT") Or SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "LOG") Or SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "ARCHIVES") Then
+                If SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "ALLOUT") Or SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "LOG") Or SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "ARCHIVES") Or SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, " GROUPOUT") Then
                     isValue = 1
                 End If
                 ' A failure for one folder is swallowed so the remaining folders are still

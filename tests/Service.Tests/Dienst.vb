@@ -39,6 +39,12 @@ Public Class Dienst
         _svc = _konfig.Starte(P("cfg"), P("svc.sh"))
     End Sub
 
+    ''' <summary>Beendet den Dienst (wie der Monitor vor dem nächtlichen Neustart); Start startet ihn wieder.</summary>
+    Public Sub Stopp()
+        Beende(_svc)
+        File.Delete(P("svc.lock"))
+    End Sub
+
     Public Function Zustand() As JObject
         Return JObject.Parse(GatewayZustand(Url))
     End Function

@@ -110,6 +110,23 @@ Public Class ServiceJobTests
     End Function
 End Class
 
+Public Class ServiceRestartTests
+    <Fact>
+    Public Sub Neustart_LaesstGroupoutStehen_UndLaedtSeineDateiAnDieKategorie()
+        Using d As New Dienst("{""devices"":[{""id"":""101"",""name"":""LKW 1"",""catid"":1},{""id"":""102"",""name"":""LKW 2""}],""categories"":[{""catid"":1,""name"":""Alle""}]}")
+            Dim gruppe = d.P("data/TALNOTIX/ GROUPOUT/Alle (1)")
+            d.Start("<DeviceGroups>1</DeviceGroups>", "")
+            Assert.True(Dienst.Warte(Function() Directory.Exists(gruppe)))
+            d.Stopp()
+            File.WriteAllText(Path.Combine(gruppe, "info.txt"), "an Alle")
+            d.Start("<DeviceGroups>1</DeviceGroups>", "")
+            Assert.True(Dienst.Warte(Function() d.Zustand()("uploads").Any(Function(u) u("filename").ToString = "info.txt")), d.Ereignisse())
+            Assert.Equal("101", d.Zustand()("uploads").Single()("deviceid").ToString)
+            Assert.False(Directory.Exists(d.P("data/TALNOTIX/ARCHIVES/ GROUPOUT")))
+        End Using
+    End Sub
+End Class
+
 Public Class ServiceStartErrorTests
     <Theory>
     <InlineData("0000", True, Nothing, "Der Account konnte nicht erfolgreich geladen werden.")>

@@ -92,14 +92,14 @@ Public Class Konfigordner
     Private _saved As Dictionary(Of String, Byte())
     Private _createdCfg As Boolean
 
-    ''' <summary>Startet "sh <paramref name="skript"/>" mit <paramref name="cfg"/> (darin TALNOTIX.Service.NET) an Stelle von /usr/share/TaltaBex GmbH.</summary>
+    ''' <summary>Startet "sh <paramref name="skript"/>" mit <paramref name="cfg"/> (darin TALNOTIX.Service.NET) an Stelle von /usr/share/TaltaBex GmbH (auch erneut, nach dem Ende des Programms; gesichert wird nur beim ersten Mal).</summary>
     Public Function Starte(cfg As String, skript As String) As Process
         Dim mount = skript & ".mount"
         File.WriteAllText(mount, "mount --bind '" & cfg & "' '" & Path.GetDirectoryName(Echt) & "' && exec sh '" & skript & "'" & vbLf)
-        _createdCfg = Not Directory.Exists(Path.GetDirectoryName(Echt))
+        _createdCfg = _createdCfg OrElse Not Directory.Exists(Path.GetDirectoryName(Echt))
         Directory.CreateDirectory(Echt)
         If KannUnshare(cfg) Then Return Lauf("unshare", "-m sh """ & mount & """")
-        _saved = Directory.GetFiles(Echt).ToDictionary(Function(f) f, Function(f) File.ReadAllBytes(f))
+        If _saved Is Nothing Then _saved = Directory.GetFiles(Echt).ToDictionary(Function(f) f, Function(f) File.ReadAllBytes(f))
         For Each f In Directory.GetFiles(Echt) : File.Delete(f) : Next
         For Each f In Directory.GetFiles(Path.Combine(cfg, "TALNOTIX.Service.NET")) : File.Copy(f, Path.Combine(Echt, Path.GetFileName(f))) : Next
         Return Lauf("sh", """" & skript & """")
