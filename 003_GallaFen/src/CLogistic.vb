@@ -728,7 +728,7 @@ Imports System.Windows.Forms
                     ' station only.
                     Dim ZielDatum As String = cls_Export.Station(0).Abfahrt
                     Dim tourId As String = cls_Export.Station(0).TourID
-                    Dim fahrzeugId As String = pusf_Translate_VehicleID_GPS_to_EMU(cls_Export.Tour.FahrzeugID, cls_Vehiclelist.List)
+                    Dim fahrzeugId As String = pusf_Translate_VehicleID_EMU_to_GPS(cls_Export.Tour.FahrzeugID, cls_Vehiclelist.List)
 
                     puss_log_data(cls_EMU, "Tour mit der Nummer " & tourId & " im Fileverzeichnis erkannt.", dir_debug, False)
 
@@ -932,7 +932,7 @@ Imports System.Windows.Forms
                     .pwd = user.key
                     ' deviceid and uniqueid are read from cls_Export, so this must run only after
                     ' prs_tour_create has loaded the tour.
-                    .deviceid = pusf_Translate_VehicleID_GPS_to_EMU(cls_Export.Tour.FahrzeugID, cls_Vehiclelist.List)
+                    .deviceid = pusf_Translate_VehicleID_EMU_to_GPS(cls_Export.Tour.FahrzeugID, cls_Vehiclelist.List)
                     .uniqueid = cls_Export.Tour.TourID
                     .gpxpackage = GpxPackage.OuterXml
                     .duetime = _datumBis

@@ -37,6 +37,20 @@ Public Class EmulationTests
     End Sub
 
     <Fact>
+    Public Sub CLogistic_Tour_fuer_zugeordnetes_Fahrzeug_geht_an_sein_Geraet()
+        Using u As New Umgebung(Zwei.Replace("]", ",{""id"":""21"",""name"":""LKW 21"",""lat"":""5333.0000"",""lon"":""00959.0000""}]") & "}")
+            File.WriteAllText(Path.Combine(u.P("cfg"), "TALNOTIX_EMU_CLogistic_Devices.xml"), "<Vehiclelist><Vehicles><TaltaBex>21</TaltaBex><Emulation>HH-SZ 21</Emulation></Vehicles></Vehiclelist>")
+            Schreibe(u, "Tour_T100.xml", "<Export><Tour><TourID>T100</TourID><Tournummer>100</Tournummer><FahrzeugID>HH-SZ 21</FahrzeugID></Tour>" & Station("S1", 1) & "<Sendpos /></Export>")
+            u.Lade("1", "CLogistic")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 1), u.Protokoll())
+            Assert.Equal("21", u.State()("jobs").Single()("deviceid").ToString)
+            Assert.Contains("<Latitude>53.5500</Latitude>", File.ReadAllText(Path.Combine(u.P("ToEmu"), "TourstatusT100.imp")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CLogistic_Geraetedaten_werden_Importdateien()
         Dim gpx = "<gpx><rte><rtept lat=\""48.1\"" lon=\""11.5\""><extensions><StationID>S1</StationID></extensions></rtept><rtept lat=\""48.2\"" lon=\""11.6\""><extensions><StationID>S2</StationID></extensions></rtept></rte><extensions><TourID>T100</TourID><uniqueid>S1</uniqueid></extensions></gpx>"
         Using u As New Umgebung(Zwei.Replace("""pos""", """fms"":{""ODOMETER_MAX"":""1234.5""},""timesheet"":[{""work"":60,""drive"":240,""rest"":0,""pause"":45,""date"":""15.12.2026""},{""work"":1,""drive"":2,""rest"":3,""pause"":4,""date"":""14.12.2026""}],""pos""") &
