@@ -1287,16 +1287,18 @@ Public Class GlobalFunctions
     Public Shared Function pusf_default_Deserialisieren(Of T)(ByVal pfad As String, ByVal objekt As T) As T
         ' The XmlSerializer is built for the runtime type of objekt, so objekt must not be
         ' Nothing. Its contents are discarded and the file's data is returned.
+        Dim strm As FileStream = Nothing
         Try
             Dim objt As Type = objekt.GetType
             Dim xs As XmlSerializer = New XmlSerializer(objt)
-            Dim strm As FileStream = New FileStream(pfad, FileMode.Open)
+            strm = New FileStream(pfad, FileMode.Open)
             Dim xr As XmlReader = XmlReader.Create(strm)
             Dim ret As T = CType(xs.Deserialize(xr), T)
-            strm.Dispose()
             Return ret
         Catch ex As Exception
             Throw ex
+        Finally
+            If strm IsNot Nothing Then strm.Dispose()
         End Try
     End Function
 

@@ -51,6 +51,21 @@ Public Class EmulationTests
     End Sub
 
     <Fact>
+    Public Sub CLogistic_nicht_lesbare_Tour_geht_ueber_GPS_1_bis_3_ins_Fehlerarchiv()
+        Dim tour = "<Export><Tour><TourID>T200</TourID><FahrzeugID>11</FahrzeugID></Tour>" & Station("S1", 1) & "<Sendpos><Gewicht>1200,5</Gewicht></Sendpos></Export>"
+        Using u As New Umgebung(Zwei & "}")
+            Schreibe(u, "Tour_kaputt.xml", tour)
+            u.Lade("1", "CLogistic")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("Error").Length = 1, 400), u.Protokoll() & String.Join(" ", u.Dateien("ToGPS")))
+            Assert.Empty(u.Dateien("ToGPS"))
+            Assert.Equal({"_Tour_kaputt.xml"}, u.Dateien("Error"))
+            Assert.Equal(tour, File.ReadAllText(Path.Combine(u.P("Error"), "_Tour_kaputt.xml")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CLogistic_Geraetedaten_werden_Importdateien()
         Dim gpx = "<gpx><rte><rtept lat=\""48.1\"" lon=\""11.5\""><extensions><StationID>S1</StationID></extensions></rtept><rtept lat=\""48.2\"" lon=\""11.6\""><extensions><StationID>S2</StationID></extensions></rtept></rte><extensions><TourID>T100</TourID><uniqueid>S1</uniqueid></extensions></gpx>"
         Using u As New Umgebung(Zwei.Replace("""pos""", """fms"":{""ODOMETER_MAX"":""1234.5""},""timesheet"":[{""work"":60,""drive"":240,""rest"":0,""pause"":45,""date"":""15.12.2026""},{""work"":1,""drive"":2,""rest"":3,""pause"":4,""date"":""14.12.2026""}],""pos""") &
