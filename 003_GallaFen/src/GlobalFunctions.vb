@@ -1287,16 +1287,18 @@ Public Class GlobalFunctions
     Public Shared Function pusf_default_Deserialisieren(Of T)(ByVal pfad As String, ByVal objekt As T) As T
         ' The XmlSerializer is built for the runtime type of objekt, so objekt must not be
         ' Nothing. Its contents are discarded and the file's data is returned.
+        Dim strm As FileStream = Nothing
         Try
             Dim objt As Type = objekt.GetType
             Dim xs As XmlSerializer = New XmlSerializer(objt)
-            Dim strm As FileStream = New FileStream(pfad, FileMode.Open)
+            strm = New FileStream(pfad, FileMode.Open)
             Dim xr As XmlReader = XmlReader.Create(strm)
             Dim ret As T = CType(xs.Deserialize(xr), T)
-            strm.Dispose()
             Return ret
         Catch ex As Exception
             Throw ex
+        Finally
+            If strm IsNot Nothing Then strm.Dispose()
         End Try
     End Function
 
@@ -2082,8 +2084,9 @@ Public Class GlobalFunctions
             Next
             '###### gelöschte Fahrzeuge archivieren
             Dim isValue As Integer = 0
-            ' Any folder directly under dir_talnotix that is not an appliance path, ALLOUT, LOG or
-            ' ARCHIVES is taken for a removed vehicle and moved to ARCHIVES under its own name.
+            ' Any folder directly under dir_talnotix that is not an appliance path, ALLOUT, LOG,
+            ' ARCHIVES or " GROUPOUT" is taken for a removed vehicle and moved to ARCHIVES under its
+            ' own name.
             ' The comparison is exact and case-sensitive. A new top-level folder must be added to
             ' this check, or it is moved away on the next run.
             For Each SourceDir In IO.Directory.GetDirectories(cls_GPS.User.dir_talnotix)
@@ -2093,7 +2096,7 @@ Public Class GlobalFunctions
                         isValue += 1
                     End If
                 Next
-                If SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "ALLOUT") Or SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "LOG") Or SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "ARCHIVES") Then
+                If SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "ALLOUT") Or SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "LOG") Or SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, "ARCHIVES") Or SourceDir = System.IO.Path.Combine(cls_GPS.User.dir_talnotix, " GROUPOUT") Then
                     isValue = 1
                 End If
                 ' A failure for one folder is swallowed so the remaining folders are still
