@@ -79,10 +79,12 @@ Namespace Infragistics.Win.UltraWinGrid
                 If c IsNot Nothing Then c.Value = v
             End Set
         End Property
+        ''' <summary>The shown text; while the cell is being edited, the edited text.</summary>
         Public ReadOnly Property Text As String
             Get
                 Dim c = DgvCell()
-                Return If(c Is Nothing, "", Convert.ToString(c.FormattedValue))
+                If c Is Nothing Then Return ""
+                Return Convert.ToString(If(c Is Grid.CurrentCell AndAlso Grid.IsCurrentCellInEditMode, c.EditedFormattedValue, c.FormattedValue))
             End Get
         End Property
         ''' <summary>NoEdit, ActivateOnly and Disabled make the cell read-only.</summary>
@@ -352,6 +354,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 SyncLayout()
                 ' As in the grid stood in for, the bound rows are initialized when they are first shown.
                 _initPending = True
+                FollowCurrentRow()
             End Set
         End Property
 
@@ -502,6 +505,10 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim dc As DataGridViewColumn = existing
             If existing Is Nothing OrElse existing.GetType() IsNot wanted Then
                 dc = CType(Activator.CreateInstance(wanted), DataGridViewColumn)
+                If TypeOf dc Is DataGridViewComboBoxColumn Then dc.CellTemplate = New ValueComboCell
+                If TypeOf dc Is DataGridViewCheckBoxColumn Then dc.CellTemplate = New TextCheckCell
+                ' A check box of a text column is stored as "True"/"False".
+                If col.IsBound Then dc.CellTemplate.ValueType = col.DataType
                 dc.Name = col.Key
                 dc.DataPropertyName = If(col.IsBound, col.Key, "")
                 Dim at = If(existing Is Nothing, MyBase.Columns.Count, existing.Index)
@@ -528,6 +535,34 @@ Namespace Infragistics.Win.UltraWinGrid
         Private Class ComboEntry
             Public Property DataValue As Object
             Public Property DisplayText As String
+        End Class
+
+        ''' <summary>A check box cell of a text column: "True"/"False" (or a number) shows as ticked or not.</summary>
+        Private Class TextCheckCell
+            Inherits DataGridViewCheckBoxCell
+            Protected Overrides Function GetValue(ByVal rowIndex As Integer) As Object
+                Dim v = MyBase.GetValue(rowIndex)
+                Dim text = TryCast(v, String)
+                If text Is Nothing Then Return v
+                Dim b As Boolean, d As Double
+                If Boolean.TryParse(text, b) Then Return b
+                Return Double.TryParse(text, d) AndAlso d <> 0
+            End Function
+        End Class
+
+        ''' <summary>A combo cell that holds the value of the chosen item (Mono's cell would store the shown text).</summary>
+        Private Class ValueComboCell
+            Inherits DataGridViewComboBoxCell
+            Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As TypeConverter, ByVal valueTypeConverter As TypeConverter) As Object
+                Dim list = TryCast(ListBindingHelper.GetList(DataSource), IList)
+                If list IsNot Nothing AndAlso Not String.IsNullOrEmpty(ValueMember) AndAlso Not String.IsNullOrEmpty(DisplayMember) Then
+                    For Each entry As Object In list
+                        Dim props = TypeDescriptor.GetProperties(entry)
+                        If String.Equals(Convert.ToString(props.Find(DisplayMember, True).GetValue(entry)), Convert.ToString(formattedValue)) Then Return props.Find(ValueMember, True).GetValue(entry)
+                    Next
+                End If
+                Return MyBase.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter)
+            End Function
         End Class
 
         ''' <summary>Hides the rows that do not match the band's filters, compared by each column's filter operator.</summary>
@@ -722,18 +757,62 @@ Namespace Infragistics.Win.UltraWinGrid
         Protected Overrides Sub OnCurrentCellDirtyStateChanged(ByVal e As EventArgs)
             MyBase.OnCurrentCellDirtyStateChanged(e)
             If Not IsCurrentCellDirty OrElse CurrentCell Is Nothing Then Return
-            If TypeOf CurrentCell Is DataGridViewCheckBoxCell OrElse TypeOf CurrentCell Is DataGridViewComboBoxCell Then CommitEdit(DataGridViewDataErrorContexts.Commit)
+            If TypeOf CurrentCell Is DataGridViewCheckBoxCell OrElse TypeOf CurrentCell Is DataGridViewComboBoxCell Then
+                CommitChoice()
+                Return
+            End If
             Dim c = CellAt(CurrentCell.RowIndex, CurrentCell.ColumnIndex)
             If c IsNot Nothing Then RaiseEvent CellChange(Me, New CellEventArgs(c))
         End Sub
 
+        ''' <summary>
+        ''' A changed tick or combo choice of the current cell: CellChange while Value still holds the committed value and
+        ''' Text the edited one, as in the grid stood in for; then the edit is committed. Mono's DataGridView reports no
+        ''' dirty state, so the tick (content click, space) and the combo's selection call this too.
+        ''' </summary>
+        Private Sub CommitChoice()
+            Dim cell = CurrentCell
+            If cell Is Nothing OrElse Not IsCurrentCellInEditMode OrElse Not (TypeOf cell Is DataGridViewCheckBoxCell OrElse TypeOf cell Is DataGridViewComboBoxCell) Then Return
+            Dim edited As Object
+            Try
+                edited = cell.ParseFormattedValue(cell.EditedFormattedValue, cell.InheritedStyle, Nothing, Nothing)
+            Catch ex As Exception
+                Return
+            End Try
+            If String.Equals(Convert.ToString(edited), Convert.ToString(cell.Value)) Then Return
+            Dim c = CellAt(cell.RowIndex, cell.ColumnIndex)
+            If c IsNot Nothing Then RaiseEvent CellChange(Me, New CellEventArgs(c))
+            If CurrentCell Is cell AndAlso IsCurrentCellInEditMode Then CommitEdit(DataGridViewDataErrorContexts.Commit)
+        End Sub
+
+        Protected Overrides Sub OnKeyUp(ByVal e As KeyEventArgs)
+            MyBase.OnKeyUp(e)
+            If e.KeyCode = Keys.Space Then CommitChoice()
+        End Sub
+
+        Protected Overrides Sub OnEditingControlShowing(ByVal e As DataGridViewEditingControlShowingEventArgs)
+            MyBase.OnEditingControlShowing(e)
+            Dim combo = TryCast(e.Control, ComboBox)
+            If combo Is Nothing Then Return
+            RemoveHandler combo.SelectedIndexChanged, AddressOf EditingCombo_SelectedIndexChanged
+            AddHandler combo.SelectedIndexChanged, AddressOf EditingCombo_SelectedIndexChanged
+        End Sub
+
+        Private Sub EditingCombo_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+            If EditingControl Is sender Then CommitChoice()
+        End Sub
+
         Protected Overrides Sub OnCurrentCellChanged(ByVal e As EventArgs)
             MyBase.OnCurrentCellChanged(e)
+            FollowCurrentRow()
+        End Sub
+
+        ''' <summary>Raises AfterRowActivate when the current row changed, also for the row the binding makes current.</summary>
+        Private Sub FollowCurrentRow()
             Dim idx = If(CurrentRow Is Nothing, -1, CurrentRow.Index)
-            If idx <> _lastActive Then
-                _lastActive = idx
-                If idx >= 0 AndAlso Not _binding Then RaiseEvent AfterRowActivate(Me, EventArgs.Empty)
-            End If
+            If _binding OrElse idx = _lastActive Then Return
+            _lastActive = idx
+            If idx >= 0 Then RaiseEvent AfterRowActivate(Me, EventArgs.Empty)
         End Sub
 
         Protected Overrides Sub OnUserAddedRow(ByVal e As DataGridViewRowEventArgs)
@@ -771,6 +850,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Protected Overrides Sub OnCellContentClick(ByVal e As DataGridViewCellEventArgs)
             MyBase.OnCellContentClick(e)
             If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+            CommitChoice()
             Dim col = ModelColumn(MyBase.Columns(e.ColumnIndex))
             Dim editor = If(col Is Nothing, Nothing, TryCast(col.EditorComponent, UltraTextEditor))
             If editor IsNot Nothing Then editor.RaiseButtonClick(CellAt(e.RowIndex, e.ColumnIndex))

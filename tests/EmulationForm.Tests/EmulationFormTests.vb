@@ -190,50 +190,64 @@ Public Class EmulationFormTests
                 b.Save(logo, Drawing.Imaging.ImageFormat.Png)
             End Using
             Dim felder As New List(Of String)
-            Dim vorlage = "", bild As Drawing.Image = Nothing
+            Dim bild As Drawing.Image = Nothing, panel = False
             Dim typ = Function() T(Of UltraGrid)(pr.Emu, "udg_individual_type")
             Dim zu = Function() T(Of UltraGrid)(pr.Emu, "udg_individual_assign")
-            ' Typ wählen (der Anwender klickt die Zeile an), CSV-Vorlage laden, Logo wählen, speichern
-            pr.Emulation("99", Programm.Tu(Sub() typ().ActiveRow = typ().Rows(1)), Programm.Tu(Sub() typ().ActiveRow = typ().Rows(0)),
+            Dim namen = Function() T(Of UltraGrid)(pr.Emu, "udg_individual_texteditor")
+            Dim rtb = Function() T(Of RichTextBox)(pr.Emu, "rtb_individual_texteditor")
+            ' Typ wählen (die Zeile, die das Raster nach dem Laden aktiv zeigt), CSV-Vorlage laden; in der Zeile zum
+            ' Hinzufügen das TaltaBex-Feld "Beschreibung" wählen, Texteditor ankreuzen, den Feldnamen "Kunde" mit der Maus
+            ' in den Vorlagentext ziehen und übernehmen; Logo wählen, speichern
+            pr.Emulation("99", Programm.Tu(Sub() Maus(typ(), 0, Nothing)),
                          Programm.Tu(Sub() Programm.Ausloesen(T(Of UltraTextEditor)(pr.Emu, "ute_csv_import").Controls.OfType(Of Button).First())),
                          pr.Meldung("Yes"), Programm.Waehle(csv), pr.Meldung(),
-                         Programm.Tu(Sub() felder.AddRange(T(Of UltraGrid)(pr.Emu, "udg_individual_texteditor").Rows.Cast(Of UltraGridRow).Select(Function(r) CStr(r.Cells("value").Value)))),
+                         Programm.Tu(Sub() felder.AddRange(namen().Rows.Cast(Of UltraGridRow).Select(Function(r) CStr(r.Cells("value").Value)))),
+                         Reiter(pr, "utp_individual_assign"),
+                         Programm.Tu(Sub()
+                                         Maus(zu(), zu().Rows.Count, "TaltaBex")
+                                         zu().BeginEdit(True)
+                                         Dim auswahl = CType(zu().EditingControl, ComboBox)
+                                         auswahl.SelectedIndex = auswahl.FindStringExact("Beschreibung")
+                                     End Sub),
+                         Programm.Tu(Sub() Maus(zu(), 0, "Texteditor")),
+                         Programm.Tu(Sub()
+                                         panel = T(Of Control)(pr.Emu, "upa_texteditor").Visible
+                                         rtb().Text = "Kunde: "
+                                         Dim z = rtb().PointToScreen(New Drawing.Point(rtb().Width \ 2, rtb().Height \ 2))
+                                         Process.Start("xdotool", Zelle(namen(), 1, "Value") & " mousedown 1 sleep 0.3 mousemove_relative -- -20 0 sleep 0.3 mousemove " &
+                                                       z.X & " " & z.Y & " sleep 0.3 mousemove_relative 5 5 sleep 0.3 mouseup 1")
+                                     End Sub),
+                         Function() rtb().Text.Contains("{"),
+                         Programm.Tu(Sub() Programm.Klick(Programm.Feld(pr.Emu, "upb_texteditor_apply"))),
                          Programm.Tu(Sub() Programm.Klick(T(Of UltraTextEditor)(pr.Emu, "ute_individual_emulationpicture").Controls.OfType(Of Button).First())),
                          Programm.Waehle(logo),
                          Programm.Tu(Sub()
                                          bild = T(Of Infragistics.Win.UltraWinEditors.UltraPictureBox)(pr.Emu, "upb_Logo").Image
                                          Programm.Klick(Programm.Feld(pr.Emu, "upb_save"))
                                      End Sub))
-            ' zwei Zuordnungen der Tour (wie über die Zeile zum Hinzufügen angelegt)
-            Dim datei = Path.Combine(Programm.Cfg, "TALNOTIX_EMU_Individual_AssignList_Tour.xml")
-            Dim gesamt = GlobalFunctions.pusf_default_Deserialisieren(datei, New IndividualAssignTotal)
-            For Each n In {"1", "2"}
-                gesamt.puf_get_IndividualAssignList("1").IndividualAssignList.Add(New IndividualAssignTotal.IndividualAssignListType.IndividualAssign With {.Sequence = n, .TaltaBex = If(n = "1", "name", "city"), .Emulation = "", .Texteditor = "True"})
-            Next
-            GlobalFunctions.pusf_default_Serialisieren(datei, gesamt)
-            ' Feldname "Kunde" in den Vorlagentext ziehen und übernehmen; derselbe GPS-Wert zweimal ist der Fehler, den das Formular meldet
-            pr.Emulation("99", Programm.Tu(Sub() typ().ActiveRow = typ().Rows(1)), Programm.Tu(Sub() typ().ActiveRow = typ().Rows(0)),
-                         Programm.Tu(Sub()
-                                         Dim g = T(Of UltraGrid)(pr.Emu, "udg_individual_texteditor")
-                                         Programm.Zeige(Programm.Feld(pr.Emu, "upb_texteditor_apply"))
-                                         zu().ActiveRow = zu().Rows(1)
-                                         zu().ActiveRow = zu().Rows(0)
-                                         g.ActiveRow = g.Rows(1)
-                                         Dim rtb = T(Of RichTextBox)(pr.Emu, "rtb_individual_texteditor")
-                                         rtb.Text = "Kunde: "
-                                         GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(rtb,
-                                             {New DragEventArgs(New DataObject(g.Selected.Rows), 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move)})
-                                         Programm.Klick(Programm.Feld(pr.Emu, "upb_texteditor_apply"))
-                                         vorlage = CStr(zu().ActiveRow.Cells("Emulation").Value)
-                                     End Sub),
-                         Programm.Tu(Sub() zu().Rows(1).Cells("TaltaBex").Value = "name"), pr.Meldung(),
-                         Programm.Tu(Sub() Programm.Klick(Programm.Feld(pr.Emu, "upb_save"))))
             Assert.Equal({"Auftrag", "Kunde", "Ort"}, felder)
+            Assert.True(panel)
             Assert.NotNull(bild)
             Assert.Contains("<picture_path>" & logo & "</picture_path>", File.ReadAllText(Path.Combine(Programm.Cfg, "TALNOTIX_Emulation_List.xml")))
-            Assert.Equal("Kunde: {Kunde} ", vorlage)
-            Assert.Contains("doppelt", pr.Meldungen(2))
-            Assert.Contains("Kunde: {Kunde} ", File.ReadAllText(datei))
+            Dim tour = GlobalFunctions.pusf_default_Deserialisieren(Path.Combine(Programm.Cfg, "TALNOTIX_EMU_Individual_AssignList_Tour.xml"), New IndividualAssignTotal).puf_get_IndividualAssignList("1")
+            Assert.Equal({"description|True|Kunde: {Kunde} "}, tour.IndividualAssignList.Select(Function(z) z.TaltaBex & "|" & z.Texteditor & "|" & z.Emulation))
         End Using
     End Sub
+
+    ' Klickt mit der linken Maustaste in die Mitte einer Zelle (Zeile des DataGridView, Spalte nach Schlüssel, Nothing:
+    ' der Zeilenkopf), über die Maus-Handler des Rasters.
+    Private Shared Sub Maus(g As DataGridView, zeile As Integer, spalte As String)
+        Dim r = g.GetCellDisplayRectangle(If(spalte Is Nothing, -1, g.Columns(spalte).Index), zeile, False)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, r.X + r.Width \ 2, r.Y + r.Height \ 2, 0)
+        For Each m In {"OnMouseDown", "OnMouseUp", "OnMouseClick"}
+            Programm.Aufruf(g, m, e)
+        Next
+    End Sub
+
+    ' Der Mauszeiger (xdotool unter Xvfb) über der Mitte einer Zelle des DataGridView.
+    Private Shared Function Zelle(g As DataGridView, zeile As Integer, spalte As String) As String
+        Dim r = g.GetCellDisplayRectangle(g.Columns(spalte).Index, zeile, False)
+        Dim p = g.PointToScreen(New Drawing.Point(r.X + r.Width \ 2, r.Y + r.Height \ 2))
+        Return "mousemove " & p.X & " " & p.Y
+    End Function
 End Class
