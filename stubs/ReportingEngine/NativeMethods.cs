@@ -575,7 +575,16 @@ namespace evrilix.Reporting
             if (table == null || (relation == null ? source.OpenTable(table, out opened) : source.OpenChildTable(relation, out opened)) != 0) return;
             if (!(opened is DataProviders.ILlDataProvider node)) return;
             string[] parents;
-            lock (Sync) { parents = j.Relations.Where(r => r.Value[0] == table && !j.PrintPath.Contains(r.Value[1])).Select(r => r.Key).ToArray(); j.PrintPath.Add(table); }
+            var subs = new List<KeyValuePair<Node, string>>();   // the sub-tables with the relation from the table to each
+            lock (Sync)
+            {
+                parents = j.Relations.Where(r => r.Value[0] == table && !j.PrintPath.Contains(r.Value[1])).Select(r => r.Key).ToArray(); j.PrintPath.Add(table);
+                foreach (var sub in tableNode == null ? new List<Node>() : TableNodes(tableNode).ToList())
+                {
+                    string childRelation = j.Relations.Where(r => r.Value[0] == TableId(sub) && r.Value[1] == table).Select(r => r.Key).FirstOrDefault();
+                    if (childRelation != null) subs.Add(new KeyValuePair<Node, string>(sub, childRelation));
+                }
+            }
             var mode = DataProviders.DataDefinitionModes.BaseIdentifiers | DataProviders.DataDefinitionModes.RealDataForPrint | (parents.Length > 0 ? DataProviders.DataDefinitionModes.ParentIdentifiers : 0);
             try
             {
@@ -585,12 +594,7 @@ namespace evrilix.Reporting
                     object parentPath = parents;
                     node.DefineRow((int)mode, ref parentPath);
                     Record(hJob, j.ProjectType == (int)LlProject.List, table);
-                    foreach (var sub in tableNode == null ? new List<Node>() : TableNodes(tableNode).ToList())
-                    {
-                        string child = TableId(sub), childRelation;
-                        lock (Sync) childRelation = j.Relations.Where(r => r.Value[0] == child && r.Value[1] == table).Select(r => r.Key).FirstOrDefault();
-                        if (childRelation != null) PrintTable(hJob, j, node, childRelation, child, sub);
-                    }
+                    foreach (var sub in subs) PrintTable(hJob, j, node, sub.Value, TableId(sub.Key), sub.Key);
                 }
             }
             finally
