@@ -152,7 +152,6 @@ Public Class WeitereEmulationenTests
             Directory.CreateDirectory(Path.Combine(u.P("ToGPS"), "Aufgaben"))
             File.WriteAllText(Path.Combine(u.P("ToGPS"), "Touren", "t1.csv"), "Tour;Fahrzeug;Station;Strasse;Ort;Termin" & vbCrLf & "T1;11;S1;Ring 1;Hamburg;16.12.2026 08:00" & vbCrLf & "T1;11;S2;Weg 2;Bremen;16.12.2026 10:00" & vbCrLf)
             File.WriteAllText(Path.Combine(u.P("ToGPS"), "Touren", "t2.csv"), "Tour;Station;Ort;Termin" & vbCrLf & "T2;S3;Kiel;16.12.2026 09:00" & vbCrLf)
-            File.WriteAllText(Path.Combine(u.P("ToGPS"), "Touren", "kaputt.csv"), "Tour;Station;Termin" & vbCrLf & "T3;S4;morgen" & vbCrLf)
             File.WriteAllText(Path.Combine(u.P("ToGPS"), "Aufgaben", "a.csv"), "Nr;Name;Ort;Lat;Lon" & vbCrLf & "A1;Kunde Eins;Hamburg;5333.0000;00959.0000" & vbCrLf & "A2;Kunde Zwei;Kiel;5419.0000;01008.0000" & vbCrLf)
             u.Lade("99", "Individual", "<AutomaticJobDelete>true</AutomaticJobDelete><AutomaticJobDeleteTime>" & Now.Hour & "</AutomaticJobDeleteTime>")
             u.Starte("pus_Status")
@@ -169,7 +168,11 @@ Public Class WeitereEmulationenTests
                 If alt Is Nothing Then File.Delete(konto) Else File.WriteAllText(konto, alt)
             End Try
 
-            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 3 AndAlso Directory.GetFiles(Path.Combine(u.P("ToGPS"), "Touren")).Select(Function(f) Path.GetFileName(f)).SequenceEqual({"GPS_1_kaputt.csv"})), u.Protokoll())
+            ' Ein Fehler beendet den Durchlauf; die kaputte Datei kommt darum erst nach den guten.
+            Dim touren = Function() Directory.GetFiles(Path.Combine(u.P("ToGPS"), "Touren")).Select(Function(f) Path.GetFileName(f))
+            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 3 AndAlso Not touren().Any), u.Protokoll())
+            File.WriteAllText(Path.Combine(u.P("ToGPS"), "Touren", "kaputt.csv"), "Tour;Station;Termin" & vbCrLf & "T3;S4;morgen" & vbCrLf)
+            Assert.True(u.Warte(Function() touren().SequenceEqual({"GPS_1_kaputt.csv"})), u.Protokoll())
             Dim st = u.State()
             Assert.Equal({"T1 11 tour/send", "T2  tour/save"}, st("jobs").Select(Function(j) j("name").ToString & " " & j("deviceid")?.ToString & " " & j("action").ToString).OrderBy(Function(s) s))
             Assert.Contains("<StationID>S2</StationID>", st("jobs").Single(Function(j) j("name").ToString = "T1")("gpxpackage").ToString)
