@@ -169,10 +169,10 @@ Public Class WeitereEmulationenTests
             End Try
 
             ' Ein Fehler beendet den Durchlauf; die kaputte Datei kommt darum erst nach den guten.
-            Dim touren = Function() Directory.GetFiles(Path.Combine(u.P("ToGPS"), "Touren")).Select(Function(f) Path.GetFileName(f))
-            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 3 AndAlso Not touren().Any), u.Protokoll())
-            File.WriteAllText(Path.Combine(u.P("ToGPS"), "Touren", "kaputt.csv"), "Tour;Station;Termin" & vbCrLf & "T3;S4;morgen" & vbCrLf)
-            Assert.True(u.Warte(Function() touren().SequenceEqual({"GPS_1_kaputt.csv"})), u.Protokoll())
+            Dim touren = Path.Combine("ToGPS", "Touren")
+            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 3 AndAlso u.Dateien(touren).Length = 0), u.Protokoll())
+            File.WriteAllText(Path.Combine(u.P(touren), "kaputt.csv"), "Tour;Station;Termin" & vbCrLf & "T3;S4;morgen" & vbCrLf)
+            Assert.True(u.Warte(Function() u.Dateien(touren).SequenceEqual({"GPS_1_kaputt.csv"})), u.Protokoll())
             Dim st = u.State()
             Assert.Equal({"T1 11 tour/send", "T2  tour/save"}, st("jobs").Select(Function(j) j("name").ToString & " " & j("deviceid")?.ToString & " " & j("action").ToString).OrderBy(Function(s) s))
             Assert.Contains("<StationID>S2</StationID>", st("jobs").Single(Function(j) j("name").ToString = "T1")("gpxpackage").ToString)
