@@ -160,7 +160,7 @@ namespace evrilix.Reporting.DataProviders
         {
             var helper = new UsedIdentifierHelper(identifiers);
 
-            foreach (var t in this._tables)
+            foreach (var t in ((IDataProvider)this).Tables)
             {
                 var validIdentifiers = helper.GetIdentifiersForTable(this, t.TableName, false);
                 if (validIdentifiers.Count > 0)

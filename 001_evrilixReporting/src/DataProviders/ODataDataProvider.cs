@@ -69,7 +69,7 @@ namespace evrilix.Reporting.DataProviders
         {
             var h = new UsedIdentifierHelper(identifiers);
 
-            foreach (var t in _tables)
+            foreach (var t in ((IDataProvider)this).Tables)
             {
                 var ids = h.GetIdentifiersForTable(this, t.TableName, false);
                 ((ODataTable)t).ResetCacheChecksum();
