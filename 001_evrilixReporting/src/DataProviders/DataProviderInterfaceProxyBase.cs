@@ -137,7 +137,7 @@ internal class DataProviderInterfaceProxyBase
   {
     if (option == TableOption.FilterIsTemporary)
     {
-      FilterIsTemporary = !((bool)value);
+      FilterIsTemporary = (bool)value;
       return 0;
     }
 
