@@ -85,6 +85,7 @@ namespace evrilix.Reporting.DataProviders
                 if (settings != null)
                 {
                     settings.RowFilter = _originalRowFilter;
+                    _dataView.RowFilter = _originalRowFilter;
                 }
                 else
                 {
@@ -182,6 +183,7 @@ namespace evrilix.Reporting.DataProviders
                 if (settings != null)
                 {
                     settings.RowFilter = _originalRowFilter;
+                    _dataView.RowFilter = _originalRowFilter;
                 }
                 else
                 {
