@@ -58,7 +58,7 @@ public class DatasourceParameter
 
     if (obj is DatasourceParameter other)
     {
-      if (other.Choices is null)
+      if (other.Choices is null || Choices != null && other.Choices.SequenceEqual(Choices))
       {
         return other.ChoicesField == ChoicesField &&
           other.DisplayFormula == DisplayFormula &&
@@ -69,7 +69,7 @@ public class DatasourceParameter
           other.Name == Name &&
           other.AllowNull == AllowNull;
       }
-      return Choices != null && other.Choices.SequenceEqual(Choices);
+      return false;
     }
 
     return false;
