@@ -220,7 +220,8 @@ namespace evrilix.Reporting.DataProviders
 					string sortOrder = null;
 					if (tables != null)
 					{
-						ITable table = tables.FirstOrDefault(t => datasourceParameter.ChoicesField.StartsWith(t.TableName));
+						ITable table = tables.Where(t => datasourceParameter.ChoicesField.Length > t.TableName.Length && datasourceParameter.ChoicesField.StartsWith(t.TableName))
+							.OrderByDescending(t => t.TableName.Length).FirstOrDefault();
 						if (table != null)
 						{
 							parameter.Source.TableId = table.TableName;
@@ -261,6 +262,8 @@ namespace evrilix.Reporting.DataProviders
 		/// <returns>An LL formula.</returns>
 		private string ValueToFormula(string input, DatasourceParameterType type)
 		{
+			if (string.IsNullOrEmpty(input))
+				return input;
 			switch (type)
 			{
 				case DatasourceParameterType.Text:

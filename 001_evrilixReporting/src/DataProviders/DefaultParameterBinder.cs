@@ -171,7 +171,8 @@ namespace evrilix.Reporting.DataProviders
 				// create used object list
 				if (!string.IsNullOrEmpty(parameter.ChoicesField))
 				{
-					ITable table = _dataProvider.Tables?.FirstOrDefault(t => parameter.ChoicesField.StartsWith(t.TableName));
+					ITable table = _dataProvider.Tables?.Where(t => parameter.ChoicesField.StartsWith(t.TableName))
+						.OrderByDescending(t => t.TableName.Length).FirstOrDefault();
 					if (table != null)
 					{
 						string tableName = table.TableName;
