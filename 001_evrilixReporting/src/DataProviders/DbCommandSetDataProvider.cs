@@ -402,7 +402,7 @@ namespace evrilix.Reporting.DataProviders
         internal static string GetIdentifierPattern(string identifierDelimiterFormat)
         {
             string identifierPattern;
-            if (identifierDelimiterFormat == "{0}")
+            if (identifierDelimiterFormat == null || identifierDelimiterFormat == "{0}")
             {
                 identifierPattern = "([^.]+)";
             }
@@ -623,14 +623,14 @@ namespace evrilix.Reporting.DataProviders
                     throw new ListLabelException("Parent table schema must be neither null nor empty");
                 }
 
-                newRelation.ParentTableName = parentTableSchema + "." + parentTableName;
+                newRelation.ParentTableName = string.IsNullOrEmpty(parentTableSchema) ? parentTableName : parentTableSchema + "." + parentTableName;
 
                 if (string.IsNullOrEmpty(childTableSchema) && string.IsNullOrEmpty(newRelation.ChildTableSchema))
                 {
                     throw new ListLabelException("Child table schema must be neither null nor empty");
                 }
 
-                newRelation.ChildTableName = childTableSchema + "." + childTableName;
+                newRelation.ChildTableName = string.IsNullOrEmpty(childTableSchema) ? childTableName : childTableSchema + "." + childTableName;
             }
 
             _relations.Add(newRelation);
