@@ -414,7 +414,7 @@ namespace evrilix.Reporting.DataProviders
                                 {
                                     var splitChildColumn = retrieved.ChildColumnName.Split('\t');
                                     var splitParentColumn = retrieved.ParentColumnName.Split('\t');
-                                    join = "\nLEFT JOIN " + joinTable + " " + lastSubAlias + " ON (";
+                                    join = "\nLEFT JOIN " + joinTable + " " + DbCommandSetDataProviderHelper.GetDelimitedIdentifier(IdentifierDelimiterFormat, lastSubAlias, _commandSet.IdentifierModificator) + " ON (";
                                     for (int h = 0; h < splitChildColumn.Length; h++)
                                     {
                                         if (h > 0)
@@ -428,6 +428,9 @@ namespace evrilix.Reporting.DataProviders
                                         join += DbCommandSetDataProviderHelper.GetTableDotColumn(IdentifierDelimiterFormat, null, lastSubAlias, splitParentColumn[h], null, _commandSet.CaseSensitive, _commandSet.IdentifierModificator);
                                     }
                                     join += ") ";
+
+                                    if (_commandSet.UseMsAccessSqlSyntax)
+                                        join += ")";
                                 }
                             }
                             joins += join;
