@@ -289,7 +289,7 @@ namespace evrilix.Reporting.DataProviders
 		/// <returns>All parameters supported and required by this binder.</returns>
 		public ReadOnlyCollection<DatasourceParameter> GetParameters()
 		{
-			return new ReadOnlyCollection<DatasourceParameter>(_managedParameters);
+			return new ReadOnlyCollection<DatasourceParameter>(_managedParameters ?? new List<DatasourceParameter>());
 		}
 
 		public ReadOnlyCollection<string> GetUsedIdentifiers(LlIdentifierType identifierType)
