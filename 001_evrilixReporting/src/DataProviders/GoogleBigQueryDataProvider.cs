@@ -52,10 +52,15 @@ namespace evrilix.Reporting.DataProviders
             foreach (JsonData json in GetContentAsJson(_query, _provider, TableName, init))
             {
                 JsonData schema = json["schema"]["fields"];
-                JsonData data = json["rows"];
+                JsonData data = json.ContainsKey("rows") ? json["rows"] : null;
                 if (_count == int.MinValue)
                 {
                     _count = Convert.ToInt32(json["totalRows"].ToString());
+                }
+
+                if (data == null)
+                {
+                    continue;
                 }
 
                 foreach (JsonData row in data)
@@ -124,7 +129,7 @@ namespace evrilix.Reporting.DataProviders
             {
                 string jobRequestUrl = string.Format("https://www.googleapis.com/bigquery/v2/projects/{0}/queries?access_token={1}", provider.ProjectId, provider.AuthToken);
 
-                string data = "{'maxResults':" + maxResults + ", 'query': '" + query + "'}";
+                string data = "{'maxResults':" + maxResults + ", 'query': " + new JsonData(query).ToJson() + "}";
 
                 string result;
 
@@ -139,7 +144,7 @@ namespace evrilix.Reporting.DataProviders
 
                 JsonData jobRequestResult = JsonMapper.ToObject(result);
 
-                provider.JobIDs.Add(tableName, jobRequestResult["jobReference"]["jobId"].ToString());
+                provider.JobIDs[tableName] = jobRequestResult["jobReference"]["jobId"].ToString();
 
                 if (jobRequestResult.ContainsKey("pageToken"))
                 {
