@@ -230,7 +230,7 @@ namespace evrilix.Reporting.DataProviders
 
                 var sheetPure = JsonMapper.ToObject(result);
 
-                _jsonValues = sheetPure["values"];
+                _jsonValues = ((IDictionary)sheetPure).Contains("values") ? sheetPure["values"] : JsonMapper.ToObject("[]");
 
                 ColumnNames = new List<string>();
 
@@ -260,7 +260,7 @@ namespace evrilix.Reporting.DataProviders
             get
             {
                 Init();
-                return _jsonValues.Count - (_provider.FirstRowContainsColumnNames ? 1 : 0);
+                return Math.Max(0, _jsonValues.Count - (_provider.FirstRowContainsColumnNames ? 1 : 0));
             }
         }
 
