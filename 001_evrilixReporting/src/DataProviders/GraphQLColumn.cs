@@ -23,7 +23,7 @@ namespace evrilix.Reporting.DataProviders
         {
             if (that.Content == null)
             {
-                return 1;
+                return Content == null ? 0 : 1;
             }
 
             if (Content == null)
