@@ -389,9 +389,14 @@ namespace evrilix.Reporting.DataProviders
                                 var backup = new List<string>(searchSets);
                                 foreach (var set in searchSets)
                                 {
-                                    content = ((IEnumerable)content).OfType<JsonData>().AsQueryable().FirstOrDefault(SearchCycle(backup, filterPath))[set];
+                                    content = ((IEnumerable)content).OfType<JsonData>().AsQueryable().FirstOrDefault(SearchCycle(backup, filterPath))?[set];
+                                    if (content == null)
+                                        break;
                                     backup.Remove(set);
                                 }
+
+                                if (content == null)
+                                    break;
 
                                 content = ((IEnumerable)content).OfType<JsonData>().FirstOrDefault(c => c[filterPath[0]].ToString() == filterPath[1])?[_provider._relations[r].ParentCollectionColumnName];
                             }
