@@ -124,7 +124,7 @@ namespace evrilix.Reporting.DataProviders
                         StringBuilder valueString = new StringBuilder("{{"+ qr.Name + "=");
                         if (!string.IsNullOrEmpty(qr.FromTable) && !string.IsNullOrEmpty(qr.ColumnName))
                         {
-                            valueString.Append("|choicesfield=" + qr.FromTable + "." + qr.ColumnName + "}}");
+                            valueString.Append("|choicesfield=" + qr.FromTable + "." + qr.ColumnName);
                         }
                         else if (hasValue)
                         {
@@ -230,7 +230,6 @@ namespace evrilix.Reporting.DataProviders
         {
             if (_initialized)
                 return;
-            _initialized = true;
 
             string schemaStr;
             if (!string.IsNullOrEmpty(_localMetadataFilePath))
@@ -251,6 +250,7 @@ namespace evrilix.Reporting.DataProviders
                 string response = string.IsNullOrEmpty(Schema) ? GraphQLHelper.SendRequest(this, Logger, schemaStr) : Schema;
                 FillMetaDataHelper(response);
             }
+            _initialized = true;
         }
 
         /// <summary>
