@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 
 namespace evrilix.Reporting.DataProviders
 {
@@ -35,7 +36,7 @@ namespace evrilix.Reporting.DataProviders
                         {
                             // verify if this value can be number                            
                             if (Decimal.TryParse(_value.ToString(), out decimal number))
-                                _value = number;
+                                return number.ToString(CultureInfo.InvariantCulture);
                         }
                         return _value;
                 }
