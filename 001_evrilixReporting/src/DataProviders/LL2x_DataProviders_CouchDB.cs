@@ -79,6 +79,8 @@ namespace evrilix.Reporting.DataProviders
       foreach (JsonData row in (IEnumerable)allViewsJsonData["rows"])
       {
         JsonData doc = row["doc"];
+        if (!((IDictionary)doc).Contains("views"))
+          continue;
         IDictionary views = doc["views"];
         foreach (string viewKey in views.Keys)
         {
@@ -215,11 +217,12 @@ namespace evrilix.Reporting.DataProviders
     {
       if (_initialized)
         return;
-      _initialized = true;
 
+      _dataBase = new CouchDbDatabase(_dataBase.ServerUrl, _dataBase.DatabaseName, ConnectionTimeout, Username, Password, Domain);
       _provider = new JsonDataProvider(_dataBase.ExecuteView(_viewInfo, QueryParameters));
       _provider.RootTableName = _viewInfo.ViewName;
       _provider.FlattenStructure = FlattenStructure;
+      _initialized = true;
     }
 
 
@@ -227,7 +230,7 @@ namespace evrilix.Reporting.DataProviders
 
     bool IDataProvider.SupportsAnyBaseTable
     {
-      get { return ((IDataProvider)_provider).SupportsAnyBaseTable; }
+      get { Init(); return ((IDataProvider)_provider).SupportsAnyBaseTable; }
     }
 
     System.Collections.ObjectModel.ReadOnlyCollection<ITable> IDataProvider.Tables
@@ -249,6 +252,7 @@ namespace evrilix.Reporting.DataProviders
 
     ITableRelation IDataProvider.GetRelation(string relationName)
     {
+      Init();
       return ((IDataProvider)_provider).GetRelation(relationName);
     }
     #endregion
