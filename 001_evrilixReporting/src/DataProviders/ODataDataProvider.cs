@@ -276,6 +276,7 @@ namespace evrilix.Reporting.DataProviders
                 }
                 catch (Exception ex)
                 {
+                    this._initialized = false;
                     LoggingHelper.LogExceptionDetails(ex, this.Logger);
                     throw;
                 }
@@ -742,7 +743,7 @@ namespace evrilix.Reporting.DataProviders
                 while (singlesIterator.MoveNext())
                 {
                     string singleName = this.GetAttributesValue(singlesIterator, "Name");
-                    string singleType = this.GetAttributesValue(singlesIterator, "Type", true, schemaNamespace);
+                    string singleType = this.GetNameFromFullName(this.GetAttributesValue(singlesIterator, "Type", true, schemaNamespace));
                     entitySets.Add(singleName, _entityTypes[singleType]);
                     this._singletones.Add(singleName);
                     this.Logger.Debug(LogCategory.DataProvider, "Singleton: {0} ({1})", singleName, this._entityTypes[singleType]);
@@ -777,7 +778,7 @@ namespace evrilix.Reporting.DataProviders
                 {
                     foreach (var navProperty in entityType.Value.NavigationProperties)
                     {
-                        if (navProperty.ContainsTarget)
+                        if (navProperty.ContainsTarget && !entitySets.ContainsKey(navProperty.Name))
                             entitySets.Add(navProperty.Name, _entityTypes[navProperty.ChildType]);
                     }
                 }
@@ -900,7 +901,7 @@ namespace evrilix.Reporting.DataProviders
 
                 if (enums.ContainsKey(propertyType))
                 {
-                    columns.Add(propertyName, "Edm.String");
+                    columns.Add(prefix + propertyName, "Edm.String");
                     return;
                 }
 
@@ -1181,7 +1182,7 @@ namespace evrilix.Reporting.DataProviders
         {
             if (!this._disposed)
             {
-                if (disposing)
+                if (disposing && _tables != null)
                 {
                     foreach (var table in _tables)
                     {
