@@ -708,7 +708,7 @@ namespace evrilix.Reporting.DataProviders
                         items[i] = data[columnName[i]].ToString();
                     }
 
-                    key = string.Join(",", items);
+                    key = string.Join("\t", items);
                 }
 
                 var rows = new List<ITableRow>();
@@ -1564,7 +1564,7 @@ namespace evrilix.Reporting.DataProviders
                                     }
 
                                     // translate to (length(string) eq 0)
-                                    return string.Format("length({0}) eq 0", arguments[0]);
+                                    return string.Format("(length({0}) eq 0)", arguments[0]);
                                 }
 
 
