@@ -162,7 +162,6 @@ namespace evrilix.Reporting.DataProviders
       if (_initialized && !_parameterBinder.ValuesHaveChanged)
         return;
 
-      _initialized = true;
       if (_jobHandle >= 0)
         XlsStaticMethods.CloseWorkbook(_jobHandle);
 
@@ -184,6 +183,7 @@ namespace evrilix.Reporting.DataProviders
           tables.Add(table);
       }
       _tables = tables.AsReadOnly();
+      _initialized = true;
     }
 
     public ReadOnlyCollection<string> GetFileList()
@@ -228,11 +228,12 @@ namespace evrilix.Reporting.DataProviders
     private XlsDataProvider(){}
     private XlsDataProvider(SerializationInfo info, StreamingContext context)
     {
+      _parameterBinder = new DefaultParameterBinder(this);
       if (info.GetInt32("XlsDataProvider.Version") >= 1)
       {
-        FileName = info.GetString("FileName");
         FirstRowContainsColumnNames = info.GetBoolean("FirstRowContainsColumnNames");
         SheetNames = (ReadOnlyCollection<string>)info.GetValue("SheetNames", typeof(ReadOnlyCollection<string>));
+        FileName = info.GetString("FileName");
       }
     }
 
