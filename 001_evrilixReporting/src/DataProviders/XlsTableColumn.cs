@@ -82,6 +82,18 @@ namespace evrilix.Reporting.DataProviders
               throw;
           }
             break;
+        case LlFieldType.Boolean:
+          try
+          {
+            Content = Convert.ToBoolean(content, CultureInfo.InvariantCulture);
+          }
+          catch (FormatException)
+          {
+            Content = content.ToString();
+            if (string.IsNullOrEmpty(Content as string))
+              Content = null;
+          }
+          break;
         case LlFieldType.Text:
           Content = content.ToString();
           break;
