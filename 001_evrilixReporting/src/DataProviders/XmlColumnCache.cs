@@ -25,9 +25,12 @@ namespace evrilix.Reporting.DataProviders
             }
 
             ITableColumn column = null;
-            if (!tabColumns.TryGetValue(columnName, out column))
+            lock (_lock)
             {
-                return null;
+                if (!tabColumns.TryGetValue(columnName, out column))
+                {
+                    return null;
+                }
             }
 
             return column;
@@ -63,7 +66,10 @@ namespace evrilix.Reporting.DataProviders
                 return -1;
             }
 
-            return tabColumns.Values.Count;
+            lock (_lock)
+            {
+                return tabColumns.Values.Count;
+            }
         }
 
         public List<ITableColumn> GetColumns(string tableName)
@@ -74,7 +80,10 @@ namespace evrilix.Reporting.DataProviders
                 return null;
             }
 
-            return new List<ITableColumn>(tabColumns.Values);
+            lock (_lock)
+            {
+                return new List<ITableColumn>(tabColumns.Values);
+            }
         }
 
         public void AddColumn(string tableName, ITableColumn column)
