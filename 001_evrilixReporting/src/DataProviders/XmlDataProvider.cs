@@ -74,6 +74,8 @@ namespace evrilix.Reporting.DataProviders
 
                 if (_provideXPathDocumentCallback != null)
                     this.Document = _provideXPathDocumentCallback(_uri);
+                else
+                    this.Document = null;
 
                 // refresh the Rows
                 foreach (ITable table in ((IDataProvider)this).Tables)
