@@ -182,6 +182,19 @@ namespace evrilix.Reporting.DataProviders
             return retval;
         }
 
+        private static string XPathLiteral(string value)
+        {
+            if (value.IndexOf('\'') < 0)
+            {
+                return "'" + value + "'";
+            }
+            if (value.IndexOf('"') < 0)
+            {
+                return "\"" + value + "\"";
+            }
+            return "concat('" + value.Replace("'", "',\"'\",'") + "')";
+        }
+
         public object TranslateFilterSyntax(LlExpressionPart part, ref object name, int argumentCount, object[] arguments)
         {
             switch (part)
@@ -209,7 +222,7 @@ namespace evrilix.Reporting.DataProviders
                 case LlExpressionPart.Text:
                     if (arguments[0] != null)
                     {
-                        return string.Format("'{0}'", arguments[0].ToString().Replace("'", "''"));
+                        return XPathLiteral(arguments[0].ToString());
                     }
                     else
                     {
@@ -307,7 +320,7 @@ namespace evrilix.Reporting.DataProviders
                     {
                         if (name.ToString().Equals("@ARG:MULTIVALUE", StringComparison.Ordinal))
                         {
-                            if (((string)arguments[1]).Length > 0)
+                            if (!string.IsNullOrEmpty((string)arguments[1]))
                             {
                                 string[] values = arguments[1].ToString().Split(',');
                                 var sb = new System.Text.StringBuilder();
