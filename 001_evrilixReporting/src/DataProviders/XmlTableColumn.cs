@@ -44,6 +44,7 @@ namespace evrilix.Reporting.DataProviders
                 case LlFieldType.Unknown:
                 case LlFieldType.Boolean:
                 case LlFieldType.Date:
+                case LlFieldType.Date_Localized:
                 case LlFieldType.Numeric:
                     break;
                 default:
