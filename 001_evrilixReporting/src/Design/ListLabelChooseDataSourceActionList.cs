@@ -119,7 +119,7 @@ namespace evrilix.Reporting.Design
 									var tableAdapterClass = type.Name.Replace("DataSet", "");
 									foreach (System.Data.DataTable t in tables)
 									{
-										Type tadapterType = Type.GetType(string.Format("{0}.{1}DataSetTableAdapters.{2}TableAdapter", tadapterNS, tableAdapterClass, t.TableName.Replace(" ", "_")));
+										Type tadapterType = type.Assembly.GetType(string.Format("{0}.{1}DataSetTableAdapters.{2}TableAdapter", tadapterNS, tableAdapterClass, t.TableName.Replace(" ", "_")));
 										var newTableAdapter = new object();
 										var reuseComponent = false;
 										foreach (object compo in (value as BindingSource).Container.Components)
