@@ -20,8 +20,7 @@ namespace evrilix.Reporting.DesignerExtensions
         [return: MarshalAs(UnmanagedType.Error)]
         int Reset();
 
-        [MethodImpl(MethodImplOptions.PreserveSig)]
-        [return: MarshalAs(UnmanagedType.Error)]
+        [return: MarshalAs(UnmanagedType.Interface)]
         IDesignerFunctionEnumeration Clone();
     }
 }
