@@ -28,8 +28,9 @@ namespace evrilix.Reporting.Dom
 
 		internal override void GenerateCode(CodeMemberMethod method, string prefix, ref System.Collections.Hashtable objectNames)
 		{
-			foreach (DomItem item in this)
+			for (int i = Count - 1; i >= 0; i--)
 			{
+				DomItem item = this[i];
 				CodeExpression[] parameters = { new CodePrimitiveExpression(item.GetProperty("Contents", true)) };
 				CodeMethodInvokeExpression methodInvoke = new CodeMethodInvokeExpression(new CodeTypeReferenceExpression(prefix), "Add", parameters);
 				method.Statements.Add(methodInvoke);
