@@ -566,7 +566,7 @@ namespace evrilix.Reporting.Dom
 		#region public functions
 		public override bool PropertyExists(string propertyName)
 		{
-			return this.GetType().GetProperties().ToList().Any(p => p.Name == propertyName);
+			return this.GetType().GetProperties().ToList().Any(p => p.Name == propertyName || (!string.IsNullOrEmpty(FormatterType) && FormatterType + "." + p.Name == propertyName));
 		}
 		#endregion
 		#region internal functions
