@@ -26,10 +26,9 @@ namespace evrilix.Reporting.Dom
                 CodeExpression expr = new CodeFieldReferenceExpression(new CodeTypeReferenceExpression(prefix), "Clear()");
                 method.Statements.Add(expr);
 
-                IEnumerator enumerator = this.GetEnumerator();
-                while (enumerator.MoveNext())
+                for (int i = Count - 1; i >= 0; i--)
                 {
-                    DrillDownReportParameterListItem addItem = (DrillDownReportParameterListItem)enumerator.Current;
+                    DrillDownReportParameterListItem addItem = this[i];
                     String type = addItem.ContentType.GetType().ToString() + "." + addItem.ContentType.ToString("F").Split(new Char[] { ',' })[0];
                     expr = new CodeFieldReferenceExpression(new CodeTypeReferenceExpression(prefix), String.Format("AddNew(\"{0}\",\"{1}\",{2})", addItem.Name, addItem.Value, type));
                     method.Statements.Add(expr);

@@ -19,7 +19,7 @@ namespace evrilix.Reporting.Dom
             this.domHandle = item.Handle;
             this.SetParentComponent(item.Parent);
 
-            drillDownReportParameters.Insert(drillDownReportParameters.Count, this);
+            drillDownReportParameters.Insert(0, this);
 
             this.Value = value;
             this.ContentType = type;
