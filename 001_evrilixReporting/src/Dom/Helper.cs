@@ -192,6 +192,8 @@ namespace evrilix.Reporting.Dom
 							return LlChartType.TreeMapClustered;
 					}
 					break;
+				case "9":
+					return LlChartType.Rscript;
 			}
 
 			throw new NotImplementedException();
@@ -435,11 +437,13 @@ namespace evrilix.Reporting.Dom
 				case LlChartType.Pie2D:
 					definition.ChartType = "0";
 					definition.DataMode = "0";
+					definition.SubTypeIndex = "0";
 					definition.Flat = true;
 					break;
 				case LlChartType.Pie3D:
 					definition.ChartType = "0";
 					definition.DataMode = "0";
+					definition.SubTypeIndex = "0";
 					definition.Flat = false;
 					break;
 				case LlChartType.AreaSimple:

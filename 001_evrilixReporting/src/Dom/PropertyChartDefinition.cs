@@ -160,6 +160,8 @@ namespace evrilix.Reporting.Dom
 				DataMode = chartDefinition.DataMode;
 			if (Flat != chartDefinition.Flat)
 				Flat = chartDefinition.Flat;
+			if (chartDefinition.SubTypeIndex != null && SubTypeIndex != chartDefinition.SubTypeIndex)
+				SubTypeIndex = chartDefinition.SubTypeIndex;
 		}
 
 		internal PropertyChartEngineBase(DomItem item) : base(item)
