@@ -310,8 +310,8 @@ namespace evrilix.Reporting.Dom
         
         public string FormatType
         {
-            get { return GetProperty(FormatterType + ".FormatTemplate", true); }
-            set { SetProperty(FormatterType + ".FormatTemplate", value); }
+            get { return GetProperty(FormatterType + ".FormatType", true); }
+            set { SetProperty(FormatterType + ".FormatType", value); }
         }
     }
 
