@@ -72,6 +72,20 @@ namespace evrilix.Reporting.Dom
 			SetTabSeparatedString();
 		}
 
+		protected override void ClearItems()
+		{
+			base.ClearItems();
+
+			SetTabSeparatedString();
+		}
+
+		protected override void SetItem(int index, string item)
+		{
+			base.SetItem(index, item);
+
+			SetTabSeparatedString();
+		}
+
 		private void SetTabSeparatedString()
 		{
 			string[] array = new string[Count];
