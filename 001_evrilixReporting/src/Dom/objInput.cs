@@ -23,8 +23,9 @@ namespace evrilix.Reporting.Dom
         {
         }
 
-        protected ObjectInputBase(string objType, CollectionObjectBases objectCollection, int index) : base(objType, objectCollection, index)
+        protected ObjectInputBase(string objType, CollectionObjectBases objectCollection, int index) : base("Input", objectCollection, index)
         {
+            this.SetProperty("InputObjectType", objType);
         }
 
         protected ObjectInputBase(CollectionObjectBases objectCollection, int index) : base("Input", objectCollection, index)
