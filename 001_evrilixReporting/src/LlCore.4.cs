@@ -879,12 +879,10 @@ namespace evrilix.Reporting
 
             // According to http://msdn.microsoft.com/en-us/library/windows/desktop/aa366579.aspx
             // we have to free gloal memory
-            if (NativeMethods.GlobalUnlock(hDevMode))
+            NativeMethods.GlobalUnlock(hDevMode);
+            if (NativeMethods.GlobalFree(hDevMode) != IntPtr.Zero)
             {
-                if (NativeMethods.GlobalFree(hDevMode) != IntPtr.Zero)
-                {
-                    m_Parent.Logger.Error(LogCategory.Net, "LlSetPrinterInPrinterFileHelper: GlobalFree failed");
-                }
+                m_Parent.Logger.Error(LogCategory.Net, "LlSetPrinterInPrinterFileHelper: GlobalFree failed");
             }
         }
 
