@@ -370,7 +370,7 @@ namespace evrilix.Reporting
                     break;
 
                 case LlCore.ProcessType.pt64Bit:
-                    LLException.CheckReturn(NativeMethods.LlRTFDisplay64(this._hJob, objectInstance, hDC, p.ToInt32(), restart, state));
+                    LLException.CheckReturn(NativeMethods.LlRTFDisplay64(this._hJob, objectInstance, hDC, p, restart, state));
                     break;
 
                 default:

@@ -241,8 +241,8 @@ namespace evrilix.Reporting
         internal static int LlRTFCopyToClipboard64(int a0, IntPtr a1) => Unavailable;
         internal static IntPtr LlRTFCreateObject32(int a0) => LlRTFCreateObject64(a0);
         internal static int LlRTFDeleteObject32(int a0, IntPtr a1) => LlRTFDeleteObject64(a0, a1);
-        internal static int LlRTFDisplay32(int a0, IntPtr a1, IntPtr a2, int a3, bool a4, IntPtr a5) => LlRTFDisplay64(a0, a1, a2, a3, a4, a5);
-        internal static int LlRTFDisplay64(int a0, IntPtr a1, IntPtr a2, int a3, bool a4, IntPtr a5) => Unavailable;
+        internal static int LlRTFDisplay32(int a0, IntPtr a1, IntPtr a2, int a3, bool a4, IntPtr a5) => LlRTFDisplay64(a0, a1, a2, new IntPtr(a3), a4, a5);
+        internal static int LlRTFDisplay64(int a0, IntPtr a1, IntPtr a2, IntPtr a3, bool a4, IntPtr a5) => Unavailable;
         internal static int LlRTFEditObject32(int a0, IntPtr a1, IntPtr a2, IntPtr a3, int a4, bool a5) => LlRTFEditObject64(a0, a1, a2, a3, a4, a5);
         internal static int LlRTFEditObject64(int a0, IntPtr a1, IntPtr a2, IntPtr a3, int a4, bool a5) => Unavailable;
         internal static int LlRTFEditorGetRTFControlHandle32(int a0, IntPtr a1) => LlRTFEditorGetRTFControlHandle64(a0, a1);
