@@ -252,11 +252,11 @@ namespace evrilix.Reporting
 					{
 						if (parameter.Name == parameterName)
 						{
-							parameter.Value = value.ToString();
+							parameter.Value = value.Value;
 							return;
 						}
 					}
-					new ProjectParameter(_parentCore, parameterName).Value = value.ToString();
+					new ProjectParameter(_parentCore, parameterName).Value = value.Value;
 				}
 			}
 
