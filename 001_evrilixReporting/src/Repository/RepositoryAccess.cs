@@ -372,6 +372,11 @@ namespace evrilix.Reporting.Repository
             private bool disposeImportUtil = false;
 
             /// <summary>
+            /// Sub projects currently being processed (full path), mapped to the repository ID reserved for them.
+            /// </summary>
+            public readonly Dictionary<string, string> ProjectsInProgress = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+
+            /// <summary>
             /// The Log instance to log debug and error messages to
             /// </summary>
             public ILlLogger Log
@@ -631,6 +636,16 @@ namespace evrilix.Reporting.Repository
 
             sourceFilePath = Path.GetFullPath(sourceFilePath);
 
+            // A project that is already being processed further up is referenced by its reserved ID
+            string inProgressId;
+            if (_importContext.ProjectsInProgress.TryGetValue(sourceFilePath, out inProgressId))
+                return inProgressId;
+
+            if (string.IsNullOrEmpty(predefinedRepositoryId))
+                predefinedRepositoryId = LlCore.LlRepositoryGetNewId();
+
+            _importContext.ProjectsInProgress[sourceFilePath] = predefinedRepositoryId;
+
             string tempName = Path.Combine(
                 _tempDir,
                 Path.GetFileName(sourceFilePath)
@@ -638,14 +653,15 @@ namespace evrilix.Reporting.Repository
 
             // Now, the main processing starts...
             _importContext.Log.Debug(LogCategory.Net, "[AutoRepositoryImportHandler] Started processing sub project '{0}' to temporary project '{1}'.", sourceFilePath, tempName);
-            using (AutoRepositoryImportHandler h = new AutoRepositoryImportHandler(_importContext, LlProjectLoadType.DesignOrDOM, _tempDir))
-            {
-                h.ProcessSubProject(sourceFilePath, tempName);
-            }
 
             // Import the file to the repository
             try
             {
+                using (AutoRepositoryImportHandler h = new AutoRepositoryImportHandler(_importContext, LlProjectLoadType.DesignOrDOM, _tempDir))
+                {
+                    h.ProcessSubProject(sourceFilePath, tempName);
+                }
+
                 _importContext.Log.Debug(LogCategory.Net, "[AutoRepositoryImportHandler] Importing processed sub project '{0}' to repository.", tempName);
 
                 var descriptor = RepositoryItemType.FromLlProject(
@@ -668,6 +684,7 @@ namespace evrilix.Reporting.Repository
             }
             finally
             {
+                _importContext.ProjectsInProgress.Remove(sourceFilePath);
                 File.Delete(tempName);
             }
         }
