@@ -398,7 +398,7 @@ namespace evrilix.Reporting.Repository
 		/// <returns>The item ID that was assigned as result of the import or null if the file type is not supported.</returns>
 		public string ImportFileByExtension(ListLabel ll, string filePath, string parentId = "")
 		{
-			var extension = Path.GetExtension(filePath);
+			var extension = Path.GetExtension(filePath)?.ToLowerInvariant();
 			if (extension != null)
 			{
 				if (_allowedImageExtensions.Contains(extension))
