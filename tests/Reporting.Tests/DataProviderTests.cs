@@ -57,6 +57,22 @@ namespace Reporting.Tests
             Assert.Single(((IDataProvider)new AdoDataProvider(ds.DefaultViewManager)).Relations);
         }
 
+        [Fact]
+        public void Ado_DataSet_UsedIdentifiersBeforeTablesAndFilterReset()
+        {
+            var ado = new AdoDataProvider(Fahrten());
+            ado.SetUsedIdentifiers(new ReadOnlyCollection<string>(new[] { "Touren.Ziel" }));
+            ITable touren = ((IDataProvider)ado).GetTable("Touren");
+            touren.ApplyFilter("FahrerId=1");
+            Assert.Equal(2, touren.Count);
+            touren.ApplyFilter("");
+            Assert.Equal(new object[] { "Hamburg", "Bremen", "Kiel" }, Column(touren, "Ziel"));
+            ((IAdvancedFiltering)touren).ApplyAdvancedFilter("Ziel = 'Kiel'", null);
+            Assert.Equal(1, touren.Count);
+            ((IAdvancedFiltering)touren).ApplyAdvancedFilter("", null);
+            Assert.Equal(3, touren.Count);
+        }
+
         private static SQLiteConnection Database(string name)
         {
             var connection = new SQLiteConnection("Data Source=:memory:;Version=3;New=True;");
