@@ -128,6 +128,26 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void DbCommandSet_NoDelimiterFormatNoParametersAndSchemaPrefixedRelation()
+        {
+            SQLiteConnection db = Database("schema");
+            var set = new DbCommandSetDataProvider();
+            set.AddCommand(Command(db, "SELECT * FROM Fahrer"), "Fahrer", null, null);
+            Assert.Equal(new object[] { "Anna", "Bert" }, Column(((IDataProvider)set).GetTable("Fahrer"), "Name"));
+            Assert.Empty(((ISupportsParameters)set).ParameterBinder.GetParameters());
+
+            // the relation takes the schemas of the prefixed commands
+            var prefixed = new DbCommandSetDataProvider { PrefixTableNameWithSchema = true };
+            prefixed.AddCommand(Command(db, "SELECT * FROM main.Fahrer"), "Fahrer", "\"{0}\"", "@{0}");
+            prefixed.AddCommand(Command(db, "SELECT * FROM main.Touren"), "Touren", "\"{0}\"", "@{0}");
+            prefixed.AddRelation("Fahrer2Touren", "main.Fahrer", "main.Touren", "Id", "FahrerId");
+            IDataProvider p = prefixed;
+            ITableRelation rel = p.GetRelation("Fahrer2Touren");
+            Assert.Equal("main.Fahrer", rel.ParentTableName);
+            Assert.Equal(new object[] { "Hamburg", "Bremen" }, Column(p.GetTable("main.Fahrer").Rows.First().GetChildTable(rel), "Ziel"));
+        }
+
+        [Fact]
         public void DbCommandSet_LegacyRegexTokenizerAndUnparsableQuery()
         {
             SQLiteConnection db = Database("regex");
