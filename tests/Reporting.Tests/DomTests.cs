@@ -65,6 +65,29 @@ namespace Reporting.Tests
                 }
             }
         }
+
+        [Fact]
+        public void InputObjects_AreSavedAsInputsOfTheirKind()
+        {
+            using (var ll = new ListLabel())
+            {
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(file, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                    new ObjectInputEdit(p.Objects);
+                    new ObjectInputCheckbox(p.Objects);
+                    new ObjectInputCombobox(p.Objects);
+                    p.Save(file);
+                }
+
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(file, LlDomFileMode.Open, LlDomAccessMode.ReadOnly);
+                    Assert.Equal(new[] { "InputEdit", "InputCheckbox", "InputCombobox" }, p.Objects.Select(o => o.ObjectTypeName()).ToArray());
+                }
+            }
+        }
+
     }
 
     public class DomErrorTests
