@@ -88,6 +88,35 @@ namespace Reporting.Tests
             }
         }
 
+        [Fact]
+        public void Charts_RscriptChartGeneratesCode_DonutSwitchedToPieIsSavedAsPie()
+        {
+            using (var ll = new ListLabel())
+            {
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(file, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                    new ObjectChart(LlChartType.Rscript, p.Objects);
+                    new PropertyChartEnginePie2D(new ObjectChart(LlChartType.Donut2D, p.Objects).Definition.ChartEngine);
+                    p.Save(file);
+                }
+
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(file, LlDomFileMode.Open, LlDomAccessMode.ReadOnly);
+                    Assert.IsType<PropertyChartEnginePie2D>(((ObjectChart)p.Objects[1]).Definition.ChartEngine);
+
+                    var method = new CodeMemberMethod();
+                    p.Objects.GenerateCode(method, "proj.Objects");
+                    var code = new StringWriter();
+                    foreach (CodeStatement statement in method.Statements)
+                        new Microsoft.CSharp.CSharpCodeProvider().GenerateCodeFromStatement(statement, code, null);
+                    Assert.Contains("LlChartType.Rscript", code.ToString());
+                    Assert.Contains("LlChartType.Pie2D", code.ToString());
+                }
+            }
+        }
+
     }
 
     public class DomErrorTests
