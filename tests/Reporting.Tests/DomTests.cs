@@ -117,6 +117,33 @@ namespace Reporting.Tests
             }
         }
 
+        [Fact]
+        public void DrillDownReportParameters_TheRemovedOneIsGone()
+        {
+            using (var ll = new ListLabel())
+            {
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(file, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                    var table = new SubItemTable(new ObjectReportContainer(p.Objects).SubItems);
+                    var field = new TableFieldText(new TableLineData(table.Lines.Data).Fields) { Contents = "Fahrt.Nr" };
+                    var parameters = field.DrillDownLinks.AddNewDrillDownLinkForParameterizedSubreport().ReportParameterList;
+                    var fahrer = parameters.AddNew("Fahrer", "Fahrt.Fahrer", ReportParameterValueType.String);
+                    parameters.AddNew("Datum", "Fahrt.Datum", ReportParameterValueType.Date);
+                    parameters.Remove(fahrer);
+                    p.Save(file);
+                }
+
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(file, LlDomFileMode.Open, LlDomAccessMode.ReadOnly);
+                    var table = (SubItemTable)((ObjectReportContainer)p.Objects[0]).SubItems[0];
+                    var link = (DrillDownLinkForParameterizedSubreport)((TableFieldText)table.Lines.Data[0].Fields[0]).DrillDownLinks[0];
+                    Assert.Equal("Fahrt.Datum", link.ReportParameterList.Single().Value);
+                }
+            }
+        }
+
     }
 
     public class DomErrorTests
