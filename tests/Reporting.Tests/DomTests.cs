@@ -144,6 +144,22 @@ namespace Reporting.Tests
             }
         }
 
+        [Fact]
+        public void ReportParameterChoices_ReplacedAndClearedInTheProject()
+        {
+            using (var ll = new ListLabel())
+            using (var p = new ProjectList(ll))
+            {
+                p.Open(file, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                var fahrer = new ReportParameter(p.ReportParameters) { Identifier = "Fahrer" };
+                fahrer.Source.ManualItems.Add("\"Meier\"");
+                fahrer.Source.ManualItems.Add("\"Schulz\"");
+                fahrer.Source.ManualItems[0] = "\"Weber\"";
+                Assert.Equal(new[] { "\"Weber\"", "\"Schulz\"" }, p.ReportParameters[0].Source.ManualItems);
+                fahrer.Source.ManualItems.Clear();
+                Assert.Empty(p.ReportParameters[0].Source.ManualItems);
+            }
+        }
     }
 
     public class DomErrorTests
