@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Threading;
+using System.Threading.Tasks;
 using evrilix.Reporting;
 using evrilix.Reporting.Dom;
 using evrilix.Reporting.Repository;
@@ -103,6 +104,37 @@ namespace Reporting.Tests
                     File.WriteAllBytes(stored, repo.Contents[link.ProjectFileName]);   // the drilldown project, imported as an item
                     p.Open(stored, LlDomFileMode.Open, LlDomAccessMode.ReadOnly);
                     Assert.Equal("Halte", p.Objects[0].Name);
+                }
+            }
+        }
+
+        [Fact]
+        public void ImportWithDependencies_DrilldownToTheProjectItself_ReferencesItsOwnItem()
+        {
+            var repo = new MemoryRepository();
+            string project = Path.Combine(dir, "Touren.lst");
+            using (var ll = new ListLabel { FileRepository = repo })
+            using (var util = new RepositoryImportUtil(repo))
+            {
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(project, LlDomFileMode.Create, LlDomAccessMode.ReadWrite);
+                    var field = new TableFieldText(new TableLineData(new SubItemTable(new ObjectReportContainer(p.Objects).SubItems).Lines.Data).Fields);
+                    new DrillDownLink(field.DrillDownLinks) { ProjectFileName = project, RelationId = "Tour2Folgetour" };
+                    p.Save(project);
+                }
+                var import = Task.Run(() => util.ImportProjectFileWithDependencies(ll, project));
+                Assert.True(import.Wait(30000));
+                string projectId = import.Result;
+
+                Assert.Equal(new[] { projectId }, repo.Items.Keys);
+                string stored = Path.Combine(dir, "gespeichert.lst");
+                File.WriteAllBytes(stored, repo.Contents[projectId]);
+                using (var p = new ProjectList(ll))
+                {
+                    p.Open(stored, LlDomFileMode.Open, LlDomAccessMode.ReadOnly);
+                    var table = (SubItemTable)((ObjectReportContainer)p.Objects[0]).SubItems[0];
+                    Assert.Equal(projectId, ((DrillDownLink)((TableFieldText)table.Lines.Data[0].Fields[0]).DrillDownLinks[0]).ProjectFileName);
                 }
             }
         }
