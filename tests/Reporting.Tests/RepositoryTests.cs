@@ -69,6 +69,25 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void ImportFileByExtension_TakesUpperCaseExtensions()
+        {
+            var repo = new MemoryRepository();
+            string logo = Path.Combine(dir, "Logo.PNG"), agb = Path.Combine(dir, "AGB.PDF");
+            File.WriteAllBytes(logo, new byte[] { 0x89, 0x50, 0x4E, 0x47 });
+            File.WriteAllText(agb, "%PDF-1.4");
+            using (var ll = new ListLabel())
+            using (var util = new RepositoryImportUtil(repo))
+            {
+                string logoId = util.ImportFileByExtension(ll, logo), agbId = util.ImportFileByExtension(ll, agb);
+
+                Assert.Equal(RepositoryItemType.Image.Value, repo.Items[logoId].Type);
+                Assert.Equal(File.ReadAllBytes(logo), repo.Contents[logoId]);
+                Assert.Equal(RepositoryItemType.PDF.Value, repo.Items[agbId].Type);
+                Assert.Equal(File.ReadAllBytes(agb), repo.Contents[agbId]);
+            }
+        }
+
+        [Fact]
         public void ImportWithDependencies_ReplacesFileReferencesByRepositoryItems()
         {
             var repo = new MemoryRepository();
