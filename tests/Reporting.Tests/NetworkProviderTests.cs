@@ -51,6 +51,22 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void CouchDb_RelationBeforeTables()
+        {
+            using (var couch = new CouchDbServer("fuhrpark"))
+            {
+                couch.Documents.Add(new Dictionary<string, object> { { "_id", "f1" }, { "Name", "Anna" }, { "Touren", new[] { new Dictionary<string, object> { { "Ziel", "Hamburg" } } } } });
+                couch.Views["fahrer"] = new Dictionary<string, Func<Dictionary<string, object>, IEnumerable<KeyValuePair<object, object>>>>
+                {
+                    { "nachName", doc => new[] { new KeyValuePair<object, object>(doc["Name"], new Dictionary<string, object> { { "Name", doc["Name"] }, { "Touren", doc["Touren"] } }) } }
+                };
+                IDataProvider p = new CouchDbDataProvider("127.0.0.1", "fuhrpark", "nachName", couch.Port);
+                ITableRelation rel = p.GetRelation("rows2value");
+                Assert.Equal(new object[] { "Anna" }, Column(p.GetTable("rows").Rows.First().GetChildTable(rel), "Name").Select(v => v.ToString()));
+            }
+        }
+
+        [Fact]
         public void GoogleSheetsAndBigQuery_WithApiKeyAndRefreshToken()
         {
             using (var oauth = new OAuthTokenServer("client-1", "secret-1", "refresh-1"))
