@@ -105,6 +105,23 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void GoogleBigQuery_TextFilterAndSchemaAfterRows()
+        {
+            using (var oauth = new OAuthTokenServer("client-1", "secret-1", "refresh-1"))
+            using (var bigQuery = new BigQueryServer("projekt-1", oauth))
+            {
+                oauth.TakeOverHost("https://accounts.google.com/");
+                bigQuery.TakeOverHost("https://www.googleapis.com/");
+                bigQuery.Tables.Add(new StandInTable("touren", new[] { "nr", "fahrer" }, new object[] { 1, "Anna" }, new object[] { 2, "Bert" }, new object[] { 3, "Anna" }));
+                var provider = new GoogleBigQueryDataProvider("projekt-1", "refresh-1", "client-1", "secret-1");
+                provider.AddTable("Anna", "SELECT nr FROM dataset.touren WHERE fahrer = 'Anna'");
+                ITable anna = ((IDataProvider)provider).GetTable("Anna");
+                Assert.Equal(new object[] { "1", "3" }, Column(anna, "nr"));
+                Assert.Equal(new[] { "nr" }, anna.SchemaRow.Columns.Select(c => c.ColumnName));
+            }
+        }
+
+        [Fact]
         public void OData_TablesRelationSortFilterAndDrilldown()
         {
             using (var od = new ODataServer { RequiredCredential = new NetworkCredential("leser", "geheim") })
