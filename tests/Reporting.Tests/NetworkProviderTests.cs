@@ -1,6 +1,8 @@
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
+using System.Globalization;
+using System.IO;
 using System.Linq;
 using System.Net;
 using evrilix.Reporting;
@@ -202,6 +204,42 @@ namespace Reporting.Tests
                 Assert.Equal(new object[] { "Hamburg", "Bremen" }, Column(anna.GetChildTable(rel), "ziel").Select(v => v.ToString()));
                 Assert.Contains(gql.Requests, r => r.StartsWith("/graphql"));
                 Assert.Throws<KeyNotFoundException>(() => p.GetTable("Fehlt"));
+            }
+        }
+
+        [Fact]
+        public void GraphQL_SchemaFileWrittenLaterAndDecimalArgument()
+        {
+            string schemaFile = Path.Combine(Path.GetTempPath(), "graphql_" + Guid.NewGuid().ToString("N") + ".json");
+            CultureInfo culture = CultureInfo.CurrentCulture;
+            using (var gql = new GraphQLServer())
+            {
+                gql.Types["Tour"] = new Dictionary<string, string> { { "ziel", "String" }, { "km", "Float" } };
+                gql.Queries["touren"] = new KeyValuePair<string, List<Dictionary<string, object>>>("[Tour]", new List<Dictionary<string, object>>
+                {
+                    new Dictionary<string, object> { { "ziel", "Hamburg" }, { "km", 120.5 } },
+                    new Dictionary<string, object> { { "ziel", "Kiel" }, { "km", 95 } },
+                });
+                var provider = new GraphQLDataProvider(gql.BaseUrl + "graphql", null, localMetadataFilePath: schemaFile);
+                IDataProvider p = provider;
+                Assert.ThrowsAny<IOException>(() => p.Tables);
+
+                string tour = "{'kind':'OBJECT','name':'Tour','fields':[{'name':'ziel','args':[],'type':{'kind':'SCALAR','name':'String'}},{'name':'km','args':[],'type':{'kind':'SCALAR','name':'Float'}}]}";
+                File.WriteAllText(schemaFile, "{'data':{'__schema':{'types':[" + tour + ",{'kind':'OBJECT','name':'Query','fields':[{'name':'touren','args':[{'name':'km','type':{'kind':'SCALAR','name':'Float'}}],'type':{'kind':'LIST','name':null,'ofType':" + tour + "}}]}]}}}");
+                try
+                {
+                    CultureInfo.CurrentCulture = new CultureInfo("de-DE");
+                    ITable touren = p.GetTable("Q_touren");
+                    ((ICanHandleUsedIdentifiers)provider).SetUsedIdentifiers(new ReadOnlyCollection<string>(new[] { "Q_touren.ziel" }));
+                    ((ICanHandleUsedRelations)provider).SetUsedRelations(new ReadOnlyCollection<string>(new string[0]));
+                    ((ISupportsParameters)provider).ParameterBinder.UpdateParameterValues(new Dictionary<string, object> { { "km", 120.5 } });
+                    Assert.Equal(new object[] { "Hamburg" }, Column(touren, "ziel").Select(v => v.ToString()));
+                }
+                finally
+                {
+                    CultureInfo.CurrentCulture = culture;
+                    File.Delete(schemaFile);
+                }
             }
         }
     }
