@@ -47,6 +47,17 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void Xml_FileNameAsParameter_NewValueReadsTheOtherFile()
+        {
+            File.WriteAllText(Path.Combine(dir, "a.xml"), FahrtenXml);
+            File.WriteAllText(Path.Combine(dir, "b.xml"), "<Fahrten><Fahrer><Id>3</Id><Name>Carla</Name></Fahrer></Fahrten>");
+            var xml = new XmlDataProvider(Path.Combine(dir, "{{Datei=a.xml}}"));
+            AssertFahrerUndTouren(xml, "Fahrer", "Tour");
+            ((ISupportsParameters)xml).ParameterBinder.UpdateParameterValues(new Dictionary<string, object> { { "Datei", "b.xml" } });
+            Assert.Equal(new object[] { "Carla" }, Column(((IDataProvider)xml).GetTable("Fahrer"), "Name").Select(v => v.ToString()));
+        }
+
+        [Fact]
         public void Json_FromStringReaderAndFile_FileNameAsParameter()
         {
             AssertFahrerUndTouren(new JsonDataProvider(FahrtenJson), "Fahrer", "Touren");
