@@ -58,6 +58,20 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void Xml_FilterOnTextWithApostrophe()
+        {
+            var doc = new XmlDocument();
+            doc.LoadXml("<Fahrten><Fahrer><Name>Anna</Name></Fahrer><Fahrer><Name>O'Neil</Name></Fahrer></Fahrten>");
+            ITable fahrer = ((IDataProvider)new XmlDataProvider(doc)).GetTable("Fahrer");
+            var filter = (IAdvancedFiltering)fahrer;
+            object name = "";
+            object field = filter.TranslateFilterSyntax(LlExpressionPart.Field, ref name, 1, new object[] { "Fahrer.Name" });
+            object text = filter.TranslateFilterSyntax(LlExpressionPart.Text, ref name, 1, new object[] { "O'Neil" });
+            filter.ApplyAdvancedFilter(filter.TranslateFilterSyntax(LlExpressionPart.RelationEqual, ref name, 2, new[] { field, text }).ToString(), null);
+            Assert.Equal(new object[] { "O'Neil" }, Column(fahrer, "Name").Select(v => v.ToString()));
+        }
+
+        [Fact]
         public void Json_FromStringReaderAndFile_FileNameAsParameter()
         {
             AssertFahrerUndTouren(new JsonDataProvider(FahrtenJson), "Fahrer", "Touren");
