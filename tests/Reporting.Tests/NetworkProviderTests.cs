@@ -149,6 +149,22 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void OData_LoadsAgainAfterAFailedMetadataFetch_AndDisposesUnread()
+        {
+            using (var od = new ODataServer { RequiredCredential = new NetworkCredential("leser", "neu") })
+            {
+                od.Sets.Add(new ODataServer.EntitySet { Table = new StandInTable("Fahrer", new[] { "Id", "Name" }, new object[] { 1, "Anna" }, new object[] { 2, "Bert" }), TypeName = "Fahrer", Key = "Id" });
+                var provider = new ODataDataProvider(od.BaseUrl + "odata", false, new NetworkCredential("leser", "geheim"));
+                IDataProvider p = provider;
+                Assert.Throws<WebException>(() => p.Tables);
+                od.RequiredCredential = new NetworkCredential("leser", "geheim");
+                Assert.Equal(new object[] { "Anna", "Bert" }, Column(p.GetTable("Fahrer"), "Name"));
+                provider.Dispose();
+                new ODataDataProvider(od.BaseUrl + "odata", false).Dispose();
+            }
+        }
+
+        [Fact]
         public void SharePoint_ListsFieldsItemsAndLookupRelation()
         {
             using (var sp = new SharePointServer { RequiredCredential = new NetworkCredential("leser", "geheim") })
