@@ -46,8 +46,8 @@ namespace evrilix.Reporting.DataProviders
     private void Init()
     {
       if (_initialized) return;
-      _initialized = true;
       var listsResult = SendRestRequest("lists", SharePointResponseType.Xml);
+      _initialized = true;
       _listSchemas = new List<ITable>();
 
       if (listsResult.StartsWith("<"))

@@ -340,7 +340,6 @@ namespace evrilix.Reporting.DataProviders
         private void Init()
         {
             if (_initialized) return;
-            _initialized = true;
 
             if (Document == null)
             {
@@ -355,6 +354,7 @@ namespace evrilix.Reporting.DataProviders
                     throw new LL_NoData_Exception("Pass either a valid uri or a valid document");
                 }
             }
+            _initialized = true;
 
             XPathNavigator nav = Document.CreateNavigator();
 
