@@ -505,7 +505,7 @@ namespace evrilix.Reporting
     public class ViewerButtonClickedEventArgs : EventArgs { public LlViewerAction Button { get; set; } }
     public class ViewerButtonStateEventArgs : EventArgs { public LlViewerAction Button { get; set; } public int State { get; set; } }
 
-    /// <summary>LlAutoMasterMode under the name LlCore.5.cs uses.</summary>
+    /// <summary>LlAutoMasterMode under the name LlCore.RtfTablesProject.cs uses.</summary>
     public static class AutoMasterMode { public const LlAutoMasterMode NoAutoMasterMode = LlAutoMasterMode.None; }
 }
 
