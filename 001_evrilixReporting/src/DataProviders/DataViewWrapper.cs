@@ -508,7 +508,7 @@ namespace evrilix.Reporting.DataProviders
                 var hashUsedIdentifieds = 0;
                 unchecked
                 {
-                    hashUsedIdentifieds = (int)13;
+                    hashUsedIdentifieds = 13;
                     foreach (var column in _identifiersThisTable)
                     {
                         hashUsedIdentifieds = (hashUsedIdentifieds * 7) + row[column].GetHashCode();

@@ -71,7 +71,7 @@ namespace evrilix.Reporting.Dom
         {
             for (int i = 0; i < this.Length; i++)
             {
-                yield return (T)this[i];
+                yield return this[i];
             }
         }
         System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator()
@@ -97,7 +97,7 @@ namespace evrilix.Reporting.Dom
         {
             for (int i = 0; i < this.Length; i++)
             {
-                yield return (T)this[i];
+                yield return this[i];
             }
         }
         System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator()

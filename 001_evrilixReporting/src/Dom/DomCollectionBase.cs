@@ -101,7 +101,7 @@ namespace evrilix.Reporting.Dom
         [System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)]
         public DomItem GetItem(int index)
         {
-            return (DomItem)this.Items[index];
+            return this.Items[index];
         }
 
         internal virtual void InitializeList()
@@ -133,7 +133,7 @@ namespace evrilix.Reporting.Dom
             bool found = false;
             for (i = 0; i < this.Count; i++)
             {
-                if ((IntPtr)this.Items[i].Handle == item.Handle)
+                if (this.Items[i].Handle == item.Handle)
                 {
                     this.RemoveAt(i);
                     found = true;

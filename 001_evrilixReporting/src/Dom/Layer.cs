@@ -56,7 +56,7 @@ namespace evrilix.Reporting.Dom
         /// </value>
         public string Condition
 		{
-			get { return  (string)GetProperty("Condition"); }
+			get { return GetProperty("Condition"); }
 			set { SetProperty("Condition", value); }
 		}
 		
@@ -68,7 +68,7 @@ namespace evrilix.Reporting.Dom
 		/// </value>
 		public string Color
         {
-            get { return (string)GetProperty("Color"); }
+            get { return GetProperty("Color"); }
 			set { SetProperty("Color", value); }
 		}
 
@@ -81,7 +81,7 @@ namespace evrilix.Reporting.Dom
 		/// </value>
 		public string FromTemplate
 		{
-			get { return  (string)GetProperty("FromTemplate"); }
+			get { return GetProperty("FromTemplate"); }
 		}
 
 
@@ -93,7 +93,7 @@ namespace evrilix.Reporting.Dom
 		/// </value>
 		public string Name
         {
-            get { return (string)GetProperty("Name"); }
+            get { return GetProperty("Name"); }
 			set { SetProperty("Name", value); }
 		}
 
@@ -106,7 +106,7 @@ namespace evrilix.Reporting.Dom
 		/// </value>
 		public string Visible
 		{
-			get { return (string)GetProperty("Visible"); }
+			get { return GetProperty("Visible"); }
 			set { SetProperty("Visible", value); }
 		}
 
@@ -119,7 +119,7 @@ namespace evrilix.Reporting.Dom
         /// </value>
         public string LayerId
 		{
-			get { return (string)GetProperty("LayerID"); }
+			get { return GetProperty("LayerID"); }
 			[Browsable(false)]
 			[EditorBrowsable(EditorBrowsableState.Never)]
 			set { if (IsGhostMode) SetProperty("LayerID", value); }

@@ -82,7 +82,7 @@ namespace evrilix.Reporting.Dom
 		/// </value>
 		public string Condition
 		{
-			get { return (string)GetProperty(nameof(Condition)); }
+			get { return GetProperty(nameof(Condition)); }
 			set { SetProperty(nameof(Condition), value); }
 		}
 
@@ -95,7 +95,7 @@ namespace evrilix.Reporting.Dom
 		/// </value>
 		public string Contents
 		{
-			get { return (string)GetProperty(nameof(Contents)); }
+			get { return GetProperty(nameof(Contents)); }
             set { SetProperty(nameof(Contents), value); }
 		}
 

@@ -95,7 +95,7 @@ namespace evrilix.Reporting.Dom
             {
                 try
                 {
-					return (string)GetProperty("Contents");
+					return GetProperty("Contents");
 				}
 				catch (LL_UnknownProperty_Exception) // not all parameters have a contents, so not existing "Contents" property is valid!
 				{
@@ -127,8 +127,8 @@ namespace evrilix.Reporting.Dom
 		{
 			get 
 			{                
-				if (IsGhostMode) return (string)GetProperty("Name");
-				else return _projectParameters.DomItem.GetPropertyNameLocalized((string)GetProperty("Name"));
+				if (IsGhostMode) return GetProperty("Name");
+				else return _projectParameters.DomItem.GetPropertyNameLocalized(GetProperty("Name"));
 			}
 		}
 
@@ -144,7 +144,7 @@ namespace evrilix.Reporting.Dom
 		{
 			get
 			{
-				return (string)GetProperty("IsVisible") == "True";
+				return GetProperty("IsVisible") == "True";
 			}
         }
     }

@@ -52,7 +52,7 @@ namespace evrilix.Reporting.Dom
 		/// </value>
 		public string UUID
         {
-            get { return (string)GetProperty("UUID"); }
+            get { return GetProperty("UUID"); }
 		}
 
 
@@ -64,7 +64,7 @@ namespace evrilix.Reporting.Dom
         /// </value>
 		public string FileName
         {
-            get { return (string)GetProperty("FileName"); }
+            get { return GetProperty("FileName"); }
 			set { SetProperty("FileName", value); }
 		}
 
@@ -77,7 +77,7 @@ namespace evrilix.Reporting.Dom
         /// </value>
 		public string Condition
 		{
-			get { return (string)GetProperty("Condition"); }
+			get { return GetProperty("Condition"); }
 			set { SetProperty("Condition", value); }
 		}
 
@@ -90,7 +90,7 @@ namespace evrilix.Reporting.Dom
         /// </value>
 		public string Description
 		{
-			get { return (string)GetProperty("Description"); }
+			get { return GetProperty("Description"); }
 			set { SetProperty("Description", value); }
 		}
 
