@@ -413,8 +413,7 @@ namespace evrilix.Reporting.DataProviders
                     break;
             }
             var aggregateExpression = string.Format("{0}({1})", function, args.Expression);
-            object result = _dataView.Table.Compute(aggregateExpression, args.Filter);
-            return result;
+            return _dataView.Table.Compute(aggregateExpression, args.Filter);
         }
 
         public bool SupportsNativeAggregateFunction(NativeAggregateFunction functionInstance)

@@ -49,8 +49,7 @@ namespace evrilix.Reporting.DataProviders
         public bool MoveNext()
         {
             _currentRecord++;
-            bool canMove = _iter.MoveNext();
-            return canMove;
+            return _iter.MoveNext();
         }
 
         public void Reset()

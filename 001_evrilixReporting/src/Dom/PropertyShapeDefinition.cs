@@ -41,8 +41,7 @@ namespace evrilix.Reporting.Dom
 		{
 			get
 			{
-				ForegroundShapes fAxis = new ForegroundShapes(GetObject("ForegroundShapes", true));
-				return fAxis;
+				return new ForegroundShapes(GetObject("ForegroundShapes", true));
 			}
 		}
 
@@ -54,8 +53,7 @@ namespace evrilix.Reporting.Dom
 		{
 			get
 			{
-				BackgroundShapes fAxis = new BackgroundShapes(GetObject("BackgroundShapes", true));
-				return fAxis;
+				return new BackgroundShapes(GetObject("BackgroundShapes", true));
 			}
 		}
 	}
