@@ -131,7 +131,7 @@ namespace evrilix.Reporting
         internal static int LlXGetParameter64(int hJob, int type, string ext, string name, StringBuilder sb, int len) =>
             With(hJob, j => ToBuffer(j.Strings.TryGetValue("X" + ext + "|" + name, out var v) ? v : "", sb, len));
         internal static int LlSetNotificationCallback64(int hJob, LlCallbackHandler cb) => With(hJob, j => { j.Callback = cb; return 0; });
-        internal static int LlGetVersion64(int cmd) => cmd == 1 ? 28 : 0;
+        internal static int LlGetVersion64(int cmd) => cmd == (int)LlVersion.Major ? 28 : 0;
         internal static int LlGetDebugSinkProxyCategory64(LogCategory category, IntPtr p, out object sink) { sink = null; return 0; }   // no engine debug sink
         internal static int LlGetErrortext64(int error, StringBuilder sb, int len) => ToBuffer(((LlError)error).ToString(), sb, len);
 
@@ -268,7 +268,7 @@ namespace evrilix.Reporting
             int rc = With(hJob, j =>
             {
                 int mode = flags & 0x3;   // LlDomFileMode: 0 open, 1 open or create, 2 create
-                if (mode == 2 || (mode == 1 && !File.Exists(file))) j.Project = NewProject(projectType);
+                if (mode == (int)Dom.LlDomFileMode.Create || (mode == (int)Dom.LlDomFileMode.OpenOrCreate && !File.Exists(file))) j.Project = NewProject(projectType);
                 else if (File.Exists(file)) { j.Project = ReadProject(file); opened = j; }
                 else return (int)LlError.LL_ERR_CFGNOTFOUND;
                 j.ProjectFile = file;

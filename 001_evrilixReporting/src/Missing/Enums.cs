@@ -37,7 +37,7 @@ namespace evrilix.Reporting
     public static class LlTextClipping { public const int CellBoundery = 1; }
 
     /// <summary>Return values of callbacks.</summary>
-    public static class LLCallers { public const int LL_WRN_BUFFER_TOO_SMALL = -44; }
+    public static class LLCallers { public const int LL_WRN_BUFFER_TOO_SMALL = (int)LlError.LL_ERR_BUFFERTOOSMALL; }
 }
 
 namespace evrilix.Reporting.Dom
