@@ -1,4 +1,4 @@
-' Stand-in for TALNOTIX.ServiceStarter.NET.exe, an outside program that can't be had here: the program that starts the service after the account is saved (Account.4.vb:523); it is not among the parts.
+' Stand-in for TALNOTIX.ServiceStarter.NET.exe, an outside program that can't be had here: the program that starts the service after the account is saved (Account.Methods.vb:523); it is not among the parts.
 ' It does not do that program's work; it records each start with its arguments as a line in
 ' outside-programs.log in the temp folder, so a run or a test sees that the start happened.
 Module Program

@@ -39,7 +39,7 @@ Public Class Tray
         Start(If(File.Exists("/usr/bin/python3"), "/usr/bin/python3", "python3"), """" & Path.Combine(repo, "stubs", "Gateway", "gateway.py") & """ " & port & " """ & Path.Combine(Work, "gw.json") & """")
         Maildir = Path.Combine(Work, "mail")
         Start(If(File.Exists("/usr/bin/python3"), "/usr/bin/python3", "python3"), "-m aiosmtpd -n -l 127.0.0.1:25 -c aiosmtpd.handlers.Mailbox """ & Maildir & """")
-        ' Account.4.vb:523 starts the service starter at its fixed Windows path (MONO_IOMAP=all).
+        ' Account.Methods.vb:523 starts the service starter at its fixed Windows path (MONO_IOMAP=all).
         Dim starter = "/Program Files (x86)/TaltaBex GmbH/TALNOTIX.Service.NET/TALNOTIX.ServiceStarter.NET.exe"
         If Not File.Exists(starter) Then
             Directory.CreateDirectory(Path.GetDirectoryName(starter))
