@@ -162,9 +162,9 @@ Public Class Dako
                     If cls_EMU.active_archiv_success_bool Then
                         If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, fi.Name)) Then
                             ' On a name clash the file gets a prefix built from the current
-                            ' short date and long time, with dots and colons stripped, plus a
-                            ' trailing "_". The exact text depends on the current culture.
-                            File.Move(fi.FullName, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & fi.Name & "_"))
+                            ' short date and long time, with dots and colons stripped, joined
+                            ' to the name by "_". The exact text depends on the current culture.
+                            File.Move(fi.FullName, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fi.Name))
                         Else
                             File.Move(fi.FullName, Path.Combine(cls_EMU.dir_archiv_success, fi.Name))
                         End If
@@ -208,8 +208,8 @@ Public Class Dako
 
                 puss_log_data(cls_EMU, "Der Auftrag mit der Nummer " & cls_exp.Dispoartikel & " im Fileverzeichnis erkannt.", dir_debug)
 
-                ' Field values go into the markup without XML escaping. A value containing
-                ' characters such as < or & produces text that doc.Load will not accept.
+                ' Field values go into the markup without XML escaping. Angle brackets are
+                ' stripped from the record, and every "&" becomes " und " below.
                 header = "<gpx><name>" & cls_exp.Dispoartikel & "</name><desc>TOUR</desc><author><name>TaltaBex GmbH</name><email>support@tracking-service.example</email><link>www.tracking-service.example</link></author><copyright>TaltaBex GmbH</copyright>" _
                     & "<rte><name>" & cls_exp.Dispoartikel & "</name><cmt>" _
                     & "===Neue Tour mit Nummer: " & cls_exp.Dispoartikel & Chr(10) & Chr(13) _
@@ -236,6 +236,9 @@ Public Class Dako
                 ' adds src, number and type before the single rtept, so the route point comes
                 ' last inside rte.
                 xmltext = header & footer & waypoint & finishtem
+                ' The post to the gateway is not URL-encoded, so an "&" is replaced, as in the
+                ' other emulations, instead of written as an entity.
+                xmltext = System.Text.RegularExpressions.Regex.Replace(xmltext, "&", " und ")
 
                 Dim result As Send = prf_Tour_Template_Send(xmltext, fi, cls_exp)
 
@@ -247,6 +250,7 @@ Public Class Dako
                     puss_log_data(cls_EMU, "Der Auftrag mit der Nummer " & cls_exp.Dispoartikel & " wurde erfolgreich ans Gateway gesendet.", dir_debug)
                 Else
                     puss_log_data(cls_EMU, "Der Auftrag mit der Nummer " & cls_exp.Dispoartikel & " konnte nicht ans Gateway gesendet werden. Grund: " & result.reason, dir_debug, True)
+                    Succeed = False
                 End If
 
                 Return xmltext
@@ -255,9 +259,8 @@ Public Class Dako
                 Succeed = False
                 Return Nothing
             Finally
-                ' Succeed turns False only when an exception was thrown. A gateway rejection
-                ' logged above still counts as success here, so the source file is archived or
-                ' removed rather than failed.
+                ' Succeed turns False when an exception was thrown or the gateway rejected the
+                ' job, so the source file is then failed rather than archived or removed.
                 If Not Succeed Then
                     If File.Exists(fi.FullName) Then
 
@@ -269,7 +272,11 @@ Public Class Dako
                     ' enabled, and the original is always deleted.
                     If File.Exists(fi.FullName) Then
                         If cls_EMU.active_archiv_success_bool Then
-                            FileCopy(fi.FullName, Path.Combine(cls_EMU.dir_archiv_success, fi.Name))
+                            If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, fi.Name)) Then
+                                FileCopy(fi.FullName, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fi.Name))
+                            Else
+                                FileCopy(fi.FullName, Path.Combine(cls_EMU.dir_archiv_success, fi.Name))
+                            End If
                         End If
                         Kill(fi.FullName)
                     End If
@@ -340,7 +347,7 @@ Public Class Dako
 
                 ' A record needs at least ten semicolon-separated fields. Fewer fields throw
                 ' IndexOutOfRangeException, which is passed to the caller.
-                Dim temp As String() = str.Split(";"c)
+                Dim temp As String() = str.Replace("<", "").Replace(">", "").Split(";"c)
 
                 With element
                     .Kundenname = temp(0)
@@ -354,8 +361,8 @@ Public Class Dako
                     .Dispoartikel = temp(8)
                     .Disponotiz = temp(9)
                     ' GPS_Device_ID is taken from field 10 only when the record has more than
-                    ' 11 fields. Otherwise it stays Nothing and deviceid is sent as Nothing.
-                    If temp.Length > 11 Then .GPS_Device_ID = temp(10)
+                    ' 10 fields. Otherwise it stays Nothing and deviceid is sent as Nothing.
+                    If temp.Length > 10 Then .GPS_Device_ID = temp(10)
                 End With
 
                 Return element
