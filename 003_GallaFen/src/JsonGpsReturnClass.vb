@@ -14,7 +14,8 @@ Public Class JsonGpsReturnClass
         Try
             Dim objekttyp As Type = objekt.GetType
             Dim ser As New DataContractJsonSerializer(objekttyp)
-            ' The bytes are taken in the system's default code page, not explicitly UTF-8.
+            ' The gateway reply was decoded with Encoding.Default (prsf_GetData), so the same
+            ' encoding gives back the bytes as the gateway sent them.
             stream1 = New MemoryStream(System.Text.Encoding.Default.GetBytes(jsonString))
             ' The untyped result is converted to T here, so a type mismatch also ends in the Catch
             ' and returns Nothing.
@@ -184,16 +185,16 @@ Public Class JsonGpsReturnClass
             ''' <summary>
             ''' Not filled by the initializer during deserialization, so the list can be Nothing.
             ''' </summary>
-            <DataMember> Public Property TimesheetDetail As New List(Of TimesheetDetail)
+            <DataMember(Name:="details")> Public Property TimesheetDetail As New List(Of TimesheetDetail)
         End Class
 
-        Public Class TimesheetDetail
+        <DataContract> Public Class TimesheetDetail
             '{"work":"14","drive":"2","rest":"847","pause":"0","date":"17.11.2023"}
-            Public Property Work As Integer
-            Public Property Drive As Integer
-            Public Property Rest As Integer
-            Public Property Pause As Integer
-            Public Property [Date] As String
+            <DataMember(Name:="work")> Public Property Work As Integer
+            <DataMember(Name:="drive")> Public Property Drive As Integer
+            <DataMember(Name:="rest")> Public Property Rest As Integer
+            <DataMember(Name:="pause")> Public Property Pause As Integer
+            <DataMember(Name:="date")> Public Property [Date] As String
 
         End Class
 
