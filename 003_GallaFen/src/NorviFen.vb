@@ -329,13 +329,14 @@ Public Class NorviFen
 
         Private Function prf_Deserialisieren(pfad As String, objekt As Object) As Object
 
+            Dim fs As FileStream = Nothing
             Try
                 'sauberes Deserialiseren
                 Dim typObjekt As Type = objekt.GetType()
 
                 Dim serializerCfg As XmlSerializer = New XmlSerializer(typObjekt)
 
-                Dim fs As FileStream = New FileStream(pfad, FileMode.Open)
+                fs = New FileStream(pfad, FileMode.Open)
 
                 Dim reader As XmlReader = XmlReader.Create(fs)
 
@@ -379,6 +380,7 @@ Public Class NorviFen
             Catch ex As Exception
                 ' Any read or parse failure yields Nothing. The callers dereference cls_root
                 ' inside their Try blocks, so the file then goes through their failure handling.
+                If fs IsNot Nothing Then fs.Close()
                 Return Nothing
             End Try
 
@@ -404,9 +406,9 @@ Public Class NorviFen
 
                 Dim change = sb.ToString
 
-                ' This turns the class-named root element back into "mtp-com". Like the read side,
-                ' it replaces every occurrence in the text.
-                change = change.Replace("root", "mtp-com")
+                ' This turns the class-named root element back into "mtp-com". Only the opening
+                ' and closing tags of the element are replaced.
+                change = change.Replace("<root", "<mtp-com").Replace("</root>", "</mtp-com>")
                 ' Serialising into a StringWriter always declares utf-16. StreamWriter writes
                 ' UTF-8 by default, so the declaration is rewritten to match the bytes on disk.
                 change = change.Replace("utf-16", "utf-8")
@@ -447,13 +449,19 @@ Public Class NorviFen
 
                     Dim newXMLDoc As XmlDocument = New XmlDocument
 
-                    newXMLDoc.Load(fileInfos.FullName)
+                    Try
+                        newXMLDoc.Load(fileInfos.FullName)
+                    Catch ex As Exception
+                        GlobalFunctions.puss_log_data(user, ex, dir_debug)
+                        GlobalFunctions.puss_fail_file(fileInfos, user, cls_EMU)
+                        Continue For
+                    End Try
 
                     Dim newNode As XmlNode = newXMLDoc.DocumentElement
 
                     ' A file that contains neither a message nor a shipment is left in the folder
-                    ' and read again on every pass. A file that fails to load ends the whole pass
-                    ' through the outer Catch, and the remaining files wait for the next pass.
+                    ' and read again on every pass. A file that fails to load is handed to
+                    ' puss_fail_file, and the pass goes on with the next file.
                     If newNode.SelectSingleNode("/mtp-com/message") IsNot Nothing Then
                         prf_message_to_device(fileInfos.FullName)
                     ElseIf newNode.SelectSingleNode("/mtp-com/shipment") IsNot Nothing Then
@@ -702,9 +710,11 @@ Public Class NorviFen
                             GlobalFunctions.puss_log_data(cls_EMU, "Nachricht vom Gerät (" + _device + " / " + cls_Import.cls_root.sender + ") empfangen.", dir_debug, False)
 
                             ' The file name uses the device id and the timestamp to the second.
-                            ' Two messages from one device in the same second share a name, and
-                            ' StreamWriter overwrites the earlier file.
-                            prs_Serialisieren(System.IO.Path.Combine(cls_EMU.dir_to_emu, "Freitext_" + _device + "_" + cls_Import.cls_root.sent + ".xml"), cls_Import.cls_root)
+                            ' If that name is already taken, the message id is appended so the
+                            ' earlier file is kept.
+                            Dim zielPfad As String = System.IO.Path.Combine(cls_EMU.dir_to_emu, "Freitext_" + _device + "_" + cls_Import.cls_root.sent + ".xml")
+                            If System.IO.File.Exists(zielPfad) Then zielPfad = System.IO.Path.Combine(cls_EMU.dir_to_emu, "Freitext_" + _device + "_" + cls_Import.cls_root.sent + "_" + message_id + ".xml")
+                            prs_Serialisieren(zielPfad, cls_Import.cls_root)
 
                             ' The message is marked read only after its file is written. If the
                             ' write throws, the message stays unread and is fetched again.
@@ -773,7 +783,7 @@ Public Class NorviFen
 
                         ' rte starts as Nothing, and VB concatenation treats Nothing as "".
                         rte += "<rtept>" +
-                                   "<description>" + .company + " / " + .street + " " + .postcode + " " + .town + "</description>" +
+                                   "<description>" + prf_Xml_Text(.company) + " / " + prf_Xml_Text(.street) + " " + prf_Xml_Text(.postcode) + " " + prf_Xml_Text(.town) + "</description>" +
                                    "<extensions>"
                         ' A shipment type of 128 or more marks every route point as "via".
                         ' Example: "130" adds the tag, "5" does not. A missing or non-numeric type
@@ -783,14 +793,14 @@ Public Class NorviFen
                         End If
 
                         rte += "<TourID>" + cls_Export.cls_root.shipment(0).mc + "</TourID>" +
-                               "<StationID>" + .nr + "</StationID>" +
+                               "<StationID>" + prf_Xml_Text(.nr) + "</StationID>" +
                                "<DeviceID>" + NorviFen_DeviceID + "</DeviceID>" +
-                               "<Typ>" + .type + "</Typ>" +
-                               "<Nummer>" + .nr + "</Nummer>" +
-                               "<code>" + .postcode + "</code>" +
-                               "<street>" + .street + "</street>" +
-                               "<city>" + .town + "</city>" +
-                               "<country>" + GlobalFunctions.pusf_check_country(.country) + "</country>" +
+                               "<Typ>" + prf_Xml_Text(.type) + "</Typ>" +
+                               "<Nummer>" + prf_Xml_Text(.nr) + "</Nummer>" +
+                               "<code>" + prf_Xml_Text(.postcode) + "</code>" +
+                               "<street>" + prf_Xml_Text(.street) + "</street>" +
+                               "<city>" + prf_Xml_Text(.town) + "</city>" +
+                               "<country>" + prf_Xml_Text(GlobalFunctions.pusf_check_country(.country)) + "</country>" +
                                "</extensions>" +
                                "</rtept>"
 
@@ -819,21 +829,21 @@ Public Class NorviFen
                             "</gpx>"
                 Dim sData As String = gpxHeader + rte + extension1
 
-                ' The station values above are inserted without escaping. Every "&" becomes " und
-                ' " so that the text can be parsed as XML in prf_Tour_Send. Any other markup
-                ' character makes that parse throw.
+                ' Station values with "<" or ">" are put into CDATA by prf_Xml_Text. Every "&"
+                ' becomes " und " so that the text can be parsed as XML in prf_Tour_Send.
                 sData = System.Text.RegularExpressions.Regex.Replace(sData, "&", " und ")
 
                 Dim res As Send = prf_Tour_Send(sData)
 
-                ' erfolgreich is already True, so a rejected tour is archived and deleted like an
-                ' accepted one. Only an exception routes the file to puss_fail_file. That includes
-                ' prf_Tour_Send returning Nothing, because res.return then throws.
+                ' A rejected tour routes the file to puss_fail_file, as does an exception. That
+                ' includes prf_Tour_Send returning Nothing, because res.return then throws.
                 If res.return = -1 Then
                     erfolgreich = True
+                Else
+                    erfolgreich = False
                 End If
 
-                Return True
+                Return erfolgreich
 
             Catch ex As Exception
                 GlobalFunctions.puss_log_data(user, ex, dir_debug)
@@ -908,6 +918,13 @@ Public Class NorviFen
                 GlobalFunctions.puss_log_data(user, ex, dir_debug)
                 Return Nothing
             End Try
+        End Function
+
+        Private Function prf_Xml_Text(value As String) As String
+            ' An entity such as "&lt;" would put an "&" into the form body, which prsf_GetData
+            ' sends without URL encoding, so such a value goes into a CDATA section instead.
+            If value Is Nothing OrElse value.IndexOfAny("<>".ToCharArray) = -1 Then Return value
+            Return "<![CDATA[" + value + "]]>"
         End Function
 
 
@@ -1054,7 +1071,7 @@ Public Class NorviFen
                         Else
                             postcode = ctr(0)
                         End If
-                        town = strus(3)
+                        town = strus(4)
                     Else
                         ' Split always returns at least one element, so this condition is always
                         ' true and company is always set.
