@@ -439,9 +439,9 @@ Public Class PTV
 
             Catch ex As Exception
 
-                ' Any error ends the parse and is only logged here. The caller therefore still
-                ' builds and sends a tour from whatever was read so far.
+                ' Any error ends the parse, is logged here and is passed on to the caller.
                 GlobalFunctions.puss_log_data(cls_EMU, ex, dir_debug)
+                Throw
 
             End Try
         End Sub
@@ -551,9 +551,9 @@ Public Class PTV
 
         '---- Neue Tourvorlage ins xml abfüllen....    ----
         Public Sub prs_Tour_XML_Template_Create(ByVal _pfad As String, Optional ByVal _fileinfos As FileInfo = Nothing)
-            ' erfolg turns False only when this method throws, which includes a Nothing result
-            ' from the send. A reply other than -1, or a parse error swallowed inside
-            ' prs_Load_BCR, still counts as success here.
+            ' erfolg turns False when this method throws, which includes a Nothing result
+            ' from the send or a parse error from prs_Load_BCR, and when the reply is other
+            ' than -1.
             Dim erfolg As Boolean = True 'Variable um zu sehen ob bei der Verarbeitung alles geklappt hat (kein Fehler). Wenn ja, folgt Verschieben des Files
 
             Try
@@ -581,14 +581,14 @@ Public Class PTV
 
                 Dim meineTourNr As String = cls_Export.RouteID
 
-                ' The cmt text ends with LF followed by CR.
+                ' The cmt text ends with CR followed by LF.
                 strgpx = "<gpx>" +
                        "<name>" & cls_Export.Routename & "</name>" +
                        "<desc>TOUR</desc>" +
                        "<author><name>TaltaBex GmbH</name><email>support@gateway.example</email><link>www.gateway.example</link></author>" +
                        "<copyright>TaltaBex GmbH</copyright>" +
                        "<rte><name>" & cls_Export.Routename & "</name>" +
-                       "<cmt>" & "===Neue Tour mit Nummer: " & meineTourNr & vbLf & vbCr
+                       "<cmt>" & "===Neue Tour mit Nummer: " & meineTourNr & vbCrLf
 
 
                 strTourCaption = "</cmt>" +
@@ -644,6 +644,7 @@ Public Class PTV
                     GlobalFunctions.puss_log_data(cls_EMU, "Die Tour wurde erfolgreich ans Gateway gesendet.", dir_debug)
                 Else
                     GlobalFunctions.puss_log_data(cls_EMU, "Die Tour konnte nicht ans Gateway gesendet werden. Grund: " & sendBCR.reason, dir_debug, True)
+                    erfolg = False
                 End If
 
             Catch ex As Exception
@@ -1147,16 +1148,16 @@ Public Class PTV
                     dblTemp = dblTemp / 0.6
 
 
-                    ' A result below 100 gets one leading zero to keep three digits, e.g.
-                    ' "030" / 0.6 = 50 becomes "050".
+                    ' A result below 100 gets one leading zero and below 10 a second one to
+                    ' keep three digits, e.g. "030" / 0.6 = 50 becomes "050".
                     If dblTemp < 100 Then sReturn = sReturn + "0"
-                    ' Under a comma-decimal culture a fractional result keeps all its digits,
-                    ' with the comma removed, e.g. 716,666… is appended as 716666….
-                    sReturn = sReturn + Replace(dblTemp.ToString, ",", "")
-                    ' This string-to-Double conversion uses the current culture, so the dot is
-                    ' swapped for a comma first. It reads the intended value only where the
-                    ' comma is the decimal separator.
-                    wertY = sReturn.Replace(".", ",")
+                    If dblTemp < 10 Then sReturn = sReturn + "0"
+                    ' A fractional result keeps all its digits, with the decimal separator
+                    ' removed, e.g. 716.666… is appended as 716666….
+                    sReturn = sReturn + Replace(dblTemp.ToString(Globalization.CultureInfo.InvariantCulture), ".", "")
+                    ' This string-to-Double conversion uses the invariant culture, so the dot
+                    ' is read as the decimal separator whatever the current culture is.
+                    wertY = Double.Parse(sReturn, Globalization.CultureInfo.InvariantCulture)
                     wertY = wertY * 1000000
                     wertY = Fix(wertY)
                     wertY = wertY / 1000000
@@ -1184,13 +1185,14 @@ Public Class PTV
             'x,y ist Längen- Breitenangabe
 #End Region
             ''' <summary>
-            ''' Turns a Mercator easting in metres into degrees times 100000. The implicit Long
-            ''' conversion rounds it to a whole number. Example: 1000000 m gives 1000000 *
-            ''' 57.29578 / 6371000 = 8.99322 degrees, returned as 899322.
+            ''' Turns a Mercator easting in metres into degrees, then packs it as degrees,
+            ''' two minute digits and three digits of tenths of seconds, as XBerechnen reads
+            ''' it. Example: 1000000 m gives 8.99322 degrees, returned as 859356.
             ''' </summary>
             Private Function mercator2geodmsX(ByVal Wert As Double) As Long
 
-                Return Wert * rho() / ER * 100000
+                Dim zehntelSek As Long = CLng(Wert * rho() / ER * 36000)
+                Return (zehntelSek \ 36000) * 100000 + ((zehntelSek Mod 36000) \ 600) * 1000 + (zehntelSek Mod 600)
             End Function
 
             ''' <summary>
