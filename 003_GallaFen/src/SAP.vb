@@ -283,7 +283,7 @@ Public Class SAP
                     Next
                     If Not saps(0) = vbLf Then
                         'Daten entspechend MDSD1 aufteilen
-                        Dim saps_split As String() = saps(0).Split("|")
+                        Dim saps_split As String() = saps(0).Replace("<", "").Replace(">", "").Split("|")
                         With cls_Export
                             .Nachlieferauftragsnummer = saps_split(0)
                             .Positionsnummer = saps_split(1)
@@ -309,16 +309,19 @@ Public Class SAP
                     Dim fi As New FileInfo(path)
                     prs_Tour_XML_Template_Create(fi)
                 End If
+            Catch ex As IndexOutOfRangeException
+                puss_log_data(cls_EMU, ex, dir_debug)
+                If File.Exists(path) Then puss_fail_file(New FileInfo(path), user, cls_EMU)
             Catch ex As Exception
                 puss_log_data(cls_EMU, ex, dir_debug)
             End Try
         End Sub
 
         ''' <summary>
-        ''' Builds the GPX route text by plain string joining. Field values go in unescaped, so
-        ''' a value containing markup characters makes the document fail to load in
-        ''' prf_Tour_Template_Send. That ends in the exception path here, and the file is passed
-        ''' to puss_fail_file.
+        ''' Builds the GPX route text by plain string joining. Field values go in unescaped:
+        ''' ps_Add_Files has replaced "&" in the file and pus_read_data strips angle brackets. A
+        ''' document that still fails to load in prf_Tour_Template_Send ends in the exception path
+        ''' here, and the file is passed to puss_fail_file.
         ''' </summary>
         Private Function prs_Tour_XML_Template_Create(fi As FileInfo) As String
             Dim gpsOK As Boolean = True
@@ -360,6 +363,7 @@ Public Class SAP
                     puss_log_data(cls_EMU, "Der Auftrag mit der Nummer " & cls_Export.Nachlieferauftragsnummer & " wurde erfolgreich ans Gateway gesendet.", dir_debug, False)
                 Else
                     puss_log_data(cls_EMU, "Der Auftrag mit der Nummer " & cls_Export.Nachlieferauftragsnummer & " konnte nicht ans Gateway gesendet werden. Grund: " & senden.reason, dir_debug, True)
+                    gpsOK = False
                 End If
                 Return xmlTemplate
             Catch ex As Exception
@@ -367,9 +371,8 @@ Public Class SAP
                 gpsOK = False
                 Return Nothing
             Finally
-                ' This block runs after either Return above. Only an exception clears gpsOK,
-                ' so a send the gateway rejects is logged but the file is still archived and
-                ' deleted like a success.
+                ' This block runs after either Return above. An exception or a send the
+                ' gateway rejects clears gpsOK, so such a file is passed to puss_fail_file.
                 If gpsOK = False Then
                     If File.Exists(fi.FullName) Then
                         Dim fi2 As New IO.FileInfo(fi.FullName)
