@@ -374,6 +374,7 @@ Public Class TachoPlus
                 Dim content As String = Nothing
                 Dim lst As New List(Of JSON_Return_Filelist)
                 Dim lst_local As New List(Of Import)
+                Dim lst_read As New List(Of String)
 
                 ' The list is parsed only when the response contains both "[" and "{". An empty
                 ' list or a plain-text reply leaves lst empty, so nothing is marked read and
@@ -412,9 +413,9 @@ Public Class TachoPlus
 
                             lst_local.Add(tcp_imp)
 
-                            ' Each entry is marked read inside the loop. The CSV files are written
-                            ' only after the whole listing has been walked.
-                            prs_set_message_read(json.id)
+                            ' Each entry is marked read only after the CSV files have been written,
+                            ' once the whole listing has been walked.
+                            lst_read.Add(json.id)
 
                         ElseIf pusf_check_regex_on_string("nfc_.*.txt.user_raw", json.filename) Then
                             Dim tcp_imp As New Import
@@ -431,7 +432,7 @@ Public Class TachoPlus
 
                             lst_local.Add(tcp_imp)
 
-                            prs_set_message_read(json.id)
+                            lst_read.Add(json.id)
                         End If
 
                     Next
@@ -439,6 +440,10 @@ Public Class TachoPlus
                     ' Also called with an empty list when no entry matched a pattern. It then
                     ' writes nothing.
                     prs_save_file(lst_local)
+
+                    For Each fileid In lst_read
+                        prs_set_message_read(fileid)
+                    Next
 
                 End If
 
@@ -452,9 +457,8 @@ Public Class TachoPlus
             Try
                 For Each tach In lst
 
-                    ' The path here is the bare file name, so it resolves against the process
-                    ' working directory, not dir_to_emu.
-                    Dim createdFile = File.Create(tach.Filename)
+                    ' The path here is combined with dir_to_emu.
+                    Dim createdFile = File.Create(Path.Combine(cls_EMU.dir_to_emu, tach.Filename))
                     createdFile.Dispose()
 
                     ' Append is False, so an existing file with the same name in dir_to_emu is
