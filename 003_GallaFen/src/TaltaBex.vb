@@ -196,15 +196,22 @@ Public Class TaltaBex
                                                     Else
                                                         Call prs_write_to_eventlist("Die Emulationsverzeichnisse konnten nicht geladen werden. (" & emulation.name & ")")
                                                         Call prs_service_stop()
+                                                        Return False
                                                     End If
+                                                Else
+                                                    Call prs_write_to_eventlist("Die FMS-Statusliste konnte nicht geladen werden. (" & emulation.name & ")")
+                                                    Call prs_service_stop()
+                                                    Return False
                                                 End If
                                             Else
                                                 Call prs_write_to_eventlist("Die Übersetzungsliste (Einheiten) konnten nicht geladen werden. (" & emulation.name & ")")
                                                 Call prs_service_stop()
+                                                Return False
                                             End If
                                         Else
                                             Call prs_write_to_eventlist("Die Einstellungen für die individuelle Emulation konnten nicht geladen werden.")
                                             Call prs_service_stop()
+                                            Return False
                                         End If
                                     Else
                                         Call prs_write_to_eventlist("Die Tourliste konnte nicht geladen werden. (" & emulation.name & ")")
@@ -366,8 +373,8 @@ Public Class TaltaBex
         Try
             Call prs_write_to_eventlog(True)
             RaiseEvent service_stop()
-            sc_Service.Stop()
-            sc_Monitor.Stop()
+            If Not sc_Service Is Nothing Then sc_Service.Stop()
+            If Not sc_Monitor Is Nothing Then sc_Monitor.Stop()
         Catch ex As Exception
             Call puss_log_data(User, ex, debug_path)
         End Try
