@@ -184,7 +184,14 @@ Public Class TelematikLite
                     ' it is sent.
                     Thread.Sleep(delayTime)
 
-                    Call prs_send_file(fi)
+                    Try
+                        Call prs_send_file(fi)
+                    Catch ex As Exception
+                        Call puss_log_data(cls_EMU, ex, dir_debug)
+                        If File.Exists(fi.FullName) Then
+                            Call puss_fail_file(New FileInfo(fi.FullName), user, cls_EMU)
+                        End If
+                    End Try
 
                 Next
 
@@ -285,6 +292,10 @@ Public Class TelematikLite
                 extension_head = "</rte><extensions><TourID>" & cls_exp.Dispoartikel & "</TourID></extensions></gpx>"
 
                 xml = head_1 & head_2 & rte & extension_head
+                ' Field values go into the markup unescaped, and the post to the gateway is not
+                ' URL-encoded, so every "&" becomes " und ", as in the other emulations. Angle
+                ' brackets were stripped when the file was read.
+                xml = System.Text.RegularExpressions.Regex.Replace(xml, "&", " und ")
 
                 'send stream
                 Dim ret_send As Send
@@ -297,6 +308,7 @@ Public Class TelematikLite
                     Call puss_log_data(cls_EMU, "Der Auftrag mit der Nummer " & cls_exp.Dispoartikel & " wurde erfolgreich ans Gateway gesendet.", dir_debug, False)
                 Else
                     Call puss_log_data(cls_EMU, "Der Auftrag mit der Nummer " & cls_exp.Dispoartikel & " konnte nicht ans Gateway gesendet werden. Grund: " & ret_send.reason, dir_debug, True)
+                    truth = False
                 End If
 
                 Return xml
@@ -310,9 +322,8 @@ Public Class TelematikLite
 
             Finally
 
-                ' truth is only False when an exception occurs here. A gateway reply other than -1
-                ' is logged but still takes the success branch, so the file is archived (if
-                ' enabled) and deleted.
+                ' truth is False when an exception occurs here or the gateway reply is not -1, so
+                ' the file is then moved to the error folder.
                 If truth = False Then
 
                     If File.Exists(fi.FullName) Then
@@ -446,9 +457,8 @@ Public Class TelematikLite
                 ary_FromString = str.Split(";"c)
 
                 ' Fewer than 10 fields makes the indexing throw. The exception rises through
-                ' prs_send_file into prs_add_Files, which logs it and ends the current pass. If it
-                ' is the first line, the file is left untouched and is read again on the next
-                ' pass.
+                ' prs_send_file into prs_add_Files, which logs it, moves the file to the error
+                ' folder if it still exists and goes on with the next file.
                 With cls_Temp
                     .Kundenname = ary_FromString(0)
                     .Kundenstrasse = ary_FromString(1)
@@ -466,7 +476,7 @@ Public Class TelematikLite
                     .Disponotiz = ary_FromString(9)
 
                     ' device id, wenn vorhanden
-                    If ary_FromString.Length > 11 Then
+                    If ary_FromString.Length > 10 Then
                         .GPS_Device_ID = ary_FromString(10)
                     End If
 
