@@ -217,10 +217,15 @@ Public Class cls_Transporeon
 
 
                 Dim datasetXMLQuery As New System.Xml.XmlDocument
-                ' A file that is not loadable XML throws here and ends this whole pass through the
-                ' catch below. Later files wait for the next pass, and this file stays where it
-                ' is.
-                datasetXMLQuery.Load(_fileinfo.FullName)
+                ' A file that is not loadable XML is logged and set aside here, and the pass goes
+                ' on with the next file.
+                Try
+                    datasetXMLQuery.Load(_fileinfo.FullName)
+                Catch ex As Exception
+                    puss_log_data(cls_EMU, ex, dir_debug)
+                    puss_fail_file(_fileinfo, user, cls_EMU)
+                    Continue For
+                End Try
                 datasetXMLQuery = pusf_ChangeXmlEncoding(datasetXMLQuery, "utf-8")
                 Dim root As System.Xml.XmlNode = datasetXMLQuery.DocumentElement
                 ' Only documents with a tour under the tisys root are handled. Other files are
@@ -305,7 +310,7 @@ Public Class cls_Transporeon
                 ' stamped to the second, one file per processed tour.
                 pusf_default_Serialisieren(IO.Path.Combine(user.dir_debug, "Debug_Tour_Create_" & Date.Now.ToString("dd_MM_yy_HH_mm_ss") & ".xml"), Me)
             End If
-            Return True
+            Return Result
         Catch ex As Exception
             puss_log_data(cls_EMU, ex, dir_debug)
             Result = False
