@@ -151,7 +151,10 @@ Imports System.Threading
                 Next
 
             Catch ex As Exception
-                Throw ex
+                puss_log_data(Me.cls_EMU, ex, Me.dir_debug)
+                If System.IO.File.Exists(fi.FullName) Then
+                    puss_fail_file(New FileInfo(fi.FullName), Me.user, Me.cls_EMU)
+                End If
             End Try
 
         End Sub
@@ -184,6 +187,9 @@ Imports System.Threading
                 Message_XML_txt_end = "</rte><extensions><TourID>" & cls_exp.Dispoartikel & "</TourID></extensions></gpx>"
 
                 Message_XML_txt = Message_XML_txt_start & Message_XML_txt_cmt & Message_XML_txt_rtept & Message_XML_txt_end
+                ' The post to the gateway is not URL-encoded, so every "&" becomes " und ", as in
+                ' the other emulations, instead of an entity.
+                Message_XML_txt = System.Text.RegularExpressions.Regex.Replace(Message_XML_txt, "&", " und ")
 
                 Dim cls_send As Send = prf_Tour_Template_Send(Message_XML_txt, fi, cls_exp)
                 ' A return value of -1 is what the gateway sends for a saved job. If
@@ -193,6 +199,7 @@ Imports System.Threading
                     puss_log_data(Me.cls_EMU, "Der Auftrag mit der Nummer " + cls_exp.Dispoartikel + " wurde erfolgreich ans Gateway gesendet.", Me.dir_debug, False)
                 Else
                     puss_log_data(Me.cls_EMU, "Der Auftrag mit der Nummer " + cls_exp.Dispoartikel + " konnte nicht ans Gateway gesendet werden. Grund: " + cls_send.reason, Me.dir_debug, True)
+                    blnSuccess = False
                 End If
 
                 Return Message_XML_txt
@@ -283,8 +290,8 @@ Imports System.Threading
                 Dim export As New Export
                 ' The columns have a fixed order because the file has no header: 0-3 customer, 4-7
                 ' site, 8 order number, 9 note, 10 device id. A line with fewer than 10 fields
-                ' throws IndexOutOfRangeException. That exception reaches prs_add_Files and stops
-                ' the remaining files of the directory.
+                ' throws IndexOutOfRangeException. That exception is caught in prs_send_file,
+                ' which moves the file to the error folder.
                 Dim zeile As String() = str.Split(";")
                 With export
                     .Kundenname = zeile(0)
@@ -300,7 +307,7 @@ Imports System.Threading
                     .Dispoartikel = zeile(8)
                     .Disponotiz = zeile(9)
 
-                    If zeile.Length > 11 Then
+                    If zeile.Length > 10 Then
                         .GPS_Device_ID = zeile(10)
                     End If
                 End With
@@ -341,10 +348,11 @@ Imports System.Threading
             ' exception anywhere in a pass is logged, the rest of that pass is skipped, and the
             ' next pass starts after the interval.
             Do
+                Dim client As PositionsServiceClient = Nothing
                 Try
                     ' "ssl" is the name of the WCF endpoint configuration in the application
                     ' config. A new client is built on every pass.
-                    Dim client As New PositionsServiceClient("ssl")
+                    client = New PositionsServiceClient("ssl")
                     Dim soapAuth As New Credentials
                     ' The partner login reuses the FTP_* settings of the emulation config, and
                     ' FTP_Server doubles as the client and customer name.
@@ -419,6 +427,14 @@ Imports System.Threading
                 Catch ex As Exception
                     puss_log_data(Me.cls_EMU, ex, Me.dir_debug)
 
+                Finally
+                    If Not client Is Nothing Then
+                        Try
+                            client.Close()
+                        Catch
+                            client.Abort()
+                        End Try
+                    End If
                 End Try
                 ' Positionwatcher_interval is in milliseconds, since Thread.Sleep takes
                 ' milliseconds.
