@@ -348,10 +348,10 @@ Public Class Individual
                         ' is only stored on the gateway ("save").
                         If Not gpx.extensions.DeviceID Is Nothing Then
                             prs_send_gpx_package(gpx, user.url_www, "tour", "send")
-                            GlobalFunctions.puss_log_data(cls_EMU, "Auftrag mit der Nummer(" & gpx.name & ") an das Gerät " & gpx.extensions.DeviceID & " gesendet.", dir_debug, False)
+                            GlobalFunctions.puss_log_data(cls_EMU, "Auftrag mit der Nummer(" & gpx.rte.name & ") an das Gerät " & gpx.extensions.DeviceID & " gesendet.", dir_debug, False)
                         Else
                             prs_send_gpx_package(gpx, user.url_www, "tour", "save")
-                            GlobalFunctions.puss_log_data(cls_EMU, "Auftrag mit der Nummer(" & gpx.name & ") an das Gateway gesendet.", dir_debug, False)
+                            GlobalFunctions.puss_log_data(cls_EMU, "Auftrag mit der Nummer(" & gpx.rte.name & ") an das Gateway gesendet.", dir_debug, False)
                         End If
 
                     Next
