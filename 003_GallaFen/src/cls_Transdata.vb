@@ -152,7 +152,7 @@ Imports Newtonsoft.Json
 
                         With cls_Import.cls_data.message
                             .vehicleExternalId = _appliance
-                            .messageTime = time.ToString(dateFormat)
+                            .messageTime = time.ToUniversalTime().ToString(dateFormat)
                             .trackingdata.item.messageTime = date_string
                             .trackingdata.item.latitude = kmlist_return.lat
                             .trackingdata.item.longitude = kmlist_return.lon
@@ -164,9 +164,11 @@ Imports Newtonsoft.Json
 
                         puss_log_data(cls_EMU, "Nachricht vom Gerät (" & _appliance & " / " & cls_Import.cls_data.message.vehicleExternalId & ") empfangen.", dir_debug, False)
 
-                        ' The file name has one-second resolution. Two messages saved within the
-                        ' same second get the same name.
-                        pusf_default_Serialisieren(Path.Combine(cls_EMU.dir_to_emu, "Textmessage_" & Date.Now.ToString("dd_MM_yy_HH_mm_ss") & ".xml"), cls_Import.cls_data)
+                        ' The file name has one-second resolution. If that name is already
+                        ' taken, the message id is appended so the earlier file is kept.
+                        Dim zielPfad As String = Path.Combine(cls_EMU.dir_to_emu, "Textmessage_" & Date.Now.ToString("dd_MM_yy_HH_mm_ss") & ".xml")
+                        If File.Exists(zielPfad) Then zielPfad = Path.Combine(cls_EMU.dir_to_emu, Path.GetFileNameWithoutExtension(zielPfad) & "_" & Message.messageid & ".xml")
+                        pusf_default_Serialisieren(zielPfad, cls_Import.cls_data)
 
                         ' The message is marked read only after its file is written. If saving
                         ' throws, it stays unread and is fetched again on the next poll, since
@@ -341,14 +343,18 @@ Imports Newtonsoft.Json
                     ' The wait runs before every file, so a pass over n files takes at least n ×
                     ' waitingTime milliseconds.
                     Threading.Thread.Sleep(user.waitingTime)
-                    Dim fi As New IO.FileInfo(File.Key)
-                    Dim doc As New Xml.XmlDocument
-                    doc.Load(fi.FullName)
-                    doc = pusf_ChangeXmlEncoding(doc, "utf-8")
-                    Dim root = doc.DocumentElement
-                    ' Only files with a /data/textmessage node are sent. Other files stay in the
-                    ' folder and are loaded again on every pass.
-                    If root.SelectSingleNode("/data/textmessage") IsNot Nothing Then prf_message_to_device(fi.FullName)
+                    Try
+                        Dim fi As New IO.FileInfo(File.Key)
+                        Dim doc As New Xml.XmlDocument
+                        doc.Load(fi.FullName)
+                        doc = pusf_ChangeXmlEncoding(doc, "utf-8")
+                        Dim root = doc.DocumentElement
+                        ' Only files with a /data/textmessage node are sent. Other files stay in the
+                        ' folder and are loaded again on every pass.
+                        If root.SelectSingleNode("/data/textmessage") IsNot Nothing Then prf_message_to_device(fi.FullName)
+                    Catch ex As Exception
+                        puss_log_data(cls_EMU, ex, dir_debug)
+                    End Try
 
                 Next
 
@@ -409,6 +415,7 @@ Imports Newtonsoft.Json
                     puss_log_data(cls_EMU, "Die Nachricht mit der Nummer " & cls_Export.cls_data.registrationNo & " wurde erfolgreich versendet.", dir_debug, False)
                 Else
                     puss_log_data(cls_EMU, "Die Nachricht mit der Nummer " & cls_Export.cls_data.registrationNo & " konnte nicht versendet werden. Grund: " & kmlist_send.reason, dir_debug, False)
+                    isdone = False
                 End If
 
                 Return kmlist_send
