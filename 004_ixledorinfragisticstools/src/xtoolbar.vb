@@ -58,12 +58,12 @@ Public Class toolbar
                                                     ' image.
                                                     If objTool.Image_large IsNot Nothing Then
                                                         Using ms As New MemoryStream(objTool.Image_large)
-                                                            objTool_ButtonTool.SharedProps.AppearancesLarge.Appearance.Image = System.Drawing.Image.FromStream(ms)
+                                                            objTool_ButtonTool.SharedProps.AppearancesLarge.Appearance.Image = New System.Drawing.Bitmap(System.Drawing.Image.FromStream(ms))
                                                         End Using
                                                     End If
                                                     If objTool.Image_small IsNot Nothing Then
                                                         Using ms As New MemoryStream(objTool.Image_small)
-                                                            objTool_ButtonTool.SharedProps.AppearancesSmall.Appearance.Image = System.Drawing.Image.FromStream(ms)
+                                                            objTool_ButtonTool.SharedProps.AppearancesSmall.Appearance.Image = New System.Drawing.Bitmap(System.Drawing.Image.FromStream(ms))
                                                         End Using
                                                     End If
                                                     ' Any Size other than 0 or 1 leaves
