@@ -8,6 +8,8 @@ Public Class Start
     ''' </summary>
     Public Shared psv_error As Integer = 0
     Private _devicelist_open As Boolean = False
+    ' Number of watched error directories that currently hold files.
+    Private _error_dirs As Integer = 0
     Private WithEvents cls_taltabex As New GallaFen.TaltaBex
     ''' <summary>
     ''' Writes EmulationTypeList to the user's config directory and passes any failure on to the
@@ -40,21 +42,42 @@ Public Class Start
         ' Any error in the loop, such as a missing directory, skips that statement and the loop
         ' keeps going.
         On Error Resume Next
+        ' The two icons are made once per thread. The threads set the one tray icon in turn: under
+        ' Mono two threads setting it at once free its bitmap twice.
+        Dim ico_normal As Icon = prf_Bitmap_To_Icon(My.Resources.TALNOTIX1)
+        Dim ico_flash As Icon = My.Resources.TALNOTIX2
+        Dim has_files As Boolean = False
         While True
             If My.Computer.FileSystem.GetFiles(_path).Count = 0 Then
-                psv_error = 0
-                nfi_TALNOTIX.Icon = prf_Bitmap_To_Icon(My.Resources.TALNOTIX1)
+                If has_files Then
+                    has_files = False
+                    System.Threading.Interlocked.Decrement(_error_dirs)
+                End If
+                If _error_dirs = 0 Then
+                    psv_error = 0
+                    SyncLock nfi_TALNOTIX
+                        nfi_TALNOTIX.Icon = ico_normal
+                    End SyncLock
+                End If
                 System.Threading.Thread.Sleep(1000)
             Else
+                If Not has_files Then
+                    has_files = True
+                    System.Threading.Interlocked.Increment(_error_dirs)
+                End If
                 ' This only moves 0 to 1, so while files remain a 2 stays a 2 and hovering does
-                ' not repeat the balloon. An empty directory resets the state to 0, so new files
-                ' trigger the hover balloon again.
+                ' not repeat the balloon. Once every watched directory is empty, the state is reset
+                ' to 0, so new files trigger the hover balloon again.
                 If psv_error = 0 Then
                     psv_error = 1
                 End If
-                nfi_TALNOTIX.Icon = prf_Bitmap_To_Icon(My.Resources.TALNOTIX1)
+                SyncLock nfi_TALNOTIX
+                    nfi_TALNOTIX.Icon = ico_normal
+                End SyncLock
                 System.Threading.Thread.Sleep(500)
-                nfi_TALNOTIX.Icon = My.Resources.TALNOTIX2
+                SyncLock nfi_TALNOTIX
+                    nfi_TALNOTIX.Icon = ico_flash
+                End SyncLock
                 System.Threading.Thread.Sleep(500)
             End If
         End While
@@ -71,7 +94,7 @@ Public Class Start
     Public Delegate Sub del_icon()
 
     ''' <summary>
-    ''' An exception anywhere in this method ends the load silently and skips every later step,
+    ''' An exception anywhere in this method ends the load with a message and skips every later step,
     ''' including the icon threads.
     ''' </summary>
     Private Sub Start_Load(sender As Object, e As EventArgs) Handles Me.Load
@@ -122,8 +145,8 @@ Public Class Start
 
                 For Each emulation As GallaFen.IEmulation In cls_GPS.EmulationList
                     ' Each thread watches the error directory of its own emulation. All threads
-                    ' share psv_error and the icon, and a thread whose directory is empty sets
-                    ' psv_error back to 0 each second.
+                    ' share psv_error and the icon, and psv_error goes back to 0 only when every
+                    ' watched directory is empty.
                     Dim thread_icon As New System.Threading.Thread(Sub() prs_icon(emulation.cls_EMU.dir_archiv_error))
                     With thread_icon
                         ' As background threads, these endless loops do not keep the process alive
@@ -136,6 +159,7 @@ Public Class Start
             End If
 
         Catch ex As System.Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
