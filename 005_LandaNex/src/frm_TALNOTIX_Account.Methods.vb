@@ -511,6 +511,7 @@ Partial Public Class frm_TALNOTIX_Account
 
           If choice = DialogResult.Yes Then
             prs_speichern()
+            If lpv_changed Then Exit Sub
           ElseIf choice = Windows.Forms.DialogResult.Cancel Then
             Exit Sub
           End If
