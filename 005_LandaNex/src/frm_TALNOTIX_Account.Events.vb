@@ -226,6 +226,8 @@ Partial Public Class frm_TALNOTIX_Account
             ' The reset button has focus at this point, so the ValueChanged handler does not count
             ' this as a change.
             ute_live_url.Value = "https://live.gateway.example/?"
+            upb_save.Visible = True
+            lpv_changed = True
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
@@ -234,6 +236,8 @@ Partial Public Class frm_TALNOTIX_Account
     Private Sub upb_reset_www_url_Click(sender As Object, e As EventArgs) Handles upb_reset_www_url.Click
         Try
             ute_www_url.Value = "https://gateway.example/?"
+            upb_save.Visible = True
+            lpv_changed = True
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
@@ -342,6 +346,9 @@ Partial Public Class frm_TALNOTIX_Account
             Dim driveLetter As String = strDriveLetter.Substring(0, 1) & ":"
 
             errorCode = WNetGetConnection(driveLetter, stringBuffer, capacity)
+            If errorCode <> 0 Then
+                Throw New System.ComponentModel.Win32Exception(errorCode)
+            End If
             ' The remote name ends at the first null character. Everything after it is leftover
             ' padding from the buffer.
             uncPath = stringBuffer.Substring(0, stringBuffer.IndexOf(vbNullChar))
