@@ -71,6 +71,10 @@ Public Class frm_TALNOTIX_Email
             Me.Close()
         Catch ex As Exception
             MessageBox.Show("Es ist ein Fehler aufgetreten." + ChrW(13) + ChrW(10) + ex.Message, "E-Mail", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            Mail.Attachments.Dispose()
+            Mail.Dispose()
+            SmtpMail.Dispose()
         End Try
     End Sub
 
