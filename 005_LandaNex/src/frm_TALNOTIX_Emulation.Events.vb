@@ -350,11 +350,11 @@ Partial Public Class frm_TALNOTIX_Emulation
                 _bs_lists.DataSource = _emulation.cls_UnitTranslationList.List
                 udg_translation.DataSource = _bs_lists
 
-                ute_gps.DataBindings.Add(New Binding("Value", _bs_lists, "TaltaBex", True, DataSourceUpdateMode.OnPropertyChanged))
+                uce_gps_unit.DataBindings.Add(New Binding("Value", _bs_lists, "TaltaBex", True, DataSourceUpdateMode.OnPropertyChanged))
 
                 _bs_lists.ResetBindings(True)
 
-                udg_translation.DisplayLayout.Bands(0).Columns("TaltaBex").EditorComponent = ute_gps
+                udg_translation.DisplayLayout.Bands(0).Columns("TaltaBex").EditorComponent = uce_gps_unit
 
                 ute_gps.Visible = False
                 uce_gps_unit.Visible = True
@@ -428,21 +428,24 @@ Partial Public Class frm_TALNOTIX_Emulation
 
     Private Sub upb_ftp_test_Click(sender As Object, e As EventArgs) Handles upb_ftp_test.Click
 
-        Dim request As FtpWebRequest = CType(WebRequest.Create(ute_FTP_Server.Text), FtpWebRequest)
-
-        request.Credentials = New NetworkCredential(ute_ftp_user.Text, ute_ftp_password.Text)
-        ' NLST lists the target directory, which proves both the connection and the login without
-        ' changing anything on the server.
-        request.Method = "NLST"
-
         Try
+            Dim request As FtpWebRequest = CType(WebRequest.Create(ute_FTP_Server.Text), FtpWebRequest)
+
+            request.Credentials = New NetworkCredential(ute_ftp_user.Text, ute_ftp_password.Text)
+            ' NLST lists the target directory, which proves both the connection and the login without
+            ' changing anything on the server.
+            request.Method = "NLST"
+
             Dim response As FtpWebResponse = CType(request.GetResponse(), FtpWebResponse)
+            response.Close()
             MessageBox.Show("Der Test war erfolgreich.", "FTP Connection", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Net.WebException
             Dim ftpResponse As FtpWebResponse = CType(ex.Response, FtpWebResponse)
-            ' A missing response (no connection at all) or status 550 shows the warning. Other FTP
-            ' status codes, such as a rejected login, end without any message.
-            If ftpResponse Is Nothing OrElse ftpResponse.StatusCode = FtpStatusCode.ActionNotTakenFileUnavailable Then MessageBox.Show("Es konnte keine Verbindung hergestellt werden.", "FTP Connection", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            ' Any failure, with or without an FTP status code, shows the warning.
+            MessageBox.Show("Es konnte keine Verbindung hergestellt werden.", "FTP Connection", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            If ftpResponse IsNot Nothing Then ftpResponse.Close()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 #End Region
