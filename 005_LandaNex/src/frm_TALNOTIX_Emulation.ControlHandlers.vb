@@ -460,7 +460,11 @@ Partial Public Class frm_TALNOTIX_Emulation
                     ' A Bitmap built from a path keeps that file open for as long as the bitmap
                     ' lives.
                     Dim img As New Bitmap(p.FileName)
+                    ' The logo shown on opening is the emulation list's own picture, which other
+                    ' forms show too; only a picture picked here is disposed when replaced.
+                    Dim oldImg As Image = TryCast(upb_Logo.Image, Image)
                     upb_Logo.Image = img
+                    If Not oldImg Is Nothing AndAlso Not Start.EmulationTypeList.Any(Function(t) t.picture Is oldImg) Then oldImg.Dispose()
                 End If
             End If
         Catch ex As Exception
