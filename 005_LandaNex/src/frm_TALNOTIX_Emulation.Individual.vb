@@ -89,6 +89,8 @@ Partial Public Class frm_TALNOTIX_Emulation
     Private Sub udg_individual_assign_CellChange(sender As Object, e As Infragistics.Win.UltraWinGrid.CellEventArgs) Handles udg_individual_assign.CellChange
         Try
             If e.Cell.Column.Key = "Texteditor" Then
+                ' During CellChange the cell's Value still holds the flag before the tick, so a
+                ' False Value means the user has just ticked the text editor on.
                 If e.Cell.Value Then
                     upa_texteditor.Visible = False
                     upa_individual_texteditor.Visible = False
@@ -97,18 +99,18 @@ Partial Public Class frm_TALNOTIX_Emulation
                     upa_individual_texteditor.Visible = True
                 End If
                 e.Cell.Row.Cells("TaltaBex").Selected = True
-                If e.Cell.Value Then
-                    ' A Nothing Emulation value makes ToString throw here; the empty catch keeps
-                    ' the editor's previous text.
+                If Not CBool(e.Cell.Value) Then
+                    ' A Nothing Emulation value gives an empty string here, so the editor does
+                    ' not keep the previous row's text.
                     Try
-                        rtb_individual_texteditor.Text = e.Cell.Row.Cells("Emulation").Value.ToString()
+                        rtb_individual_texteditor.Text = Convert.ToString(e.Cell.Row.Cells("Emulation").Value)
                     Catch ex As Exception
                     End Try
 
                     ' While the text editor is in use, the cell is locked, and the apply button
                     ' becomes the only way to change it.
                     e.Cell.Row.Cells("Emulation").Activation = Infragistics.Win.UltraWinGrid.Activation.NoEdit
-                ElseIf Not CBool(e.Cell.Value) Then
+                ElseIf CBool(e.Cell.Value) Then
                     e.Cell.Row.Cells("Emulation").Activation = Infragistics.Win.UltraWinGrid.Activation.AllowEdit
                     ' Unchecking Texteditor clears the free text, so the row's Emulation value is
                     ' lost and must be entered again directly.
