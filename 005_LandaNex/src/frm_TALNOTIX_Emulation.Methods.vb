@@ -316,6 +316,7 @@ Partial Public Class frm_TALNOTIX_Emulation
 
                     utp_data_tour.Enabled = True
                     utp_data_datafields.Enabled = True
+                    utp_data_datafields.Tab.Enabled = True
                     utp_data_directory.Enabled = True
 
                     utp_data_protocol.Tab.Enabled = True
@@ -423,6 +424,7 @@ Partial Public Class frm_TALNOTIX_Emulation
                     utp_data_protocol.Tab.Visible = True
                     ugb_emulation_archiv.Visible = False
                     utp_data_datafields.Tab.Visible = True
+                    utp_data_datafields.Tab.Enabled = True
                     utp_data_datafields.Enabled = True
                     ' Runs after the FTP tab has been made visible and enabled above, so Astrata
                     ' opens on that tab.
