@@ -184,7 +184,7 @@ Public Class frm_TALNOTIX_Testcenter
                 timesheet = pusf_get_timesheet(cls_account, Nothing, Nothing, cls_device.id, "gps")
             Next
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
