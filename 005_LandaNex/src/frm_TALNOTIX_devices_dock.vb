@@ -101,7 +101,7 @@ Public Class frm_TALNOTIX_devices_dock
 			' The panel is docked to the right edge, full height. For example, a working area 1920
 			' wide puts its left edge at 1700.
 			Me.Size = New Size(220, pmScreen.Height)
-			Me.Location = New Point(pmScreen.Width - 220, 0)
+			Me.Location = New Point(pmScreen.Right - 220, pmScreen.Top)
 			' Checking the box raises CheckedChanged, so the panel starts as TopMost.
 			uch_vordergrund.CheckState = System.Windows.Forms.CheckState.Checked
 			udg_devices.AllowDrop = True
