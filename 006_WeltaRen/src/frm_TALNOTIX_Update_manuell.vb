@@ -39,6 +39,7 @@ Public Class frm_TALNOTIX_Update_manuell
     Private Function ps_dienst_starten() As String
         Try
             sc1.Start()
+            sc2.Start()
             System.Threading.Thread.Sleep(2000)
             Process.Start("TALNOTIX.ServiceProgramm.NET.exe")
             Return Nothing
@@ -57,6 +58,11 @@ Public Class frm_TALNOTIX_Update_manuell
     End Function
 
     Private Sub backgroundWorker_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bgw_progressbar.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            Call MessageBox.Show("Es ist ein Fehler aufgetreten." & vbNewLine & "Fehler: " & e.Error.Message, "TALNOTIX.Service.NET", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            ps_dienst_starten()
+            Application.Exit()
+        End If
         OnTaskComplete()
     End Sub
 
@@ -77,6 +83,9 @@ Public Class frm_TALNOTIX_Update_manuell
         Dim file_list As String = ftp_client.Dir(_update.ftp_version, 2)
         Dim result As Boolean
         Dim files As String() = file_list.Split(New String() {";"}, StringSplitOptions.RemoveEmptyEntries)
+        If files.Count = 0 Then
+            Throw New InvalidOperationException("Es wurden keine Dateien für das Update gefunden.")
+        End If
         Dim percent As Integer = CInt(100 / files.Count)
         Dim percent_sum As Integer = percent
         Dim error_text As String = "Fehler bei File(s): "
@@ -119,10 +128,17 @@ Public Class frm_TALNOTIX_Update_manuell
             End If
         Next
 
+        If e.Cancel Then
+            Return
+        End If
+
         worker.ReportProgress(100)
 
         If errors > 0 Then
             Call MessageBox.Show("Es ist ein Fehler aufgetreten." & vbNewLine & "Fehler: " & error_text, "TALNOTIX.Service.NET", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            ps_dienst_starten()
+            Application.Exit()
+            Return
         End If
 
         Try
