@@ -44,12 +44,14 @@ Public Class BrabeRa
                 If Hour(Now) = 1 Then
                     ' Stopping a service that is already stopped throws, so only a running or
                     ' pending service gets the stop request.
+                    sc.Refresh()
                     If Not sc.Status = ServiceControllerStatus.Stopped Then
                         sc.Stop()
                     End If
-                    ' Stop only sends the request. If the service has not reached Stopped within
-                    ' these five seconds, Start throws and the catch below logs the message.
-                    Thread.Sleep(5000)
+                    ' Stop only sends the request, so Start is called only once the service has
+                    ' reached Stopped. If it has not within a minute, WaitForStatus throws and the
+                    ' catch below logs the message.
+                    sc.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromMinutes(1))
                     sc.Start()
                     pusf_WriteToEventLog("TALNOTIX.ServiceMonitor.NET: Der TALNOTIX.Service.NET wurde neu gestartet.", EventLogEntryType.Information, "Application")
 

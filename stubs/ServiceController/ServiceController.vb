@@ -13,6 +13,8 @@
 '   threads it aborts, and loops under On Error Resume Next (the emulations of 003) never end.
 '   Start: mono-service -l:<lock file> -d:<program folder> <program folder>/<service name>.exe,
 '   where the program folder is the folder of the assembly this class is compiled into.
+'   Refresh: nothing to do, Status is read anew each time. WaitForStatus: polls Status until it is reached, and throws
+'   System.ServiceProcess.TimeoutException once the timeout has passed.
 Namespace Global.System.ServiceProcess
 
     Friend Class ServiceController
@@ -54,6 +56,17 @@ Namespace Global.System.ServiceProcess
                 Return ServiceControllerStatus.Running
             End Get
         End Property
+
+        Public Sub Refresh()
+        End Sub
+
+        Public Sub WaitForStatus(desiredStatus As ServiceControllerStatus, timeout As Global.System.TimeSpan)
+            Dim ende As Date = Date.Now + timeout
+            Do Until Status = desiredStatus
+                If Date.Now > ende Then Throw New Global.System.ServiceProcess.TimeoutException("Der Dienst " & _name & " hat den Status " & desiredStatus.ToString & " nicht erreicht.")
+                Global.System.Threading.Thread.Sleep(250)
+            Loop
+        End Sub
 
         Public Sub [Stop]()
             Dim id As Integer = Pid()
