@@ -628,7 +628,7 @@ Public Class cls_functions
                 Case TypeCode.String
                     _cls.GetProperty(_prop.Name).SetValue(Me, Nothing, Nothing)
                 Case TypeCode.Int16, TypeCode.UInt16, TypeCode.Int32, TypeCode.UInt32, TypeCode.Int64, TypeCode.UInt64
-                    _cls.GetProperty(_prop.Name).SetValue(Me, 0, Nothing)
+                    _cls.GetProperty(_prop.Name).SetValue(Me, Activator.CreateInstance(_prop.PropertyType), Nothing)
                 Case TypeCode.Boolean
                     _cls.GetProperty(_prop.Name).SetValue(Me, False, Nothing)
                 Case TypeCode.Object
@@ -726,8 +726,10 @@ Public Class cls_functions
                 _rtfConverter.Text = input
                 ' The font is set after the text so that it applies to all the content, and the
                 ' generated RTF carries Arial 10 throughout.
-                _rtfConverter.Font = New Drawing.Font("Arial", 10, FontStyle.Regular)
-                _endRTF = _rtfConverter.Rtf
+                Using _font As New Drawing.Font("Arial", 10, FontStyle.Regular)
+                    _rtfConverter.Font = _font
+                    _endRTF = _rtfConverter.Rtf
+                End Using
             End Using
             Return _endRTF
         Catch ex As Exception
