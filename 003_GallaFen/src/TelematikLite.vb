@@ -284,7 +284,7 @@ Public Class TelematikLite
 
                 ' Each line becomes one route with a single rtept built from the site address; the
                 ' customer address fields are parsed but not sent.
-                head_1 = "<gpx><name>" & cls_exp.Dispoartikel & "</name><desc>TOUR</desc><author><name>TaltaBex GmbH</name><email>support@tracking-gateway.example</email><link>www.tracking-gateway.example</link></author><copyright>TaltaBex GmbH</copyright><rte><name>" & cls_exp.Dispoartikel & "</name><cmt>===Neue Tour mit Nummer: " & cls_exp.Dispoartikel & vbLf & vbCr & cls_exp.Disponotiz & vbLf & vbCr
+                head_1 = "<gpx><name>" & cls_exp.Dispoartikel & "</name><desc>TOUR</desc><author><name>TaltaBex GmbH</name><email>support@tracking-gateway.example</email><link>www.tracking-gateway.example</link></author><copyright>TaltaBex GmbH</copyright><rte><name>" & cls_exp.Dispoartikel & "</name><cmt>===Neue Tour mit Nummer: " & cls_exp.Dispoartikel & vbCrLf & cls_exp.Disponotiz & vbCrLf
                 head_2 = "</cmt><src>" & user.account & "</src><number>1</number><type>job</type>"
 
                 rte = rte & "<rtept><description>" & cls_exp.Baustellenname & vbCr & cls_exp.Baustellenstrasse & vbCr & cls_exp.Baustellenplz & vbCr & cls_exp.Baustellenort & "</description><extensions>"
