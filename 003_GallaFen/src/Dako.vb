@@ -212,8 +212,8 @@ Public Class Dako
                 ' stripped from the record, and every "&" becomes " und " below.
                 header = "<gpx><name>" & cls_exp.Dispoartikel & "</name><desc>TOUR</desc><author><name>TaltaBex GmbH</name><email>support@tracking-service.example</email><link>www.tracking-service.example</link></author><copyright>TaltaBex GmbH</copyright>" _
                     & "<rte><name>" & cls_exp.Dispoartikel & "</name><cmt>" _
-                    & "===Neue Tour mit Nummer: " & cls_exp.Dispoartikel & Chr(10) & Chr(13) _
-                    & cls_exp.Disponotiz & Chr(10) & Chr(13)
+                    & "===Neue Tour mit Nummer: " & cls_exp.Dispoartikel & Chr(13) & Chr(10) _
+                    & cls_exp.Disponotiz & Chr(13) & Chr(10)
                 footer = "</cmt><src>" & user.account & "</src><number>1</number><type>job</type>"
 
                 waypoint = waypoint & "<rtept><description>" & cls_exp.Baustellenname & Chr(13) _
