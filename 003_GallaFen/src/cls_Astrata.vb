@@ -172,9 +172,9 @@ Imports System.Threading
 
                 puss_log_data(Me.cls_EMU, "Der Auftrag mit der Nummer " + cls_exp.Dispoartikel + " im Fileverzeichnis erkannt.", Me.dir_debug, False)
 
-                ' Line breaks in the route comment are written as LF followed by CR.
+                ' Line breaks in the route comment are written as CR followed by LF.
                 Message_XML_txt_start = "<gpx><name>" & cls_exp.Dispoartikel & "</name><desc>TOUR</desc><author><name>TaltaBex GmbH</name><email>support@taltabex.example</email><link>www.taltabex.example</link></author><copyright>TaltaBex GmbH</copyright><rte><name>" & cls_exp.Dispoartikel & "</name><cmt>" &
-                                        "===Neue Tour mit Nummer: " + cls_exp.Dispoartikel + vbLf & vbCr & cls_exp.Disponotiz & vbLf & vbCr
+                                        "===Neue Tour mit Nummer: " + cls_exp.Dispoartikel + vbCrLf & cls_exp.Disponotiz & vbCrLf
                 ' The number is fixed at 1 because each job carries exactly one route point, the
                 ' site address.
                 Message_XML_txt_cmt = "</cmt><src>" + user.account + "</src><number>1</number><type>job</type>"
