@@ -747,7 +747,7 @@ Imports System.Windows.Forms
                     "<name>" &
                     cls_Export.Tour.Tournummer &
                     "</name>" &
-                    "<cmt>===Neue Tour mit Nummer: " & cls_Export.Tour.Tournummer & vbLf & vbCr
+                    "<cmt>===Neue Tour mit Nummer: " & cls_Export.Tour.Tournummer & vbCrLf
 
                     via = "</cmt>" &
                     "<src>" & user.account() & "</src>" &
@@ -778,7 +778,7 @@ Imports System.Windows.Forms
                             "</rtept>"
 
                             If jobid1 < 128 Then
-                                cmt = cmt & .Text & vbLf & vbCr
+                                cmt = cmt & .Text & vbCrLf
                             End If
                         End With
                     Next
@@ -812,12 +812,12 @@ Imports System.Windows.Forms
                     "</extensions>" &
                     "</gpx>"
 
-                        cmt = cmt & "=============================" & vbLf & vbCr
-                        cmt = cmt & "Kundenauftragsnummer: " & .Kundenauftragsnummer & vbLf & vbCr
-                        cmt = cmt & "Bezeichnung: " & .Bezeichnung & vbLf & vbCr
-                        cmt = cmt & "Ladestationnr.: " & .LadeStationID & vbLf & vbCr
-                        cmt = cmt & "Entladestationnr.: " & .EntladeStationID & vbLf & vbCr
-                        cmt = cmt & "Ladeinfo: " & .Ladeinfo & vbLf & vbCr
+                        cmt = cmt & "=============================" & vbCrLf
+                        cmt = cmt & "Kundenauftragsnummer: " & .Kundenauftragsnummer & vbCrLf
+                        cmt = cmt & "Bezeichnung: " & .Bezeichnung & vbCrLf
+                        cmt = cmt & "Ladestationnr.: " & .LadeStationID & vbCrLf
+                        cmt = cmt & "Entladestationnr.: " & .EntladeStationID & vbCrLf
+                        cmt = cmt & "Ladeinfo: " & .Ladeinfo & vbCrLf
                         cmt = cmt & "Lieferinfo: " & .Lieferinfo
                     End With
 
