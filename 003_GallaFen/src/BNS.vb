@@ -498,7 +498,7 @@ Public Class BNS
 
                     'Text ohne Stationen
                     auftrag = "<gpx><name>" & trip_id & "</name><desc>TOUR</desc><author><name>TaltaBex GmbH</name><email>support@tracking-portal.example</email><link>www.tracking-portal.example</link></author><copyright>TaltaBex GmbH</copyright><rte><name>" & trip_id & "</name><cmt>Tournummer: " & trip_id & _
-                        vbLf & vbCr & "Tourfahrzeug: " & newTour.header.header_data.receiver.vehicle_data.license & _
+                        vbCrLf & "Tourfahrzeug: " & newTour.header.header_data.receiver.vehicle_data.license & _
                         vbNewLine & "==========================================" 'PERSON UND KRAFT-ZEITEN
                     Dim allGewicht As Decimal = Decimal.Zero
                     ' Stop types are 0 for approach, 1 for loading and 2 for unloading.
@@ -555,7 +555,7 @@ Public Class BNS
                             ' stationen, which closes the cmt element, is joined only after this
                             ' loop. So the stop comments still end up inside the readable cmt
                             ' text, after all stop blocks.
-                            auftrag &= stop_.stop_comment & vbLf & vbCr
+                            auftrag &= stop_.stop_comment & vbCrLf
                         End If
                     Next
                     '##########################################################################################################################
