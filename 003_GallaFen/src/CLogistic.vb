@@ -907,7 +907,11 @@ Imports System.Windows.Forms
                         If cls_EMU.active_archiv_success = "1" Then
                             ' _fileinfos must be passed when success archiving is on, because its
                             ' Name is used here.
-                            FileCopy(_pfad, Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name))
+                            If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name)) Then
+                                FileCopy(_pfad, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & _fileinfos.Name))
+                            Else
+                                FileCopy(_pfad, Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name))
+                            End If
                         End If
                         Kill(_pfad)
                     End If
@@ -1055,7 +1059,11 @@ Imports System.Windows.Forms
                     If File.Exists(filePath) Then
                         Dim successFile As New FileInfo(filePath)
                         If cls_EMU.active_archiv_success = "1" Then
-                            FileCopy(filePath, Path.Combine(cls_EMU.dir_archiv_success, successFile.Name))
+                            If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, successFile.Name)) Then
+                                FileCopy(filePath, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & successFile.Name))
+                            Else
+                                FileCopy(filePath, Path.Combine(cls_EMU.dir_archiv_success, successFile.Name))
+                            End If
                         End If
                         Kill(filePath)
                     End If
