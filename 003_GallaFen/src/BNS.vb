@@ -456,7 +456,11 @@ Public Class BNS
                     If System.IO.File.Exists(FI) Then
                         Dim fifi As New System.IO.FileInfo(FI)
                         If cls_EMU.active_archiv_success = "1" Then
-                            FileCopy(FI, System.IO.Path.Combine(cls_EMU.dir_archiv_success, fifi.Name))
+                            If System.IO.File.Exists(System.IO.Path.Combine(cls_EMU.dir_archiv_success, fifi.Name)) Then
+                                FileCopy(FI, System.IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fifi.Name))
+                            Else
+                                FileCopy(FI, System.IO.Path.Combine(cls_EMU.dir_archiv_success, fifi.Name))
+                            End If
                         End If
                         Kill(FI)
                     End If
@@ -656,7 +660,11 @@ Public Class BNS
                         If cls_EMU.active_archiv_success = "1" Then
                             ' _fileinfos is optional, but it is read here whenever archiving is
                             ' on. prs_Add_Files always passes it.
-                            FileCopy(_pfad, System.IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name))
+                            If System.IO.File.Exists(System.IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name)) Then
+                                FileCopy(_pfad, System.IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & _fileinfos.Name))
+                            Else
+                                FileCopy(_pfad, System.IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name))
+                            End If
                         End If
                         Kill(_pfad)
                     End If
