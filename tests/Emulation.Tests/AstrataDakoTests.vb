@@ -120,6 +120,17 @@ Public Class AstrataDakoTests
     End Sub
 
     <Fact>
+    Public Sub Dako_gleichnamige_Datei_im_Archiv_behaelt_ihre_Endung()
+        Using u As New Umgebung(Zwei)
+            File.WriteAllText(Path.Combine(u.P("Success"), "auftrag1.csv"), "alt")
+            Dako(u, "passwort", "auftrag1.csv")
+
+            Assert.Equal("alt", File.ReadAllText(Path.Combine(u.P("Success"), "auftrag1.csv")))
+            Assert.EndsWith("_auftrag1.csv", u.Dateien("Success").Single(Function(f) f <> "auftrag1.csv"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Dako_falsches_Passwort_legt_die_Datei_ins_Fehlerarchiv()
         Using u As New Umgebung(Zwei)
             Dim ablage = Dako(u, "anderes", "auftrag1.csv")
