@@ -93,7 +93,7 @@ Public Class EmulationTests
                 ",""statuschanges"":[{""name"":""Zugestellt"",""time"":""2026-12-15 09:10:00"",""jobid"":""9"",""deviceid"":""11"",""extensions"":{""jobstatusid"":""701"",""read"":""0"",""pos"":"""",""jobid"":""9""}}]}")
             Schreibe(u, "NL_4711.txt", "4711|0010|0001|20261215|073000|50667|Koeln|Domkloster|4|Herr|Max|Kiosk|EG|Zeitung|A1|25|Klingeln|GP-100|Nachlieferung" & vbCrLf)
             Schreibe(u, "NL_4712.txt", "4712|0020|0001|20261215|080000|40213|Duesseldorf|Koenigsallee|12|Frau|Erika|Laden|OG|Blatt|B2|10|Hof|GP-200|Nachlieferung" & vbCrLf)
-            Schreibe(u, "NL_kaputt.txt", "4713|0030|0001|20261215|090000|53111|Bonn|Markt|1|Herr|<A|B|C|D|E|5|F|GP-300|X" & vbCrLf)
+            Schreibe(u, "NL_kaputt.txt", "4713|0030|0001" & vbCrLf)
             u.Lade("3", "SAP")
             u.Starte("pus_Filewatcher", "pus_Order_State")
 
@@ -102,6 +102,31 @@ Public Class EmulationTests
             Dim st = u.State()
             Assert.Equal({"4711 0010 0001 2026-12-15 07:30:00", "4712 0020 0001 2026-12-15 08:00:00"}, st("jobs").Skip(1).Select(Function(j) j("uniqueid").ToString & " " & j("duetime").ToString).OrderBy(Function(s) s))
             Assert.Equal("1", st("statuschanges")(0)("extensions")("read").ToString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SAP_Auftrag_mit_spitzer_Klammer_im_Freitext_wird_gesendet()
+        Using u As New Umgebung(Zwei & "}")
+            Schreibe(u, "NL_4711.txt", "4711|0010|0001|20261215|073000|50667|Koeln|Domkloster|4|Herr|Max|Kiosk|EG|Zeitung|A1|25|Menge < 30|GP-100|Nachlieferung" & vbCrLf)
+            u.Lade("3", "SAP")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 1), u.Protokoll())
+            Assert.Contains("Menge  30", u.State()("jobs").Single()("gpxpackage").ToString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SAP_abgelehnter_Auftrag_geht_den_Fehlerweg()
+        Using u As New Umgebung(Zwei & "}")
+            Schreibe(u, "NL_4711.txt", "4711|0010|0001|20261215|073000|50667|Koeln|Domkloster|4|Herr|Max|Kiosk|EG|Zeitung|A1|25|Klingeln|GP-100|Nachlieferung" & vbCrLf)
+            u.Lade("3", "SAP")
+            Call New Net.WebClient().UploadString(u.User.url_www.TrimEnd("?"c) & "_state", "{""fail"":""Konto gesperrt""}")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("ToGPS").SequenceEqual({"GPS_1_NL_4711.txt"})), u.Protokoll())
+            Assert.Empty(u.Dateien("Success"))
         End Using
     End Sub
 
@@ -164,6 +189,32 @@ Public Class EmulationTests
             Dim jobs = u.State()("jobs").OrderBy(Function(j) j("name").ToString).ToList
             Assert.Equal({"R-1 tour/save", "R-2 tour/save"}, jobs.Select(Function(j) j("name").ToString & " " & j("action").ToString))
             Assert.Contains("<street>Durlacher Allee</street><houseNumber>12</houseNumber>", jobs(0)("gpxpackage").ToString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PTV_Tour_mit_unvollstaendiger_Beschreibung_geht_ins_Fehlerarchiv()
+        Using u As New Umgebung(Zwei & "}")
+            Schreibe(u, "R-3.bcr", String.Join(vbCrLf, "[CLIENT]", "REQUEST=PLAN", "ROUTEID=R-3", "STATION1=LOAD,1", "[DESCRIPTION]", "STATION1=D 76131,1001 / Depot", ""))
+            u.Lade("7", "PTV")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("Error").Length = 1), u.Protokoll())
+            Assert.Empty(u.Dateien("Success"))
+            Assert.Empty(u.State()("jobs"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PTV_abgelehnte_Tour_geht_ins_Fehlerarchiv()
+        Using u As New Umgebung(Zwei & "}")
+            Schreibe(u, "R-4.bcr", String.Join(vbCrLf, "[CLIENT]", "REQUEST=PLAN", "ROUTEID=R-4", "STATION1=LOAD,1", "[DESCRIPTION]", "STATION1=D 76131,1001 / Depot,Durlacher Allee 12,30,x,06:00,08:00", ""))
+            u.Lade("7", "PTV")
+            Call New Net.WebClient().UploadString(u.User.url_www.TrimEnd("?"c) & "_state", "{""fail"":""Konto gesperrt""}")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("Error").SequenceEqual({"R-4.bcr"})), u.Protokoll())
+            Assert.Empty(u.Dateien("Success"))
         End Using
     End Sub
 End Class
