@@ -15,7 +15,7 @@ Public Class WeitereEmulationenTests
         Using u As New Umgebung(Zwei & "}")
             Schreibe(u, "auftraege.txt", "Kunde A;Weg 1;80331;Muenchen;Baustelle Nord;Ring 5;85748;Garching;Kies 16t;Zufahrt Tor 2" & vbCrLf &
                      "Kunde B;Weg 2;90402;Nuernberg;Baustelle Sued;Allee 9;91052;Erlangen;Beton C25;ab 7 Uhr" & vbCrLf)
-            Schreibe(u, "kaputt.txt", "Kunde C;Weg 3;10115;Berlin;Bau & Co;Str 1;10117;Berlin;Sand;x" & vbCrLf)
+            Schreibe(u, "kaputt.txt", "Kunde C;Weg 3;10115" & vbCrLf)
             u.Lade("9", "TelematikLite")
             u.Starte("pus_Filewatcher")
 
@@ -23,6 +23,33 @@ Public Class WeitereEmulationenTests
             Dim jobs = u.State()("jobs").ToList
             Assert.Equal({"Kies 16t job/save", "Beton C25 job/save"}, jobs.Select(Function(j) j("name").ToString & " " & j("action").ToString))
             Assert.Contains("<city>Garching</city><street>Ring 5</street>", jobs(0)("gpxpackage").ToString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TelematikLite_Firma_mit_Und_Zeichen_geht_an_das_Geraet_der_Zeile()
+        Using u As New Umgebung(Zwei & "}")
+            Schreibe(u, "auftrag.txt", "Kunde C;Weg 3;10115;Berlin;Müller & Söhne;Str 1;10117;Berlin;Sand;x;12" & vbCrLf)
+            u.Lade("9", "TelematikLite")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 1), u.Protokoll())
+            Dim job = u.State()("jobs").Single
+            Assert.Equal("12", job("deviceid")?.ToString)
+            Assert.Contains("<label>Müller  und  Söhne Str 1 10117 Berlin</label>", job("gpxpackage").ToString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TelematikLite_abgelehnter_Auftrag_geht_den_Fehlerweg()
+        Using u As New Umgebung(Zwei & "}")
+            Schreibe(u, "auftrag.txt", "Kunde A;Weg 1;80331;Muenchen;Baustelle Nord;Ring 5;85748;Garching;Kies 16t;Zufahrt Tor 2" & vbCrLf)
+            u.Lade("9", "TelematikLite")
+            Call New Net.WebClient().UploadString(u.User.url_www.TrimEnd("?"c) & "_state", "{""fail"":""Konto gesperrt""}")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("ToGPS").SequenceEqual({"GPS_1_auftrag.txt"})), u.Protokoll())
+            Assert.Empty(u.Dateien("Success"))
         End Using
     End Sub
 
