@@ -510,8 +510,8 @@ Public Class NorviFen
 
                 Dim result As String = GlobalFunctions.pusf_send(user.url_www, ret)
 
-                ' For a String, VB treats "" as equal to Nothing. An empty answer is therefore
-                ' skipped without logging, and the file still counts as processed.
+                ' For a String, VB treats "" as equal to Nothing. An empty answer therefore
+                ' counts as not sent, and the file goes to puss_fail_file.
                 If result <> Nothing Then
 
                     ' The answer has the form "key:=value;key:=value". RemoveEmptyEntries drops a
@@ -532,13 +532,16 @@ Public Class NorviFen
 
                         Next
                     Next
-                    ' In this protocol -1 means success. A rejected message is only logged.
-                    ' success stays True, so the file is still archived and deleted.
+                    ' In this protocol -1 means success. A rejected message is logged and the
+                    ' file goes to puss_fail_file.
                     If ret.return = -1 Then
                         GlobalFunctions.puss_log_data(cls_EMU, "Die Nachricht mit der Nummer " + cls_Export.cls_root.message.id + " wurde erfolgreich versendet.", dir_debug, False)
                     Else
                         GlobalFunctions.puss_log_data(cls_EMU, "Die Nachricht mit der Nummer " + cls_Export.cls_root.message.id + " konnte nicht versendet werden. Grund: " + ret.reason, dir_debug, False)
+                        success = False
                     End If
+                Else
+                    success = False
                 End If
                 Return ret
             Catch ex As Exception
