@@ -434,6 +434,9 @@ Public Class Individual
 
                 Dim status As String = GlobalFunctions.pusf_send(url_www, _Send)
                 Dim returnvalue As Integer = 0
+                ' A reply other than "return:=-1" means the package was not taken. The exception
+                ' sends the file to puss_fail_file.
+                If Not status.StartsWith("return:=-1") Then Throw New Exception("Der Auftrag konnte nicht an das Gateway gesendet werden. Antwort: " & status)
 
             Catch ex As Exception
                 Throw ex
