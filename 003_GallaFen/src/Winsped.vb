@@ -553,12 +553,12 @@ Public Class Winsped
                             tourRoute &= "<type>" & deliver & "</type>"
                         End If
 
-                        tourRoute &= "<description>" & _TourMessage.StationLStName1 & " / " & _TourMessage.StationLStStrasseName & " " & _TourMessage.StationLStStrasseNummer & ", " & _TourMessage.StationPlz & " " & _TourMessage.StationOrt & "</description><extensions><street>" & _
-                                     _TourMessage.StationLStStrasseName & " " & _TourMessage.StationLStStrasseNummer & "</street> <code>" & _TourMessage.StationPlz & "</code> <city>" & _
-                                     _TourMessage.StationOrt & "</city> <country>" & GlobalFunctions.pusf_check_country(_TourMessage.StationLkz) & "</country>"
+                        tourRoute &= "<description>" & prf_Xml_Text(_TourMessage.StationLStName1) & " / " & prf_Xml_Text(_TourMessage.StationLStStrasseName) & " " & prf_Xml_Text(_TourMessage.StationLStStrasseNummer) & ", " & prf_Xml_Text(_TourMessage.StationPlz) & " " & prf_Xml_Text(_TourMessage.StationOrt) & "</description><extensions><street>" & _
+                                     prf_Xml_Text(_TourMessage.StationLStStrasseName) & " " & prf_Xml_Text(_TourMessage.StationLStStrasseNummer) & "</street> <code>" & prf_Xml_Text(_TourMessage.StationPlz) & "</code> <city>" & _
+                                     prf_Xml_Text(_TourMessage.StationOrt) & "</city> <country>" & prf_Xml_Text(GlobalFunctions.pusf_check_country(_TourMessage.StationLkz)) & "</country>"
 
                         tourRoute &= "<TourID>" & _TourNumber & "</TourID><StationID>" &
-                        _TourMessage.Nachrichten_Nummer & "</StationID><pos>" & pos.ToString & "</pos><DeviceID>" & _TourMessage.Fahrzeug_ID & "</DeviceID><Nummer>" & _TourMessage.Nummer & "</Nummer><Typ>" & NewTypeOrderFrom & "</Typ></extensions></rtept>"
+                        prf_Xml_Text(_TourMessage.Nachrichten_Nummer) & "</StationID><pos>" & pos.ToString & "</pos><DeviceID>" & _TourMessage.Fahrzeug_ID & "</DeviceID><Nummer>" & _TourMessage.Nummer & "</Nummer><Typ>" & NewTypeOrderFrom & "</Typ></extensions></rtept>"
 
                         Try
                             ' The run of 50–59 records directly after a station belongs to that
@@ -596,8 +596,8 @@ Public Class Winsped
 
                 ' A bare "&" is not well-formed XML and would make XmlDocument.Load in
                 ' prf_Tour_Send fail. Every "&" in names, texts and addresses therefore becomes "
-                ' und ", so "A & B" is sent as "A  und  B". Other markup characters in values,
-                ' such as "<", are left as they are.
+                ' und ", so "A & B" is sent as "A  und  B". Station fields with "<" or ">" are
+                ' put into CDATA by prf_Xml_Text.
                 tourHead = Regex.Replace(tourHead, "&", " und ")
 
                 ' If prf_Tour_Send returns Nothing (XML load or send error), reading .return
@@ -632,6 +632,13 @@ Public Class Winsped
                 GlobalFunctions.puss_log_data(cls_EMU, ex, dir_debug)
                 Return False
             End Try
+        End Function
+
+        Private Function prf_Xml_Text(_value As String) As String
+            ' An entity such as "&lt;" would put an "&" into the form body, which prsf_GetData
+            ' sends without URL encoding, so such a value goes into a CDATA section instead.
+            If _value Is Nothing OrElse _value.IndexOfAny("<>".ToCharArray) = -1 Then Return _value
+            Return "<![CDATA[" & _value & "]]>"
         End Function
 
         ''' <summary>
