@@ -403,10 +403,10 @@ Public Class Winsped
                             End If
 
                             If _FirstOfTour Then
-                                ' CInt of a non-numeric Nummer throws into the outer Catch, which
-                                ' ends the whole pass. This file and all files after it stay in
-                                ' the folder and are tried again on the next pass.
-                                Dim autdialNr = CInt(cls_Export.List.Item(i).Nummer)
+                                ' A non-numeric Nummer becomes -1 and takes the Case Else below,
+                                ' so the file goes the failure way and the pass goes on.
+                                Dim autdialNr As Integer
+                                If Not Integer.TryParse(cls_Export.List.Item(i).Nummer, autdialNr) Then autdialNr = -1
                                 Select Case autdialNr
                                     Case 20
                                         _messageCreated = prf_message_to_device(i, _fin)
