@@ -151,6 +151,47 @@ Public Class EmulationTests
     End Sub
 
     <Fact>
+    Public Sub Transdata_abgelehnte_Nachricht_geht_den_Fehlerweg()
+        Using u As New Umgebung(Zwei & "}")
+            Schreibe(u, "tm_31.xml", "<data><vehicleExternalId>11</vehicleExternalId><registrationNo>HH-31</registrationNo><textmessage><message>Text 31</message></textmessage></data>")
+            u.Lade("4", "Transdata")
+            Dim wc As New System.Net.WebClient
+            wc.UploadString(u.User.url_www.TrimEnd("?"c) & "_state", "{""fail"":""Geraet nicht erreichbar""}")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("ToGPS").SequenceEqual({"GPS_1_tm_31.xml"})), u.Protokoll())
+            Assert.Empty(u.Dateien("Success"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Transdata_drei_Nachrichten_einer_Abfrage_werden_drei_Dateien()
+        Dim m = Function(id As String, text As String) "{""id"":""" & id & """,""deviceid"":""11"",""data"":""" & text & """,""dir"":""from"",""read"":""0""}"
+        Using u As New Umgebung(Zwei & ",""messages"":[" & m("1", "Beladen") & "," & m("2", "Abfahrt") & "," & m("3", "Entladen") & "]}")
+            u.Lade("4", "Transdata")
+            u.Starte("pus_From_Device")
+
+            Assert.True(u.Warte(Function() u.State()("messages").All(Function(x) x("read").ToString = "1")))
+            Assert.Equal(3, u.Dateien("ToEmu").Length)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Transdata_unlesbare_Datei_haelt_die_folgenden_nicht_auf()
+        Using u As New Umgebung(Zwei & "}")
+            For Each n In {"31", "32"}
+                Schreibe(u, "tm_" & n & ".xml", "<data><vehicleExternalId>11</vehicleExternalId><textmessage><message>Text " & n & "</message></textmessage></data>")
+            Next
+            ' Die zuerst gelistete Datei wird noch geschrieben und ist darum unvollständig.
+            File.WriteAllText(Directory.GetFiles(u.P("ToGPS"))(0), "<data><vehicleExternalId>11</vehicleExternalId><textmess")
+            u.Lade("4", "Transdata")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 1), u.Protokoll())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Transporeon_Touren_gehen_als_tour_send()
         Using u As New Umgebung(Zwei & "}")
             For Each t In {"TR-1|11", "TR-2|12"}
@@ -167,6 +208,17 @@ Public Class EmulationTests
             Assert.Equal({"TR-1 11 tour/send", "TR-2 12 tour/send"}, jobs.Select(Function(j) j("uniqueid").ToString & " " & j("deviceid").ToString & " " & j("action").ToString))
             Assert.Equal("2026-12-16 06:00", jobs(0)("duetime").ToString)
             Assert.Contains("<street>Werkstr. 3</street></extensions></rtept><rtept>", jobs(0)("gpxpackage").ToString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Transporeon_unlesbare_Datei_geht_den_Fehlerweg()
+        Using u As New Umgebung(Zwei & "}")
+            Schreibe(u, "TR-4.xml", "<tisys><tour id=""TR-4""><vehicle_id>11</vehicle_id>")
+            u.Lade("6", "Transporeon")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("ToGPS").SequenceEqual({"GPS_1_TR-4.xml"})), u.Protokoll())
         End Using
     End Sub
 
