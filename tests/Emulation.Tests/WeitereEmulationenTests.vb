@@ -77,6 +77,19 @@ Public Class WeitereEmulationenTests
     End Sub
 
     <Fact>
+    Public Sub TachoPlus_Eintraege_werden_erst_nach_dem_Speichern_gelesen()
+        Dim f = Function(id As String, name As String, data As String) "{""id"":""" & id & """,""deviceid"":""11"",""filename"":""" & name & """,""writetime"":""15.12.2026 10:00:01"",""data"":""" & data & """,""read"":""0""}"
+        Using u As New Umgebung(Zwei & ",""files"":[" & f("1", "nfc_1.txt.user_raw", "04A1B2C3") & "," & f("2", "nfcjson_2.txt.user_raw", "{\""tag\"":\""04D5E6F7\"",\""ts\"":\""morgen\""}") & "]}")
+            u.Lade("8", "TachoPlus")
+            u.Starte("pus_Filewatcher")
+
+            ' Der zweite Eintrag ist nicht lesbar; der erste muss darum bei der nächsten Abfrage wieder kommen.
+            Assert.True(u.Warte(Function() u.Protokoll().Split(vbLf).Count(Function(z) z.Contains("(04A1B2C3) wurde vom Gateway empfangen")) >= 2, 150), u.Protokoll())
+            Assert.Equal("00", String.Concat(u.State()("files").Select(Function(x) x("read").ToString)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NorviFen_mtp_com_Nachricht_und_Sendung_und_Antwort_vom_Geraet()
         Using u As New Umgebung(Zwei & ",""messages"":[{""id"":""5"",""deviceid"":""12"",""data"":""Ware ist da"",""dir"":""from"",""read"":""0"",""ts"":""15.12.2026 10:00:00""}]}")
             Schreibe(u, "msg.xml", "<mtp-com sender=""dispo"" receipient=""11;"" sent=""20261215T0900"" v=""1""><message id=""M1"">Bitte anrufen</message></mtp-com>")
@@ -97,6 +110,50 @@ Public Class WeitereEmulationenTests
             Assert.StartsWith("Freitext_12_", u.Dateien("ToEmu")(0))
             Assert.Contains("<message>Ware ist da</message>", antwort)
             Assert.Equal("1", st("messages")(0)("read").ToString)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NorviFen_abgelehnte_Tour_und_unlesbare_Datei_gehen_den_Fehlerweg()
+        Using u As New Umgebung(Zwei & "}")
+            Schreibe(u, "kaputt.xml", "<mtp-com receipient=""12;""><shipment mc=""SH-8"">")
+            Schreibe(u, "ship.xml", "<mtp-com sender=""dispo"" receipient=""12;"" v=""1""><shipment mc=""SH-7"" type=""1"">" &
+                     "<station nr=""1"" type=""load"" tmf=""20261216T0800"">Lager Nord" & vbLf & "Hafenstr. 1" & vbLf & "D 20457" & vbLf & "Hamburg</station></shipment></mtp-com>")
+            u.Lade("2", "NorviFen")
+            Dim wc As New System.Net.WebClient
+            wc.UploadString(u.User.url_www.TrimEnd("?"c) & "_state", "{""fail"":""Tour abgelehnt""}")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("ToGPS").SequenceEqual({"GPS_1_kaputt.xml", "GPS_1_ship.xml"})), u.Protokoll() & String.Join(" ", u.Dateien("ToGPS")))
+            Assert.Empty(u.Dateien("Success"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NorviFen_zwei_Nachrichten_derselben_Sekunde_werden_zwei_Dateien()
+        Dim m = Function(id As String, text As String) "{""id"":""" & id & """,""deviceid"":""12"",""data"":""" & text & """,""dir"":""from"",""read"":""0"",""ts"":""15.12.2026 10:00:00""}"
+        Using u As New Umgebung(Zwei & ",""messages"":[" & m("5", "Ware ist da") & "," & m("6", "Fahre weiter") & "]}")
+            u.Lade("2", "NorviFen")
+            u.Starte("pus_From_Device")
+
+            Assert.True(u.Warte(Function() u.State()("messages").All(Function(x) x("read").ToString = "1")))
+            Dim texte = u.Dateien("ToEmu").Select(Function(d) File.ReadAllText(Path.Combine(u.P("ToEmu"), d)))
+            Assert.Equal(2, texte.Count(Function(t) t.Contains("<message>Ware ist da</message>") OrElse t.Contains("<message>Fahre weiter</message>")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NorviFen_Station_mit_fuenf_Zeilen_und_Sonderzeichen()
+        Using u As New Umgebung(Zwei & "}")
+            Schreibe(u, "ship.xml", "<mtp-com sender=""dispo"" receipient=""12;"" v=""1""><shipment mc=""SH-9"" type=""1""><station nr=""1"" type=""unload"" tmf=""20261216T0800""><![CDATA[" &
+                     "Kunde Sued" & vbLf & "Lager <Tor 5>" & vbLf & "Hafenstr. 1" & vbLf & "D 20457" & vbLf & "Hamburg]]></station></shipment></mtp-com>")
+            u.Lade("2", "NorviFen")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 1), u.Protokoll() & String.Join(" ", u.Dateien("ToGPS")))
+            Dim gpx = u.State()("jobs").Single()("gpxpackage").ToString
+            Assert.Contains("<street>Hafenstr. 1</street><city>Hamburg</city>", gpx)
+            Assert.Contains("<description><![CDATA[Kunde Sued Lager <Tor 5>]]> / Hafenstr. 1 20457 Hamburg</description>", gpx)
         End Using
     End Sub
 
