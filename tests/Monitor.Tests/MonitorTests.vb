@@ -106,6 +106,17 @@ Public Class MonitorTests
     End Sub
 
     <Fact>
+    Public Sub Dienst_stoppt_sich_bei_leerer_FMS_Statusliste()
+        Using u As New Umgebung
+            u.Konfiguration("1234", "0", emulation:="1")
+            u.Datei("TALNOTIX_EMU_CLogistic_FMSStatus.xml", "")
+            Dim s As Integer = u.Starte(Dienst)
+            Assert.True(u.Warte("Die FMS-Statusliste konnte nicht geladen werden. (CLogistic)"), u.Ereignisse())
+            Assert.True(Umgebung.WarteEnde(s), "Der Dienst läuft noch.")
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TaltaBex_mit_beiden_Diensten_stoppt_beide_bei_fehlerhaftem_Start()
         Using u As New Umgebung
             u.Konfiguration("1234", "0")
