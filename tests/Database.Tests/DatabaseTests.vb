@@ -205,4 +205,18 @@ Public Class DatabaseTests
         Assert.Equal(5, lst(0).value)
         Assert.True(lst(0).Ascending)
     End Sub
+
+    Private Class cls_zaehler
+        Inherits cls_functions
+        Public Property anzahl As Short
+        Public Property tag As DayOfWeek
+    End Class
+
+    <Fact>
+    Public Sub Clear_ResetsShortAndEnumProperties()
+        Dim z As New cls_zaehler With {.anzahl = 5, .tag = DayOfWeek.Friday}
+        z.Clear()
+        Assert.Equal(0S, z.anzahl)
+        Assert.Equal(DayOfWeek.Sunday, z.tag)
+    End Sub
 End Class
