@@ -21,6 +21,8 @@ Public Class frm_TALNOTIX_Update_manuell
 
     Private Function ps_dienst_stoppen() As String
         Try
+            sc1.Refresh()
+            sc2.Refresh()
             If sc1.Status <> ServiceControllerStatus.Stopped Then
                 sc1.Stop()
             End If
