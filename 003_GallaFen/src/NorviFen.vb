@@ -769,7 +769,7 @@ Public Class NorviFen
                                "<copyright>Example Telematics</copyright>" +
                                "<rte>" +
                                "<name>" + cls_Export.cls_root.shipment(0).mc + "</name>" +
-                               "<cmt>" + "===Neue Tour mit Nummer: " + cls_Export.cls_root.shipment(0).mc + vbLf + vbCr + "</cmt>" +
+                               "<cmt>" + "===Neue Tour mit Nummer: " + cls_Export.cls_root.shipment(0).mc + vbCrLf + "</cmt>" +
                                "<src>" + user.account + "</src>" +
                                "<number>1</number>" +
                                "<type>tour</type>"
