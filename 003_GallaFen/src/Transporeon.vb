@@ -269,7 +269,7 @@ Public Class cls_Transporeon
                 ' The cmt element opened here is closed at the start of xml_tour, so neither piece
                 ' is well-formed on its own. They must be joined in the order head, tour, task,
                 ' foot.
-                xml_head = "<gpx><name>" & prf_Xml_Text(tour.id) & "</name><desc>TOUR</desc><author><name>TaltaBex GmbH</name><email>support@taltabex.example</email><link>www.taltabex.example</link></author><copyright>TaltaBex GmbH</copyright><rte><name>" & prf_Xml_Text(tour.id) & "</name><cmt>===Neue Tour mit Nummer: " & prf_Xml_Text(tour.id) & vbLf & vbCr
+                xml_head = "<gpx><name>" & prf_Xml_Text(tour.id) & "</name><desc>TOUR</desc><author><name>TaltaBex GmbH</name><email>support@taltabex.example</email><link>www.taltabex.example</link></author><copyright>TaltaBex GmbH</copyright><rte><name>" & prf_Xml_Text(tour.id) & "</name><cmt>===Neue Tour mit Nummer: " & prf_Xml_Text(tour.id) & vbCrLf
                 xml_tour = "</cmt><src>" & prf_Xml_Text(user.account) & "</src><number>1</number><type>tour</type>"
                 ' XmlSerializer leaves the shipment array Nothing when the file has no shipment
                 ' elements. Count then throws, the catch sets Result to False, and the file takes
