@@ -444,7 +444,11 @@ Public Class Winsped
                                 ' before Kill, so if the copy throws, the delete is skipped and
                                 ' the file stays in the folder.
                                 If cls_EMU.active_archiv_success = "1" Then
-                                    FileCopy(_fin.FullName, Path.Combine(cls_EMU.dir_archiv_success, _fin.Name))
+                                    If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, _fin.Name)) Then
+                                        FileCopy(_fin.FullName, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & _fin.Name))
+                                    Else
+                                        FileCopy(_fin.FullName, Path.Combine(cls_EMU.dir_archiv_success, _fin.Name))
+                                    End If
                                 End If
                                 Kill(_fin.FullName)
                             End If
