@@ -564,7 +564,13 @@ Public Class NorviFen
                         ' Copying to the success folder happens only when active_archiv_success is
                         ' "1". If the copy throws, Kill is skipped and the file stays in the watch
                         ' folder, so it is sent again on the next pass.
-                        If cls_EMU.active_archiv_success = "1" Then FileCopy(pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, fileInfo.Name)) 'wird im Erfolgsordner gespeichert
+                        If cls_EMU.active_archiv_success = "1" Then 'wird im Erfolgsordner gespeichert
+                            If IO.File.Exists(IO.Path.Combine(cls_EMU.dir_archiv_success, fileInfo.Name)) Then
+                                FileCopy(pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fileInfo.Name))
+                            Else
+                                FileCopy(pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, fileInfo.Name))
+                            End If
+                        End If
                         Kill(pfad) 'Datei löschen im Hauptordner
                     Catch ex As Exception
                         GlobalFunctions.puss_log_data(user, ex, dir_debug)
@@ -867,7 +873,13 @@ Public Class NorviFen
                         ' _fileinfos supplies the archive name. Called without it while archiving
                         ' is on, the copy throws, Kill is skipped and the file remains in the
                         ' watch folder.
-                        If cls_EMU.active_archiv_success = "1" Then FileCopy(_pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name)) 'wird im Erfolgsordner gespeichert
+                        If cls_EMU.active_archiv_success = "1" Then 'wird im Erfolgsordner gespeichert
+                            If IO.File.Exists(IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name)) Then
+                                FileCopy(_pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & _fileinfos.Name))
+                            Else
+                                FileCopy(_pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name))
+                            End If
+                        End If
                         Kill(_pfad) 'Datei löschen im Hauptordner
                     Catch ex As Exception
                         GlobalFunctions.puss_log_data(user, ex, dir_debug)
