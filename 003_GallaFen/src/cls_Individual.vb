@@ -373,7 +373,11 @@ Public Class Individual
                     If IO.File.Exists(_path) Then
                         Dim objinfo As New System.IO.FileInfo(_path)
                         If cls_EMU.active_archiv_success = "1" Then
-                            FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name))
+                            If IO.File.Exists(IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name)) Then
+                                FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & objinfo.Name))
+                            Else
+                                FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name))
+                            End If
                         End If
                         Kill(_path)
                     End If
@@ -595,7 +599,11 @@ Public Class Individual
                     If IO.File.Exists(_path) Then
                         Dim objinfo As New System.IO.FileInfo(_path)
                         If cls_EMU.active_archiv_success = "1" Then
-                            FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name))
+                            If IO.File.Exists(IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name)) Then
+                                FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & objinfo.Name))
+                            Else
+                                FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name))
+                            End If
                         End If
                         Kill(_path)
                     End If
@@ -750,7 +758,11 @@ Public Class Individual
                     If IO.File.Exists(_path) Then
                         Dim objinfo As New System.IO.FileInfo(_path)
                         If cls_EMU.active_archiv_success = "1" Then
-                            FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name))
+                            If IO.File.Exists(IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name)) Then
+                                FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & objinfo.Name))
+                            Else
+                                FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name))
+                            End If
                         End If
                         Kill(_path)
                     End If
