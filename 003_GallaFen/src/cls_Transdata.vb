@@ -437,7 +437,13 @@ Imports Newtonsoft.Json
                         ' The copy to the success archive happens only when active_archiv_success
                         ' is "1". Kill runs either way, so the source file always leaves the watch
                         ' folder.
-                        If cls_EMU.active_archiv_success = "1" Then FileCopy(filePath, Path.Combine(cls_EMU.dir_archiv_success, fi.Name))
+                        If cls_EMU.active_archiv_success = "1" Then
+                            If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, fi.Name)) Then
+                                FileCopy(filePath, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fi.Name))
+                            Else
+                                FileCopy(filePath, Path.Combine(cls_EMU.dir_archiv_success, fi.Name))
+                            End If
+                        End If
                         Kill(filePath)
                     Catch ex As Exception
                         puss_log_data(cls_EMU, ex, dir_debug)
