@@ -547,10 +547,15 @@ Imports System.Windows.Forms
                     pusf_replace_invalid_data_utf_8(fileinfos)
 
                     Dim doc As New XmlDocument
-                    ' A file that is not well-formed XML throws here. The whole pass ends in the
-                    ' Catch and the later files wait. This file stays in place and is read again
-                    ' on the next pass.
-                    doc.Load(fileinfos.FullName)
+                    ' A file that is not well-formed XML is logged and handed to puss_fail_file
+                    ' here, and the pass goes on with the next file.
+                    Try
+                        doc.Load(fileinfos.FullName)
+                    Catch ex As Exception
+                        puss_log_data(cls_EMU, ex, dir_debug)
+                        puss_fail_file(fileinfos, user, cls_EMU)
+                        Continue For
+                    End Try
 
                     Dim root As XmlNode = doc.DocumentElement
 
