@@ -293,15 +293,21 @@ Public Class BNS
                     lst_files.Add(fileinfos.FullName, fileinfos.Extension)
                 Next FileElement
 
-                ' A file that fails to load ends the whole pass at that file, because the Try
-                ' wraps the loop. Later files wait until the next pass.
+                ' A file that fails to load is logged and handed to puss_fail_file, and the pass
+                ' goes on with the next file.
                 For Each FileElement In lst_files
                     ' This waits user.waitingTime milliseconds before every file, including the
                     ' first one.
                     System.Threading.Thread.Sleep(CInt(user.waitingTime))
                     Dim FI As New System.IO.FileInfo(FileElement.Key)
                     Dim XmlDoc As New Xml.XmlDocument
-                    XmlDoc.Load(FI.FullName)
+                    Try
+                        XmlDoc.Load(FI.FullName)
+                    Catch ex As Exception
+                        puss_log_data(cls_EMU, ex, dir_debug)
+                        puss_fail_file(FI, user, cls_EMU)
+                        Continue For
+                    End Try
                     XmlDoc = pusf_ChangeXmlEncoding(XmlDoc, "utf-8")
                     Dim Node As Xml.XmlNode
                     Node = XmlDoc.DocumentElement
