@@ -605,8 +605,8 @@ Imports System.Windows.Forms
                         With cls_Import.Freitext_vom_Fahrzeug
                             ' MMddHHmmss has ten digits and is at most 1231235959, which still
                             ' fits the Integer NachrichtID. Messages handled within the same
-                            ' second get the same ID and file name, and the later file replaces
-                            ' the earlier one.
+                            ' second get the same ID. If the file name is then already taken,
+                            ' the message id is appended so the earlier file is kept.
                             .NachrichtID = Date.Now.ToString("MMddHHmmss")
                             .FahrzeugID = pusf_Translate_VehicleID_GPS_to_EMU(_appliance, cls_Vehiclelist.List)
 
@@ -621,7 +621,9 @@ Imports System.Windows.Forms
 
 
                             puss_log_data(cls_EMU, "Eine neue Nachricht vom Gerät (" & _appliance & " / " & .FahrzeugID & ") empfangen.", dir_debug, False)
-                            pusf_default_Serialisieren(Path.Combine(cls_EMU.dir_to_emu, "Freitext_" & _appliance & "_" & .NachrichtID & ".imp"), cls_Import)
+                            Dim zielPfad As String = Path.Combine(cls_EMU.dir_to_emu, "Freitext_" & _appliance & "_" & .NachrichtID & ".imp")
+                            If File.Exists(zielPfad) Then zielPfad = Path.Combine(cls_EMU.dir_to_emu, "Freitext_" & _appliance & "_" & .NachrichtID & "_" & item.messageid & ".imp")
+                            pusf_default_Serialisieren(zielPfad, cls_Import)
 
                             ' Marking the message as read comes after the file is written. If the
                             ' write fails, the message stays unread and is fetched again on the
