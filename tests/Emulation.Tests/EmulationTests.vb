@@ -88,6 +88,32 @@ Public Class EmulationTests
     End Sub
 
     <Fact>
+    Public Sub CLogistic_unlesbare_Datei_haelt_die_folgenden_nicht_auf()
+        Using u As New Umgebung(Zwei & "}")
+            For Each n In {"101", "102"}
+                Schreibe(u, "Freitext_" & n & ".xml", "<Export><Freitext_zum_Fahrzeug><NachrichtID>" & n & "</NachrichtID><FahrzeugID>12</FahrzeugID><Text>Rampe 3</Text></Freitext_zum_Fahrzeug></Export>")
+            Next
+            File.WriteAllText(Directory.GetFiles(u.P("ToGPS"))(0), "<Export><Freitext_zum_Fahrzeug>")
+            u.Lade("1", "CLogistic")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("Success").Length = 1 AndAlso u.Dateien("ToGPS").Single().StartsWith("GPS_1_")), u.Protokoll())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CLogistic_zwei_Nachrichten_einer_Abfrage_werden_zwei_Dateien()
+        Dim m = Function(id As String, text As String) "{""id"":""" & id & """,""deviceid"":""12"",""data"":""" & text & """,""dir"":""from"",""read"":""0""}"
+        Using u As New Umgebung(Zwei & ",""messages"":[" & m("7", "Stau") & "," & m("8", "Abfahrt") & "]}")
+            u.Lade("1", "CLogistic")
+            u.Starte("pus_From_Device")
+
+            Assert.True(u.Warte(Function() u.State()("messages").All(Function(x) x("read").ToString = "1")))
+            Assert.Equal(2, u.Dateien("ToEmu").Count(Function(f) f.StartsWith("Freitext_12_")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SAP_Auftragszeile_wird_Job_und_Status_wird_Statusdatei()
         Using u As New Umgebung(Zwei & ",""jobs"":[{""jobid"":""9"",""gpxpackage"":""<gpx><extensions><TourID>4700</TourID><StationID>0005</StationID></extensions></gpx>""}]" &
                 ",""statuschanges"":[{""name"":""Zugestellt"",""time"":""2026-12-15 09:10:00"",""jobid"":""9"",""deviceid"":""11"",""extensions"":{""jobstatusid"":""701"",""read"":""0"",""pos"":"""",""jobid"":""9""}}]}")
