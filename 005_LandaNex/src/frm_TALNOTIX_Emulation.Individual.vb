@@ -76,7 +76,7 @@ Partial Public Class frm_TALNOTIX_Emulation
 
                     upa_texteditor.Visible = True
                     upa_individual_texteditor.Visible = True
-                    rtb_individual_texteditor.Text = udg_individual_assign.ActiveRow.Cells("Emulation").Value.ToString()
+                    rtb_individual_texteditor.Text = Convert.ToString(udg_individual_assign.ActiveRow.Cells("Emulation").Value)
                     udg_individual_assign.ActiveRow.Cells("Emulation").Activation = Infragistics.Win.UltraWinGrid.Activation.NoEdit
 
                 End If
