@@ -331,6 +331,7 @@ Partial Public Class frm_TALNOTIX_Emulation
                 udg_translation.DataSource = _bs_lists
 
                 uce_gps.DataBindings.Add(New Binding("Value", _bs_lists, "TaltaBex", True, DataSourceUpdateMode.OnPropertyChanged))
+                ute_emu.DataBindings.Add(New Binding("Value", _bs_lists, "Emulation", True, DataSourceUpdateMode.OnPropertyChanged))
 
                 _bs_lists.ResetBindings(True)
                 udg_translation.DisplayLayout.Bands(0).Columns("TaltaBex").EditorComponent = uce_gps
@@ -351,6 +352,7 @@ Partial Public Class frm_TALNOTIX_Emulation
                 udg_translation.DataSource = _bs_lists
 
                 uce_gps_unit.DataBindings.Add(New Binding("Value", _bs_lists, "TaltaBex", True, DataSourceUpdateMode.OnPropertyChanged))
+                ute_emu.DataBindings.Add(New Binding("Value", _bs_lists, "Emulation", True, DataSourceUpdateMode.OnPropertyChanged))
 
                 _bs_lists.ResetBindings(True)
 
