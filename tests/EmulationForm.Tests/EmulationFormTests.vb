@@ -234,6 +234,103 @@ Public Class EmulationFormTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Individuell_Texteditor_ankreuzen_zeigt_den_Text_der_Zeile_und_sperrt_nur_solange_die_Zelle()
+        Using pr As New Programm
+            Dim tour As New IndividualAssignTotal
+            tour.puf_get_IndividualAssignList("1").IndividualAssignList.AddRange({
+                New IndividualAssignTotal.IndividualAssignListType.IndividualAssign With {.Sequence = "1", .TaltaBex = "name", .Texteditor = "True", .Emulation = "Müller & Söhne"},
+                New IndividualAssignTotal.IndividualAssignListType.IndividualAssign With {.Sequence = "2", .TaltaBex = "city", .Texteditor = "False"}})
+            GlobalFunctions.pusf_default_Serialisieren(Path.Combine(Programm.Cfg, "TALNOTIX_EMU_Individual_AssignList_Tour.xml"), tour)
+            Dim zu = Function() T(Of UltraGrid)(pr.Emu, "udg_individual_assign")
+            Dim text = "", panel = False, gesperrt = False, frei = False
+            ' Die Zeile mit Text füllt beim Laden den Editor; in der zweiten, leeren Zeile die Zelle Texteditor wählen, ankreuzen und
+            ' wieder abwählen
+            pr.Emulation("99", Programm.Tu(Sub() Maus(T(Of UltraGrid)(pr.Emu, "udg_individual_type"), 0, Nothing)),
+                         Reiter(pr, "utp_individual_assign"),
+                         Programm.Tu(Sub() Maus(zu(), 1, "Texteditor")),
+                         Programm.Tu(Sub() Maus(zu(), 1, "Texteditor")),
+                         Programm.Tu(Sub()
+                                         text = T(Of RichTextBox)(pr.Emu, "rtb_individual_texteditor").Text
+                                         panel = T(Of Control)(pr.Emu, "upa_texteditor").Visible
+                                         gesperrt = zu().Rows(1).Cells("Emulation").Activation = Activation.NoEdit
+                                         Maus(zu(), 1, "Texteditor")
+                                     End Sub),
+                         Programm.Tu(Sub() frei = zu().Rows(1).Cells("Emulation").Activation = Activation.AllowEdit))
+            Assert.Equal("", text)
+            Assert.True(panel)
+            Assert.True(gesperrt)
+            Assert.True(frei)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Einheiten_aus_der_Zeilenvorlage_werden_gespeichert()
+        Using pr As New Programm
+            pr.Emulation("99", Programm.Tu(Sub()
+                                              T(Of UltraComboEditor)(pr.Emu, "uce_Table").Value = 4
+                                              Programm.Klick(Programm.Feld(pr.Emu, "upb_translator_new"))
+                                          End Sub),
+                         Programm.Dialog(Sub(d)
+                                             T(Of UltraComboEditor)(pr.Emu, "uce_gps_unit").Value = 2
+                                             T(Of UltraTextEditor)(pr.Emu, "ute_emu").Text = "PAL"
+                                             Programm.Klick(Programm.Feld(pr.Emu, "upb_translation_save"))
+                                         End Sub))
+            Dim datei = File.ReadAllText(Path.Combine(Programm.Cfg, "TALNOTIX_EMU_Individual_UnitTranslation.xml"))
+            Assert.Contains("<TaltaBex>2</TaltaBex>", datei)
+            Assert.Contains("<Emulation>PAL</Emulation>", datei)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FTP_Test_meldet_abgelehnte_Anmeldung_und_leere_Adresse()
+        Using pr As New Programm
+            Dim port = FreierPort()
+            Directory.CreateDirectory(pr.P("ftp"))
+            Using ftp = Programm.Dienst("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p " & port & " -u nutzer -P kennwort -d """ & pr.P("ftp") & """", port)
+                Dim ftpTest = Function(server As String) Programm.Tu(Sub()
+                                                                        T(Of UltraTextEditor)(pr.Emu, "ute_FTP_Server").Text = server
+                                                                        T(Of UltraTextEditor)(pr.Emu, "ute_ftp_user").Text = "nutzer"
+                                                                        T(Of UltraTextEditor)(pr.Emu, "ute_ftp_password").Text = "falsch"
+                                                                        Programm.Ausloesen(Programm.Feld(pr.Emu, "upb_ftp_test"))
+                                                                    End Sub)
+                pr.Emulation("10", ftpTest("ftp://127.0.0.1:" & port & "/"), pr.Meldung(), ftpTest(""), pr.Meldung())
+            End Using
+            Assert.Equal("FTP Connection|Es konnte keine Verbindung hergestellt werden.", pr.Meldungen(0))
+            Assert.Equal(2, pr.Meldungen.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Translator_Editor_laesst_sich_bei_Transporeon_und_Astrata_oeffnen()
+        Using pr As New Programm
+            Dim offen As New List(Of Boolean)
+            Dim pruefe = Programm.Tu(Sub() offen.Add(T(Of UltraTabPageControl)(pr.Emu, "utp_data_datafields").Tab.Selected))
+            pr.Emulation("6", Reiter(pr, "utp_data_datafields"), pruefe)
+            pr.Emulation("10", Reiter(pr, "utp_data_datafields"), pruefe)
+            Assert.Equal({True, True}, offen)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Logo_waehlen_laesst_das_Bild_der_Emulationsliste_heil()
+        Using pr As New Programm
+            Dim logo = pr.P("logo.png")
+            Using b As New Drawing.Bitmap(8, 8)
+                b.Save(logo, Drawing.Imaging.ImageFormat.Png)
+            End Using
+            Dim waehle = Programm.Tu(Sub() Programm.Klick(T(Of UltraTextEditor)(pr.Emu, "ute_individual_emulationpicture").Controls.OfType(Of Button).First()))
+            Dim emulator = Function() T(Of UltraComboEditor)(Application.OpenForms.OfType(Of frm_TALNOTIX_Account).First(), "uce_Emulator")
+            ' Gespeichert ist das Logo nach dem nächsten Start das Bild der Emulationsliste, das Konto- und Emulationsformular
+            ' zeigen; ein neu gewähltes Logo, dann im Kontoformular die Emulation neu wählen
+            pr.Emulation("99", waehle, Programm.Waehle(logo), Programm.Tu(Sub() Programm.Klick(Programm.Feld(pr.Emu, "upb_save"))))
+            pr.Emulation("99", waehle, Programm.Waehle(logo), Programm.Tu(Sub()
+                                                                            emulator().Value = "0"
+                                                                            emulator().Value = "99"
+                                                                        End Sub))
+        End Using
+    End Sub
+
     ' Klickt mit der linken Maustaste in die Mitte einer Zelle (Zeile des DataGridView, Spalte nach Schlüssel, Nothing:
     ' der Zeilenkopf), über die Maus-Handler des Rasters.
     Private Shared Sub Maus(g As DataGridView, zeile As Integer, spalte As String)
