@@ -260,6 +260,34 @@ Public Class TrayFormRuleTests
     End Sub
 
     <Fact>
+    Public Sub Kontoformular_UrlZurueckgesetzt_SchliessenMitJaUndLeeremFeld_BleibtOffen()
+        _tray.WriteAccount("0")
+        ' With MasterTALNOTIX 0 loading the form marks no change, so only the URL reset does.
+        Dim konto = Path.Combine(Tray.Cfg, "TALNOTIX_account.xml")
+        File.WriteAllText(konto, File.ReadAllText(konto).Replace("</Account>", "<MasterTALNOTIX>0</MasterTALNOTIX></Account>"))
+        Dim run = Ui.Run(Sub(u)
+                             Dim s = Ui.StartProgram()
+                             Ui.Click(s, "btn_config")
+                             Dim f = Ui.Open(Of frm_TALNOTIX_Account)()
+                             Ui.Click(f, "upb_reset_www_url")
+                             Ui.Get_(Of UltraTextEditor)(f, "ute_Pfad").Text = ""
+                             u.Answers.Enqueue(DialogResult.Yes)
+                             Ui.Click(f, "upb_Abbrechen")
+                             Assert.True(MyForms.IsFormLoaded("frm_TALNOTIX_Account"))
+                         End Sub)
+        Assert.Equal({"Möchten Sie die Änderungen speichern?", "Das Feld darf nicht leer sein."}, run.Seen)
+    End Sub
+
+    <Fact>
+    Public Sub Start_LeereUpdaterDatei_ZeigtDenFehler()
+        _tray.WriteAccount("0")
+        ' An empty TALNOTIX_updater.xml makes the load fail; the user is told.
+        File.WriteAllText(Path.Combine(Tray.Cfg, "TALNOTIX_updater.xml"), "")
+        Dim run = Ui.Run(Sub(u) Ui.StartProgram())
+        Assert.Single(run.Seen)
+    End Sub
+
+    <Fact>
     Public Sub DeviceList_DropBesideTheCards_CopiesNothing()
         _tray.WriteAccount("0")
         Dim file = Path.Combine(_tray.Work, "daneben.txt")
