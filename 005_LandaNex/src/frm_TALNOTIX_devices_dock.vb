@@ -144,7 +144,7 @@ Public Class frm_TALNOTIX_devices_dock
 	Private Sub udg_devices_DoubleClickRow(sender As Object, e As Infragistics.Win.UltraWinGrid.DoubleClickRowEventArgs) Handles udg_devices.DoubleClickRow
 		Try
 			If udg_devices.ActiveRow IsNot Nothing AndAlso udg_devices.ActiveRow.IsDataRow Then
-				Dim devicePath As String = DirectCast(udg_devices.ActiveRow.Cells("path").Value, Object).ToString
+				Dim devicePath As String = udg_devices.ActiveRow.Cells("path").Value.ToString
 				Process.Start("explorer.exe", devicePath)
 			End If
 		Catch ex As Exception
