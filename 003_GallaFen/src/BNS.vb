@@ -462,11 +462,7 @@ Public Class BNS
                     If System.IO.File.Exists(FI) Then
                         Dim fifi As New System.IO.FileInfo(FI)
                         If cls_EMU.active_archiv_success = "1" Then
-                            If System.IO.File.Exists(System.IO.Path.Combine(cls_EMU.dir_archiv_success, fifi.Name)) Then
-                                FileCopy(FI, System.IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fifi.Name))
-                            Else
-                                FileCopy(FI, System.IO.Path.Combine(cls_EMU.dir_archiv_success, fifi.Name))
-                            End If
+                            FileCopy(FI, pusf_archive_success_path(cls_EMU, fifi.Name))
                         End If
                         Kill(FI)
                     End If
@@ -666,11 +662,7 @@ Public Class BNS
                         If cls_EMU.active_archiv_success = "1" Then
                             ' _fileinfos is optional, but it is read here whenever archiving is
                             ' on. prs_Add_Files always passes it.
-                            If System.IO.File.Exists(System.IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name)) Then
-                                FileCopy(_pfad, System.IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & _fileinfos.Name))
-                            Else
-                                FileCopy(_pfad, System.IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name))
-                            End If
+                            FileCopy(_pfad, pusf_archive_success_path(cls_EMU, _fileinfos.Name))
                         End If
                         Kill(_pfad)
                     End If

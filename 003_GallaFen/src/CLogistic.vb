@@ -621,9 +621,7 @@ Imports System.Windows.Forms
 
 
                             puss_log_data(cls_EMU, "Eine neue Nachricht vom Gerät (" & _appliance & " / " & .FahrzeugID & ") empfangen.", dir_debug, False)
-                            Dim zielPfad As String = Path.Combine(cls_EMU.dir_to_emu, "Freitext_" & _appliance & "_" & .NachrichtID & ".imp")
-                            If File.Exists(zielPfad) Then zielPfad = Path.Combine(cls_EMU.dir_to_emu, "Freitext_" & _appliance & "_" & .NachrichtID & "_" & item.messageid & ".imp")
-                            pusf_default_Serialisieren(zielPfad, cls_Import)
+                            pusf_default_Serialisieren(pusf_path_with_id_if_taken(Path.Combine(cls_EMU.dir_to_emu, "Freitext_" & _appliance & "_" & .NachrichtID & ".imp"), item.messageid), cls_Import)
 
                             ' Marking the message as read comes after the file is written. If the
                             ' write fails, the message stays unread and is fetched again on the
@@ -914,11 +912,7 @@ Imports System.Windows.Forms
                         If cls_EMU.active_archiv_success = "1" Then
                             ' _fileinfos must be passed when success archiving is on, because its
                             ' Name is used here.
-                            If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name)) Then
-                                FileCopy(_pfad, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & _fileinfos.Name))
-                            Else
-                                FileCopy(_pfad, Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name))
-                            End If
+                            FileCopy(_pfad, pusf_archive_success_path(cls_EMU, _fileinfos.Name))
                         End If
                         Kill(_pfad)
                     End If
@@ -1066,11 +1060,7 @@ Imports System.Windows.Forms
                     If File.Exists(filePath) Then
                         Dim successFile As New FileInfo(filePath)
                         If cls_EMU.active_archiv_success = "1" Then
-                            If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, successFile.Name)) Then
-                                FileCopy(filePath, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & successFile.Name))
-                            Else
-                                FileCopy(filePath, Path.Combine(cls_EMU.dir_archiv_success, successFile.Name))
-                            End If
+                            FileCopy(filePath, pusf_archive_success_path(cls_EMU, successFile.Name))
                         End If
                         Kill(filePath)
                     End If

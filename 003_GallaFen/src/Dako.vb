@@ -160,14 +160,8 @@ Public Class Dako
                     ' Any exception in this block goes to the error branch, including one from
                     ' the archive move or delete after a successful upload.
                     If cls_EMU.active_archiv_success_bool Then
-                        If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, fi.Name)) Then
-                            ' On a name clash the file gets a prefix built from the current
-                            ' short date and long time, with dots and colons stripped, joined
-                            ' to the name by "_". The exact text depends on the current culture.
-                            File.Move(fi.FullName, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fi.Name))
-                        Else
-                            File.Move(fi.FullName, Path.Combine(cls_EMU.dir_archiv_success, fi.Name))
-                        End If
+                        ' On a name clash the file gets a date and time prefix (pusf_archive_success_path).
+                        File.Move(fi.FullName, pusf_archive_success_path(cls_EMU, fi.Name))
 
                         puss_log_data(cls_EMU, "StoreContainer: die Datei " & fi.Name & " wurde in den Ordner " & cls_EMU.dir_archiv_success & " verschoben.", dir_debug)
                     Else
@@ -272,11 +266,7 @@ Public Class Dako
                     ' enabled, and the original is always deleted.
                     If File.Exists(fi.FullName) Then
                         If cls_EMU.active_archiv_success_bool Then
-                            If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, fi.Name)) Then
-                                FileCopy(fi.FullName, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fi.Name))
-                            Else
-                                FileCopy(fi.FullName, Path.Combine(cls_EMU.dir_archiv_success, fi.Name))
-                            End If
+                            FileCopy(fi.FullName, pusf_archive_success_path(cls_EMU, fi.Name))
                         End If
                         Kill(fi.FullName)
                     End If

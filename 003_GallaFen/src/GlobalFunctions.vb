@@ -1642,6 +1642,40 @@ Public Class GlobalFunctions
     End Sub
 
     ''' <summary>
+    ''' Path of _name in the success archive of the emulation. When a file of that name is already
+    ''' archived, the name gets a prefix of the current short date and long time, with dots and
+    ''' colons stripped, joined to it by "_", so the earlier file is kept. The exact text depends on
+    ''' the current culture.
+    ''' </summary>
+    Public Shared Function pusf_archive_success_path(ByVal cls_Emu As Emulation, ByVal _name As String) As String
+        Dim target As String = System.IO.Path.Combine(cls_Emu.dir_archiv_success, _name)
+        If System.IO.File.Exists(target) Then
+            target = System.IO.Path.Combine(cls_Emu.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & _name)
+        End If
+        Return target
+    End Function
+
+    ''' <summary>
+    ''' _path as it is while no file of that name exists; else the same name with "_" and _id
+    ''' before the extension, so the earlier file is kept. "Freitext_12_0101.imp" with id 7 becomes
+    ''' "Freitext_12_0101_7.imp".
+    ''' </summary>
+    Public Shared Function pusf_path_with_id_if_taken(ByVal _path As String, ByVal _id As String) As String
+        If Not System.IO.File.Exists(_path) Then Return _path
+        Return System.IO.Path.Combine(System.IO.Path.GetDirectoryName(_path), System.IO.Path.GetFileNameWithoutExtension(_path) & "_" & _id & System.IO.Path.GetExtension(_path))
+    End Function
+
+    ''' <summary>
+    ''' A value with "<" or ">" goes into a CDATA section, others stay as they are. An entity such
+    ''' as "&lt;" would put an "&" into the form body, which prsf_GetData sends without URL
+    ''' encoding.
+    ''' </summary>
+    Public Shared Function pusf_xml_cdata(ByVal _value As String) As String
+        If _value Is Nothing OrElse _value.IndexOfAny("<>".ToCharArray) = -1 Then Return _value
+        Return "<![CDATA[" & _value & "]]>"
+    End Function
+
+    ''' <summary>
     ''' Treats _date as local time and returns its UTC value as a current-culture string. Date's
     ''' default value gives Nothing.
     ''' </summary>

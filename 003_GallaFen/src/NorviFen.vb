@@ -564,13 +564,7 @@ Public Class NorviFen
                         ' Copying to the success folder happens only when active_archiv_success is
                         ' "1". If the copy throws, Kill is skipped and the file stays in the watch
                         ' folder, so it is sent again on the next pass.
-                        If cls_EMU.active_archiv_success = "1" Then 'wird im Erfolgsordner gespeichert
-                            If IO.File.Exists(IO.Path.Combine(cls_EMU.dir_archiv_success, fileInfo.Name)) Then
-                                FileCopy(pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fileInfo.Name))
-                            Else
-                                FileCopy(pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, fileInfo.Name))
-                            End If
-                        End If
+                        If cls_EMU.active_archiv_success = "1" Then FileCopy(pfad, pusf_archive_success_path(cls_EMU, fileInfo.Name)) 'wird im Erfolgsordner gespeichert
                         Kill(pfad) 'Datei löschen im Hauptordner
                     Catch ex As Exception
                         GlobalFunctions.puss_log_data(user, ex, dir_debug)
@@ -721,9 +715,7 @@ Public Class NorviFen
                             ' The file name uses the device id and the timestamp to the second.
                             ' If that name is already taken, the message id is appended so the
                             ' earlier file is kept.
-                            Dim zielPfad As String = System.IO.Path.Combine(cls_EMU.dir_to_emu, "Freitext_" + _device + "_" + cls_Import.cls_root.sent + ".xml")
-                            If System.IO.File.Exists(zielPfad) Then zielPfad = System.IO.Path.Combine(cls_EMU.dir_to_emu, "Freitext_" + _device + "_" + cls_Import.cls_root.sent + "_" + message_id + ".xml")
-                            prs_Serialisieren(zielPfad, cls_Import.cls_root)
+                            prs_Serialisieren(pusf_path_with_id_if_taken(System.IO.Path.Combine(cls_EMU.dir_to_emu, "Freitext_" + _device + "_" + cls_Import.cls_root.sent + ".xml"), message_id), cls_Import.cls_root)
 
                             ' The message is marked read only after its file is written. If the
                             ' write throws, the message stays unread and is fetched again.
@@ -792,7 +784,7 @@ Public Class NorviFen
 
                         ' rte starts as Nothing, and VB concatenation treats Nothing as "".
                         rte += "<rtept>" +
-                                   "<description>" + prf_Xml_Text(.company) + " / " + prf_Xml_Text(.street) + " " + prf_Xml_Text(.postcode) + " " + prf_Xml_Text(.town) + "</description>" +
+                                   "<description>" + pusf_xml_cdata(.company) + " / " + pusf_xml_cdata(.street) + " " + pusf_xml_cdata(.postcode) + " " + pusf_xml_cdata(.town) + "</description>" +
                                    "<extensions>"
                         ' A shipment type of 128 or more marks every route point as "via".
                         ' Example: "130" adds the tag, "5" does not. A missing or non-numeric type
@@ -802,14 +794,14 @@ Public Class NorviFen
                         End If
 
                         rte += "<TourID>" + cls_Export.cls_root.shipment(0).mc + "</TourID>" +
-                               "<StationID>" + prf_Xml_Text(.nr) + "</StationID>" +
+                               "<StationID>" + pusf_xml_cdata(.nr) + "</StationID>" +
                                "<DeviceID>" + NorviFen_DeviceID + "</DeviceID>" +
-                               "<Typ>" + prf_Xml_Text(.type) + "</Typ>" +
-                               "<Nummer>" + prf_Xml_Text(.nr) + "</Nummer>" +
-                               "<code>" + prf_Xml_Text(.postcode) + "</code>" +
-                               "<street>" + prf_Xml_Text(.street) + "</street>" +
-                               "<city>" + prf_Xml_Text(.town) + "</city>" +
-                               "<country>" + prf_Xml_Text(GlobalFunctions.pusf_check_country(.country)) + "</country>" +
+                               "<Typ>" + pusf_xml_cdata(.type) + "</Typ>" +
+                               "<Nummer>" + pusf_xml_cdata(.nr) + "</Nummer>" +
+                               "<code>" + pusf_xml_cdata(.postcode) + "</code>" +
+                               "<street>" + pusf_xml_cdata(.street) + "</street>" +
+                               "<city>" + pusf_xml_cdata(.town) + "</city>" +
+                               "<country>" + pusf_xml_cdata(GlobalFunctions.pusf_check_country(.country)) + "</country>" +
                                "</extensions>" +
                                "</rtept>"
 
@@ -838,7 +830,7 @@ Public Class NorviFen
                             "</gpx>"
                 Dim sData As String = gpxHeader + rte + extension1
 
-                ' Station values with "<" or ">" are put into CDATA by prf_Xml_Text. Every "&"
+                ' Station values with "<" or ">" are put into CDATA by pusf_xml_cdata. Every "&"
                 ' becomes " und " so that the text can be parsed as XML in prf_Tour_Send.
                 sData = System.Text.RegularExpressions.Regex.Replace(sData, "&", " und ")
 
@@ -873,13 +865,7 @@ Public Class NorviFen
                         ' _fileinfos supplies the archive name. Called without it while archiving
                         ' is on, the copy throws, Kill is skipped and the file remains in the
                         ' watch folder.
-                        If cls_EMU.active_archiv_success = "1" Then 'wird im Erfolgsordner gespeichert
-                            If IO.File.Exists(IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name)) Then
-                                FileCopy(_pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & _fileinfos.Name))
-                            Else
-                                FileCopy(_pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name))
-                            End If
-                        End If
+                        If cls_EMU.active_archiv_success = "1" Then FileCopy(_pfad, pusf_archive_success_path(cls_EMU, _fileinfos.Name)) 'wird im Erfolgsordner gespeichert
                         Kill(_pfad) 'Datei löschen im Hauptordner
                     Catch ex As Exception
                         GlobalFunctions.puss_log_data(user, ex, dir_debug)
@@ -933,13 +919,6 @@ Public Class NorviFen
                 GlobalFunctions.puss_log_data(user, ex, dir_debug)
                 Return Nothing
             End Try
-        End Function
-
-        Private Function prf_Xml_Text(value As String) As String
-            ' An entity such as "&lt;" would put an "&" into the form body, which prsf_GetData
-            ' sends without URL encoding, so such a value goes into a CDATA section instead.
-            If value Is Nothing OrElse value.IndexOfAny("<>".ToCharArray) = -1 Then Return value
-            Return "<![CDATA[" + value + "]]>"
         End Function
 
 

@@ -670,11 +670,7 @@ Public Class PTV
                     If System.IO.File.Exists(_fileinfos.FullName) Then
 
                         If cls_EMU.active_archiv_success_bool = True Then
-                            If System.IO.File.Exists(IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name)) Then
-                                FileCopy(_pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & _fileinfos.Name))
-                            Else
-                                FileCopy(_pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name))
-                            End If
+                            FileCopy(_pfad, pusf_archive_success_path(cls_EMU, _fileinfos.Name))
                         End If
 
                         Kill(_pfad)

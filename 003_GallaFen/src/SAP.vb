@@ -384,11 +384,7 @@ Public Class SAP
                             ' The copy comes before Kill so the archive copy exists before the
                             ' source is removed. Deleting the file keeps the next watcher pass
                             ' from sending the order again.
-                            If File.Exists(Path.Combine(Me.cls_EMU.dir_archiv_success, fi.Name)) Then
-                                FileCopy(fi.FullName, Path.Combine(Me.cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fi.Name))
-                            Else
-                                FileCopy(fi.FullName, Path.Combine(Me.cls_EMU.dir_archiv_success, fi.Name))
-                            End If
+                            FileCopy(fi.FullName, pusf_archive_success_path(Me.cls_EMU, fi.Name))
                         End If
                         Kill(fi.FullName)
                     End If

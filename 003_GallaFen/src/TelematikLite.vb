@@ -346,11 +346,7 @@ Public Class TelematikLite
                         If cls_EMU.active_archiv_success_bool = True Then
                             ' The copy must finish before Kill runs, otherwise the order file is
                             ' lost even when archiving is switched on.
-                            If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, fi.Name)) Then
-                                FileCopy(fi.FullName, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fi.Name))
-                            Else
-                                FileCopy(fi.FullName, Path.Combine(cls_EMU.dir_archiv_success, fi.Name))
-                            End If
+                            FileCopy(fi.FullName, pusf_archive_success_path(cls_EMU, fi.Name))
                         End If
 
                         'delete file

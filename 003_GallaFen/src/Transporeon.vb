@@ -332,11 +332,7 @@ Public Class cls_Transporeon
                     If cls_EMU.active_archiv_success = "1" Then
                         ' The archive name is taken from _fileinfos, which prs_Add_Files always
                         ' passes.
-                        If IO.File.Exists(IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name)) Then
-                            FileCopy(_pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & _fileinfos.Name))
-                        Else
-                            FileCopy(_pfad, IO.Path.Combine(cls_EMU.dir_archiv_success, _fileinfos.Name))
-                        End If
+                        FileCopy(_pfad, pusf_archive_success_path(cls_EMU, _fileinfos.Name))
                     End If
                     ' The delete runs only after the copy. If copying throws, the file stays in
                     ' the watch folder and is picked up again on the next pass. When archiving is

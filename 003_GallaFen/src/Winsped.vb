@@ -444,11 +444,7 @@ Public Class Winsped
                                 ' before Kill, so if the copy throws, the delete is skipped and
                                 ' the file stays in the folder.
                                 If cls_EMU.active_archiv_success = "1" Then
-                                    If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, _fin.Name)) Then
-                                        FileCopy(_fin.FullName, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & _fin.Name))
-                                    Else
-                                        FileCopy(_fin.FullName, Path.Combine(cls_EMU.dir_archiv_success, _fin.Name))
-                                    End If
+                                    FileCopy(_fin.FullName, pusf_archive_success_path(cls_EMU, _fin.Name))
                                 End If
                                 Kill(_fin.FullName)
                             End If
@@ -557,12 +553,12 @@ Public Class Winsped
                             tourRoute &= "<type>" & deliver & "</type>"
                         End If
 
-                        tourRoute &= "<description>" & prf_Xml_Text(_TourMessage.StationLStName1) & " / " & prf_Xml_Text(_TourMessage.StationLStStrasseName) & " " & prf_Xml_Text(_TourMessage.StationLStStrasseNummer) & ", " & prf_Xml_Text(_TourMessage.StationPlz) & " " & prf_Xml_Text(_TourMessage.StationOrt) & "</description><extensions><street>" & _
-                                     prf_Xml_Text(_TourMessage.StationLStStrasseName) & " " & prf_Xml_Text(_TourMessage.StationLStStrasseNummer) & "</street> <code>" & prf_Xml_Text(_TourMessage.StationPlz) & "</code> <city>" & _
-                                     prf_Xml_Text(_TourMessage.StationOrt) & "</city> <country>" & prf_Xml_Text(GlobalFunctions.pusf_check_country(_TourMessage.StationLkz)) & "</country>"
+                        tourRoute &= "<description>" & pusf_xml_cdata(_TourMessage.StationLStName1) & " / " & pusf_xml_cdata(_TourMessage.StationLStStrasseName) & " " & pusf_xml_cdata(_TourMessage.StationLStStrasseNummer) & ", " & pusf_xml_cdata(_TourMessage.StationPlz) & " " & pusf_xml_cdata(_TourMessage.StationOrt) & "</description><extensions><street>" & _
+                                     pusf_xml_cdata(_TourMessage.StationLStStrasseName) & " " & pusf_xml_cdata(_TourMessage.StationLStStrasseNummer) & "</street> <code>" & pusf_xml_cdata(_TourMessage.StationPlz) & "</code> <city>" & _
+                                     pusf_xml_cdata(_TourMessage.StationOrt) & "</city> <country>" & pusf_xml_cdata(GlobalFunctions.pusf_check_country(_TourMessage.StationLkz)) & "</country>"
 
                         tourRoute &= "<TourID>" & _TourNumber & "</TourID><StationID>" &
-                        prf_Xml_Text(_TourMessage.Nachrichten_Nummer) & "</StationID><pos>" & pos.ToString & "</pos><DeviceID>" & _TourMessage.Fahrzeug_ID & "</DeviceID><Nummer>" & _TourMessage.Nummer & "</Nummer><Typ>" & NewTypeOrderFrom & "</Typ></extensions></rtept>"
+                        pusf_xml_cdata(_TourMessage.Nachrichten_Nummer) & "</StationID><pos>" & pos.ToString & "</pos><DeviceID>" & _TourMessage.Fahrzeug_ID & "</DeviceID><Nummer>" & _TourMessage.Nummer & "</Nummer><Typ>" & NewTypeOrderFrom & "</Typ></extensions></rtept>"
 
                         Try
                             ' The run of 50–59 records directly after a station belongs to that
@@ -601,7 +597,7 @@ Public Class Winsped
                 ' A bare "&" is not well-formed XML and would make XmlDocument.Load in
                 ' prf_Tour_Send fail. Every "&" in names, texts and addresses therefore becomes "
                 ' und ", so "A & B" is sent as "A  und  B". Station fields with "<" or ">" are
-                ' put into CDATA by prf_Xml_Text.
+                ' put into CDATA by pusf_xml_cdata.
                 tourHead = Regex.Replace(tourHead, "&", " und ")
 
                 ' If prf_Tour_Send returns Nothing (XML load or send error), reading .return
@@ -636,13 +632,6 @@ Public Class Winsped
                 GlobalFunctions.puss_log_data(cls_EMU, ex, dir_debug)
                 Return False
             End Try
-        End Function
-
-        Private Function prf_Xml_Text(_value As String) As String
-            ' An entity such as "&lt;" would put an "&" into the form body, which prsf_GetData
-            ' sends without URL encoding, so such a value goes into a CDATA section instead.
-            If _value Is Nothing OrElse _value.IndexOfAny("<>".ToCharArray) = -1 Then Return _value
-            Return "<![CDATA[" & _value & "]]>"
         End Function
 
         ''' <summary>

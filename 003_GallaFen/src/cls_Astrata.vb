@@ -220,11 +220,7 @@ Imports System.Threading
                 Else
                     If System.IO.File.Exists(fi.FullName) Then
                         If cls_EMU.active_archiv_success_bool = True Then
-                            If System.IO.File.Exists(Path.Combine(Me.cls_EMU.dir_archiv_success, fi.Name)) Then
-                                FileCopy(fi.FullName, Path.Combine(Me.cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fi.Name))
-                            Else
-                                FileCopy(fi.FullName, Path.Combine(Me.cls_EMU.dir_archiv_success, fi.Name))
-                            End If
+                            FileCopy(fi.FullName, pusf_archive_success_path(Me.cls_EMU, fi.Name))
                         End If
                         ' The file is deleted whether or not archiving is enabled, so with
                         ' archiving off a processed file is kept nowhere.

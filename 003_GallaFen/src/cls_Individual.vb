@@ -373,11 +373,7 @@ Public Class Individual
                     If IO.File.Exists(_path) Then
                         Dim objinfo As New System.IO.FileInfo(_path)
                         If cls_EMU.active_archiv_success = "1" Then
-                            If IO.File.Exists(IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name)) Then
-                                FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & objinfo.Name))
-                            Else
-                                FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name))
-                            End If
+                            FileCopy(_path, pusf_archive_success_path(cls_EMU, objinfo.Name))
                         End If
                         Kill(_path)
                     End If
@@ -599,11 +595,7 @@ Public Class Individual
                     If IO.File.Exists(_path) Then
                         Dim objinfo As New System.IO.FileInfo(_path)
                         If cls_EMU.active_archiv_success = "1" Then
-                            If IO.File.Exists(IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name)) Then
-                                FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & objinfo.Name))
-                            Else
-                                FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name))
-                            End If
+                            FileCopy(_path, pusf_archive_success_path(cls_EMU, objinfo.Name))
                         End If
                         Kill(_path)
                     End If
@@ -758,11 +750,7 @@ Public Class Individual
                     If IO.File.Exists(_path) Then
                         Dim objinfo As New System.IO.FileInfo(_path)
                         If cls_EMU.active_archiv_success = "1" Then
-                            If IO.File.Exists(IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name)) Then
-                                FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & objinfo.Name))
-                            Else
-                                FileCopy(_path, IO.Path.Combine(cls_EMU.dir_archiv_success, objinfo.Name))
-                            End If
+                            FileCopy(_path, pusf_archive_success_path(cls_EMU, objinfo.Name))
                         End If
                         Kill(_path)
                     End If

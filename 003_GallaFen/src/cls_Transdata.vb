@@ -166,9 +166,7 @@ Imports Newtonsoft.Json
 
                         ' The file name has one-second resolution. If that name is already
                         ' taken, the message id is appended so the earlier file is kept.
-                        Dim zielPfad As String = Path.Combine(cls_EMU.dir_to_emu, "Textmessage_" & Date.Now.ToString("dd_MM_yy_HH_mm_ss") & ".xml")
-                        If File.Exists(zielPfad) Then zielPfad = Path.Combine(cls_EMU.dir_to_emu, Path.GetFileNameWithoutExtension(zielPfad) & "_" & Message.messageid & ".xml")
-                        pusf_default_Serialisieren(zielPfad, cls_Import.cls_data)
+                        pusf_default_Serialisieren(pusf_path_with_id_if_taken(Path.Combine(cls_EMU.dir_to_emu, "Textmessage_" & Date.Now.ToString("dd_MM_yy_HH_mm_ss") & ".xml"), Message.messageid), cls_Import.cls_data)
 
                         ' The message is marked read only after its file is written. If saving
                         ' throws, it stays unread and is fetched again on the next poll, since
@@ -437,13 +435,7 @@ Imports Newtonsoft.Json
                         ' The copy to the success archive happens only when active_archiv_success
                         ' is "1". Kill runs either way, so the source file always leaves the watch
                         ' folder.
-                        If cls_EMU.active_archiv_success = "1" Then
-                            If File.Exists(Path.Combine(cls_EMU.dir_archiv_success, fi.Name)) Then
-                                FileCopy(filePath, Path.Combine(cls_EMU.dir_archiv_success, Now.ToShortDateString.Replace(".", "") & "_" & Now.ToLongTimeString.Replace(":", "") & "_" & fi.Name))
-                            Else
-                                FileCopy(filePath, Path.Combine(cls_EMU.dir_archiv_success, fi.Name))
-                            End If
-                        End If
+                        If cls_EMU.active_archiv_success = "1" Then FileCopy(filePath, pusf_archive_success_path(cls_EMU, fi.Name))
                         Kill(filePath)
                     Catch ex As Exception
                         puss_log_data(cls_EMU, ex, dir_debug)
