@@ -102,10 +102,7 @@ Partial Public Class frm_TALNOTIX_Emulation
                 If Not CBool(e.Cell.Value) Then
                     ' A Nothing Emulation value gives an empty string here, so the editor does
                     ' not keep the previous row's text.
-                    Try
-                        rtb_individual_texteditor.Text = Convert.ToString(e.Cell.Row.Cells("Emulation").Value)
-                    Catch ex As Exception
-                    End Try
+                    rtb_individual_texteditor.Text = Convert.ToString(e.Cell.Row.Cells("Emulation").Value)
 
                     ' While the text editor is in use, the cell is locked, and the apply button
                     ' becomes the only way to change it.
