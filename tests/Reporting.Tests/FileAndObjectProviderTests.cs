@@ -72,6 +72,18 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void Xml_SchemaTypedDecimalWithCents()
+        {
+            var doc = new XmlDocument();
+            doc.Schemas.Add(null, XmlReader.Create(new StringReader("<xs:schema xmlns:xs=\"http://www.w3.org/2001/XMLSchema\"><xs:element name=\"Touren\"><xs:complexType><xs:sequence>" +
+                "<xs:element name=\"Tour\" maxOccurs=\"unbounded\"><xs:complexType><xs:sequence><xs:element name=\"Preis\" type=\"xs:decimal\"/></xs:sequence></xs:complexType></xs:element>" +
+                "</xs:sequence></xs:complexType></xs:element></xs:schema>")));
+            doc.LoadXml("<Touren><Tour><Preis>12.50</Preis></Tour><Tour><Preis>7</Preis></Tour></Touren>");
+            doc.Validate(null);
+            Assert.Equal(new object[] { 12.5m, 7m }, Column(((IDataProvider)new XmlDataProvider(doc)).GetTable("Tour"), "Preis"));
+        }
+
+        [Fact]
         public void Json_FromStringReaderAndFile_FileNameAsParameter()
         {
             AssertFahrerUndTouren(new JsonDataProvider(FahrtenJson), "Fahrer", "Touren");

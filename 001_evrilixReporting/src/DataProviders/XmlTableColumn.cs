@@ -148,10 +148,14 @@ namespace evrilix.Reporting.DataProviders
                             case XmlTypeCode.UnsignedLong:
                             case XmlTypeCode.UnsignedShort:
                             case XmlTypeCode.UnsignedByte:
-
-                            case XmlTypeCode.Decimal:
                                 _content = node.ValueAsLong;
                                 DataType = typeof(Int64);
+                                provider.ColumnCache.AddColumn(tableName, this);
+                                break;
+
+                            case XmlTypeCode.Decimal:
+                                _content = node.ValueAs(typeof(decimal));
+                                DataType = typeof(decimal);
                                 provider.ColumnCache.AddColumn(tableName, this);
                                 break;
 
