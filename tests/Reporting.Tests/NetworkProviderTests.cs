@@ -176,6 +176,7 @@ namespace Reporting.Tests
                     new SharePointServer.Field { Title = "FahrerId", Kind = 1 }, new SharePointServer.Field { Title = "Fahrer", Kind = 7, LookupList = "Fahrer" } } };
                 touren.Items.Add(new Dictionary<string, object> { { "ID", 1 }, { "Ziel", "Hamburg" }, { "Km", 120.5 }, { "FahrerId", 1 } });
                 touren.Items.Add(new Dictionary<string, object> { { "ID", 2 }, { "Ziel", "Kiel" }, { "Km", 95 }, { "FahrerId", 2 } });
+                touren.Items.Add(new Dictionary<string, object> { { "ID", 3 }, { "Ziel", "Bremen" }, { "Km", 10 }, { "FahrerId", null } });
                 sp.Lists.Add(fahrer);
                 sp.Lists.Add(touren);
 
@@ -183,12 +184,13 @@ namespace Reporting.Tests
                 Assert.Equal(new[] { "Fahrer", "Touren" }, p.Tables.Select(t => t.TableName));
                 Assert.Equal(new object[] { "Anna", "Bert" }, Column(p.GetTable("Fahrer"), "Name"));
                 ITable t2 = p.GetTable("Touren");
-                Assert.Equal(2, t2.Count);
-                Assert.Equal(new object[] { "Hamburg", "Kiel" }, Column(t2, "Ziel"));
+                Assert.Equal(3, t2.Count);
+                Assert.Equal(new object[] { "Hamburg", "Kiel", "Bremen" }, Column(t2, "Ziel"));
                 ITableRelation rel = p.GetRelation("FahrerRelation");
                 Assert.Equal("Touren", rel.ParentTableName);
-                ITable lookup = t2.Rows.Last().GetChildTable(rel);
+                ITable lookup = t2.Rows.ElementAt(1).GetChildTable(rel);
                 Assert.Contains("Bert", Column(lookup, "Name"));
+                Assert.Null(t2.Rows.Last().GetChildTable(rel));
                 Assert.Throws<WebException>(() => ((IDataProvider)new SharePointDataProvider(sp.BaseUrl + "sites/fuhrpark", "leser", "falsch", "")).Tables);
             }
         }

@@ -124,6 +124,8 @@ namespace evrilix.Reporting.DataProviders
             try
             {
                 var parentColumn = this.Columns.Where(c => c.ColumnName.ToString() == relation.ParentColumnName).FirstOrDefault().Content;
+                // A row without a value in the relation column has no child rows.
+                if (parentColumn == null) return null;
                 List<string> parentValues = new List<string>();
                 if (parentColumn.GetType() == typeof(List<string>))
                     parentValues = parentColumn as List<string>;
