@@ -129,15 +129,15 @@ Public Class GlobalFunctions
 
     ''' <summary>
     ''' Drops the first line of a message. For "HEAD" &amp; CRLF &amp; "body" the newline is at 4,
-    ''' so 4 + 2 = 6 characters go and "body" remains. When nothing follows the newline the message
-    ''' is returned whole. A null message lands in the catch and comes back as Nothing.
+    ''' so 4 + 2 = 6 characters go and "body" remains. A message without a newline, or with nothing
+    ''' after it, is returned whole. A null message lands in the catch and comes back as Nothing.
     ''' </summary>
     Public Shared Function TextFromMessagetext(ByVal _Message As String) As String
         Try
             Dim LenRes = _Message.IndexOf(vbNewLine) + 2
             Dim Length = _Message.Length
             Dim res = _Message
-            If Length > LenRes Then
+            If LenRes > 1 AndAlso Length > LenRes Then
                 res = Right(_Message, _Message.Length - LenRes)
             End If
             Return res
@@ -2269,7 +2269,7 @@ Public Class GlobalFunctions
             If _talnotix Is Nothing Then
                 url = user.url_version & "currentversion.php"
             Else
-                With Talnotix1
+                With _talnotix
                     webclient.Add("version", .ftp_version)
                     webclient.Add("art", .ftp_art)
                     webclient.Add("url", .ftp_url)
