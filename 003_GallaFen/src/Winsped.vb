@@ -2058,7 +2058,7 @@ Public Class Winsped
                 End With
 
                 Dim neupfad As String = Path.Combine(cls_EMU.dir_to_emu, "GeoPos_" & DateTime.Now.ToString("ddMMyy_HHmmss") & ".txt")
-                prs_save(neupfad)
+                prs_save(GlobalFunctions.pusf_path_with_id_if_taken(neupfad, applianceId))
             Catch ex As Exception
                 GlobalFunctions.puss_log_data(cls_EMU, ex, dir_debug)
             End Try
@@ -2328,7 +2328,7 @@ Public Class Winsped
                                     ' ddMMyy_HHmmss and ".txt".
                                     neupfad = System.Text.RegularExpressions.Regex.Replace(status.tourID, "[\/.,!?;:]", "#")
 
-                                    prs_save(Path.Combine(cls_EMU.dir_to_emu, neupfad & DateTime.Now.ToString("ddMMyy_HHmmss") & ".txt"))
+                                    prs_save(GlobalFunctions.pusf_path_with_id_if_taken(Path.Combine(cls_EMU.dir_to_emu, neupfad & DateTime.Now.ToString("ddMMyy_HHmmss") & ".txt"), status.extensions.jobstatusid))
                                     GlobalFunctions.pusf_mark_order_as_read(status.extensions.jobstatusid, user)
                                 ElseIf fo_Action = "Stationsstatus" Then
                                     With cls_Import
@@ -2350,7 +2350,8 @@ Public Class Winsped
 
                                     End With
                                     GlobalFunctions.puss_log_data(cls_EMU, "Stationsstatus für die Station " & cls_Import.Nachrichten_Nummer & " mit der Tournummer (" & status.extensions.TourID & ") erhalten. Status = " & status.name & " / " & cls_Import.Nummer, dir_debug, )
-                                    prs_save(Path.Combine(cls_EMU.dir_to_emu, neupfad & DateTime.Now.ToString("ddMMyy_HHmmss") & ".txt"))
+                                    neupfad = System.Text.RegularExpressions.Regex.Replace(If(status.tourID, ""), "[\/.,!?;:]", "#")
+                                    prs_save(GlobalFunctions.pusf_path_with_id_if_taken(Path.Combine(cls_EMU.dir_to_emu, neupfad & DateTime.Now.ToString("ddMMyy_HHmmss") & ".txt"), status.extensions.jobstatusid))
                                     GlobalFunctions.pusf_mark_order_as_read(status.extensions.jobstatusid, user)
                                 End If
                             End If
