@@ -239,7 +239,7 @@ Public Class FMSStatus
         End Set
     End Property
 
-    Public Function Clone() As Stations
-        Return DirectCast(Me.MemberwiseClone(), Stations)
+    Public Function Clone() As FMSStatus
+        Return DirectCast(Me.MemberwiseClone(), FMSStatus)
     End Function
 End Class
