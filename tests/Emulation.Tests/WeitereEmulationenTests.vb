@@ -199,6 +199,7 @@ Public Class WeitereEmulationenTests
         Using u As New Umgebung(Zwei & ",""messages"":[{""id"":""5"",""deviceid"":""12"",""data"":""Bin da"",""dir"":""from"",""read"":""0""}]" &
                 ",""jobs"":[{""jobid"":""9"",""deviceid"":""11"",""gpxpackage"":""<gpx><extensions><TourID>T100</TourID><ReferenzId>R-1</ReferenzId></extensions></gpx>""}]" &
                 ",""statuschanges"":[{""name"":""110"",""time"":""2026-12-15 09:10:00"",""jobid"":""9"",""deviceid"":""11"",""extensions"":{""jobstatusid"":""901"",""read"":""0"",""jobid"":""9""}}," &
+                "{""name"":""220"",""time"":""2026-12-15 09:15:00"",""jobid"":""9"",""deviceid"":""11"",""extensions"":{""jobstatusid"":""903"",""read"":""0"",""jobid"":""9"",""StationID"":""S-1"",""Typ"":""1""}}," &
                 "{""name"":""60"",""desc"":""Anhang"",""time"":""2026-12-15 09:20:00"",""jobid"":""9"",""deviceid"":""11"",""extensions"":{""jobstatusid"":""902"",""read"":""0"",""jobid"":""9"",""type"":""signature"",""lastName"":""Muster"",""data"":""" & png & """}}]}")
             Schreibe(u, "nachricht.txt", "20|20261215|1000|11|M-100|Fahrertext=Bitte Rampe 4|" & vbCrLf)
             Dim station = Function(nr As String, art As String, ort As String) "40|20261215|1000|12|" & nr & "|StationArt=" & art & "|StationLStName1=Firma " & nr &
@@ -210,7 +211,8 @@ Public Class WeitereEmulationenTests
 
             Dim praefixe = {"Message_Send_", "Sign_9_", "Message_5_", "GeoPos_"}
             Assert.True(u.Warte(Function() u.Dateien("Success").Length = 2 AndAlso u.Dateien("ToGPS").Length = 1 AndAlso u.Dateien("ToGPS")(0) Like "GPS_?_kaputt.txt" AndAlso
-                praefixe.All(Function(p) u.Dateien("ToEmu").Any(Function(f) f.StartsWith(p))), 150), u.Protokoll() & String.Join(" ", u.Dateien("ToGPS").Concat(u.Dateien("ToEmu"))))
+                praefixe.All(Function(p) u.Dateien("ToEmu").Any(Function(f) f.StartsWith(p))) AndAlso
+                {"T100", "GeoPos_"}.All(Function(p) u.Dateien("ToEmu").Count(Function(f) f.StartsWith(p)) = 2), 150), u.Protokoll() & String.Join(" ", u.Dateien("ToGPS").Concat(u.Dateien("ToEmu"))))
             Dim st = u.State()
             Assert.Equal("11 Bitte Rampe 4", st("messages").Where(Function(m) m("dir").ToString = "to").Select(Function(m) m("deviceid").ToString & " " & m("data").ToString).Single)
             Dim job = st("jobs").Last
@@ -220,7 +222,22 @@ Public Class WeitereEmulationenTests
             Assert.Contains("|SIGNFILE=PIX\Sign_9_", File.ReadAllText(Directory.GetFiles(u.P("ToEmu"), "Sign_9_*.txt").Single))
             Dim antwort = Directory.GetFiles(u.P("ToEmu"), "Message_5_*.txt").Single
             Assert.Contains("|Fahrertext=Bin da|", File.ReadAllText(antwort))
-            Assert.Equal({"1", "1"}, st("statuschanges").Select(Function(s) s("extensions")("read").ToString))
+            Assert.Equal({"1", "1", "1"}, st("statuschanges").Select(Function(s) s("extensions")("read").ToString))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Nachrichtentext_ohne_Kopfzeile_bleibt_ganz()
+        Assert.Equal("Bin da", GlobalFunctions.TextFromMessagetext("utf8" & vbCrLf & "Bin da"))
+        Assert.Equal("Bin da", GlobalFunctions.TextFromMessagetext("Bin da"))
+    End Sub
+
+    <Fact>
+    Public Sub Versionsdienst_speichert_die_uebergebene_Version()
+        Using u As New Umgebung(Zwei & "}")
+            u.User.url_version = u.User.url_www.TrimEnd("?"c)
+            Dim neu = pusf_talnotix(u.User, New Updater With {.ftp_version = "2.0", .ftp_art = "voll", .ftp_url = "ftp://127.0.0.1/", .ftp_user = "upd", .ftp_key = "geheim"})
+            Assert.Equal({"2.0", "upd"}, {neu.ftp_version, u.State()("version")("username").ToString})
         End Using
     End Sub
 
