@@ -231,6 +231,7 @@ Partial Public Class TALNOTIX
                                     Exit Sub
                                 End Try
                                 _steamWrite.Write(_word_array, 0, _word_array.Length)
+                                _steamWrite.Close()
                                 Dim _Response As System.Net.HttpWebResponse = Nothing
 
                                 Try
@@ -273,6 +274,7 @@ Partial Public Class TALNOTIX
                                     puss_log_data(_user, exResponsestatus_Code, _dir_debug)
                                     If _debugMode Then RaiseEvent NewProtocolMessage(System.DateTime.Now, "TALNOTIX", Nothing, exResponsestatus_Code)
                                 End If
+                                _Response.Close()
                             End If
 
                         Next
@@ -389,6 +391,7 @@ Partial Public Class TALNOTIX
 
                         ' Send the POST data
                         _steamWrite.Write(byteArray, 0, byteArray.Length)
+                        _steamWrite.Close()
 
                         Dim _Response As System.Net.HttpWebResponse = Nothing
                         Try
@@ -427,6 +430,7 @@ Partial Public Class TALNOTIX
 #Enable Warning BC42105 ' Funktion gibt nicht alle Codepfade einen Wert zurück
                             If _debugMode Then RaiseEvent NewProtocolMessage(System.DateTime.Now, "TALNOTIX", Nothing, exResponsestatus_Code)
                         End If
+                        _Response.Close()
                     Next
 
                 Catch ex As Exception
