@@ -114,12 +114,12 @@ Partial Public Class frm_TALNOTIX_Account
     ''' with SCardReleaseContext. Both reserved parameters must be zero.
     ''' </summary>
     Public Declare Function SCardEstablishContext Lib "winscard.dll" (
-  ByVal lScope As Long,
-  ByVal pvReserved1 As Long, ByVal pvReserved2 As Long,
-  ByRef hContext As Long) As Long
+  ByVal lScope As Integer,
+  ByVal pvReserved1 As IntPtr, ByVal pvReserved2 As IntPtr,
+  ByRef hContext As IntPtr) As Integer
 
     Public Declare Function SCardReleaseContext Lib "winscard.dll" (
-  ByVal hContext As Long) As Long
+  ByVal hContext As IntPtr) As Integer
 
     ''' <summary>
     ''' This uses the ANSI export, the same one as SCardListReadersA below. The reader list comes
@@ -129,60 +129,60 @@ Partial Public Class frm_TALNOTIX_Account
     ''' length.
     ''' </summary>
     Public Declare Function SCardListReaders Lib "winscard.dll" Alias "SCardListReadersA" (
-  ByVal hContext As Long,
+  ByVal hContext As IntPtr,
   ByVal mszGroups As String, ByVal mszReaders As String,
-  ByRef lLenResponse As Long) As Long
+  ByRef lLenResponse As Integer) As Integer
 
     ''' <summary>
     ''' hCard and lActiveProtocol are outputs. The reader name must match a name from the reader
     ''' list exactly.
     ''' </summary>
     Public Declare Function SCardConnect Lib "winscard.dll" Alias "SCardConnectA" (
-  ByVal hContext As Long,
+  ByVal hContext As IntPtr,
   ByVal szReader As String,
-  ByVal lShareMode As Long,
-  ByVal lPreferredProtocols As Long,
-  ByRef hCard As Long,
-  ByRef lActiveProtocol As Long) As Long
+  ByVal lShareMode As Integer,
+  ByVal lPreferredProtocols As Integer,
+  ByRef hCard As IntPtr,
+  ByRef lActiveProtocol As Integer) As Integer
 
     Public Declare Function SCardDisconnect Lib "winscard.dll" (
-  ByVal hCard As Long,
-  ByVal lDisposition As Long) As Long
+  ByVal hCard As IntPtr,
+  ByVal lDisposition As Integer) As Integer
 
     ''' <summary>
     ''' szRecvBuffer is a ByVal string that the call writes into, so it must already hold
-    ''' lRecvLength characters. On return, lRecvLength holds the number of bytes received. Passing 0
-    ''' for pioRecvPci means no receive header is wanted.
+    ''' lRecvLength characters. On return, lRecvLength holds the number of bytes received.
+    ''' Passing IntPtr.Zero for pioRecvPci means no receive header is wanted.
     ''' </summary>
     Public Declare Function SCardTransmit Lib "winscard.dll" (
-  ByVal hCard As Long,
+  ByVal hCard As IntPtr,
   ByRef pioSendPci As SCARD_IO_REQUEST,
-  ByVal szSendBuffer As String, ByVal lSendLength As Long,
-  ByVal pioRecvPci As Long,
-  ByVal szRecvBuffer As String, ByRef lRecvLength As Long) As Long
+  ByVal szSendBuffer As String, ByVal lSendLength As Integer,
+  ByVal pioRecvPci As IntPtr,
+  ByVal szRecvBuffer As String, ByRef lRecvLength As Integer) As Integer
 
     ''' <summary>
     ''' This is the same entry point as SCardListReaders above, declared directly under its export
     ''' name.
     ''' </summary>
     Public Declare Function SCardListReadersA Lib "winscard.dll" (
-    ByVal hContext As Long,
+    ByVal hContext As IntPtr,
     ByVal mszGroups As String,
     ByVal mszReaders As String,
-    ByRef lLenResponse As Long
-   ) As Long
+    ByRef lLenResponse As Integer
+   ) As Integer
 
     ''' <summary>
     ''' This is the same entry point as SCardConnect above, declared directly under its export name.
     ''' </summary>
     Public Declare Function SCardConnectA Lib "winscard.dll" (
-    ByVal hContext As Long,
+    ByVal hContext As IntPtr,
     ByVal szReader As String,
-    ByVal lShareMode As Long,
-    ByVal lPreferredProtocols As Long,
-    ByRef hCard As Long,
-    ByRef lActiveProtocol As Long
-   ) As Long
+    ByVal lShareMode As Integer,
+    ByVal lPreferredProtocols As Integer,
+    ByRef hCard As IntPtr,
+    ByRef lActiveProtocol As Integer
+   ) As Integer
 
     Public Structure SCARD_IO_REQUEST
         Public dwProtocol As Integer
