@@ -2308,6 +2308,11 @@ Public Class Winsped
                                 Dim _PosBreite = prf_Winsped_Convert_Position(order.lat, "N")
                                 Dim _PosLaenge = prf_Winsped_Convert_Position(order.lon, "E")
                                 cls_Import = New Import
+                                ' Tour and station status files are named by the tour id. Slash,
+                                ' dot, comma, "!", "?", ";" and ":" in it become "#", and the
+                                ' timestamp follows without a separator. The tour id "T/12.3"
+                                ' gives a file named "T#12#3" plus ddMMyy_HHmmss and ".txt".
+                                neupfad = System.Text.RegularExpressions.Regex.Replace(If(status.tourID, ""), "[\/.,!?;:]", "#")
                                 If fo_Action = "Tourstatus" Then
                                     cls_Import = New Import
                                     With cls_Import
@@ -2322,12 +2327,6 @@ Public Class Winsped
                                         .Zeit = Date.Now.ToString("HHmm")
                                     End With
                                     GlobalFunctions.puss_log_data(cls_EMU, "Tourstatus für die Tour " & cls_Import.Nachrichten_Nummer & " erhalten. Status = " & status.name & " / " & cls_Import.Nummer, dir_debug, )
-                                    ' Slash, dot, comma, "!", "?", ";" and ":" in the tour id
-                                    ' become "#", and the timestamp follows without a separator.
-                                    ' The tour id "T/12.3" gives a file named "T#12#3" plus
-                                    ' ddMMyy_HHmmss and ".txt".
-                                    neupfad = System.Text.RegularExpressions.Regex.Replace(status.tourID, "[\/.,!?;:]", "#")
-
                                     prs_save(GlobalFunctions.pusf_path_with_id_if_taken(Path.Combine(cls_EMU.dir_to_emu, neupfad & DateTime.Now.ToString("ddMMyy_HHmmss") & ".txt"), status.extensions.jobstatusid))
                                     GlobalFunctions.pusf_mark_order_as_read(status.extensions.jobstatusid, user)
                                 ElseIf fo_Action = "Stationsstatus" Then
@@ -2350,7 +2349,6 @@ Public Class Winsped
 
                                     End With
                                     GlobalFunctions.puss_log_data(cls_EMU, "Stationsstatus für die Station " & cls_Import.Nachrichten_Nummer & " mit der Tournummer (" & status.extensions.TourID & ") erhalten. Status = " & status.name & " / " & cls_Import.Nummer, dir_debug, )
-                                    neupfad = System.Text.RegularExpressions.Regex.Replace(If(status.tourID, ""), "[\/.,!?;:]", "#")
                                     prs_save(GlobalFunctions.pusf_path_with_id_if_taken(Path.Combine(cls_EMU.dir_to_emu, neupfad & DateTime.Now.ToString("ddMMyy_HHmmss") & ".txt"), status.extensions.jobstatusid))
                                     GlobalFunctions.pusf_mark_order_as_read(status.extensions.jobstatusid, user)
                                 End If
