@@ -233,19 +233,20 @@ Public Class TelematikLite
 
                 lst_inputfile.Dispose()
 
-                ' Posting the first non-empty line already archives or deletes the source file in
-                ' the Finally block below, so later lines are only processed because the whole
-                ' file was read into memory first.
+                ' The source file is archived and deleted only after its last non-empty line, so
+                ' a later line that fails still finds the file and moves it to the error folder.
+                Dim int_last As Integer = tmp_list_of_string.FindLastIndex(Function(s) s <> "")
                 For Each line In tmp_list_of_string
 
                     If line Is Nothing = False AndAlso line Is "" = False Then
 
                         tmp_Export = prf_string_to_cls_export(line)
 
-                        Call prs_Tour_XML_Template_Create(fi, tmp_Export)
+                        Call prs_Tour_XML_Template_Create(fi, tmp_Export, int_counter = int_last)
 
                     End If
 
+                    int_counter += 1
                 Next
 
 
@@ -260,7 +261,7 @@ Public Class TelematikLite
         ''' Returns the GPX text on success and Nothing after an exception. The archive or fail
         ''' handling in Finally runs in both cases.
         ''' </summary>
-        Private Function prs_Tour_XML_Template_Create(ByVal fi As FileInfo, ByVal cls_exp As TelematikLite.Export) As String
+        Private Function prs_Tour_XML_Template_Create(ByVal fi As FileInfo, ByVal cls_exp As TelematikLite.Export, ByVal last_line As Boolean) As String
 
             Dim truth As Boolean
             truth = True
@@ -337,10 +338,9 @@ Public Class TelematikLite
 
                 Else
 
-                    ' A file that is already gone is skipped. This happens for the second and
-                    ' later lines of the same file, so the archive copy and Kill run at most once
-                    ' per file.
-                    If File.Exists(fi.FullName) Then
+                    ' Only the file's last line archives and deletes it. A file that is already
+                    ' gone, moved to the error folder by a failed earlier line, is skipped.
+                    If last_line AndAlso File.Exists(fi.FullName) Then
 
                         'copy to archiv_s/h dir
                         If cls_EMU.active_archiv_success_bool = True Then

@@ -16,11 +16,13 @@ Public Class WeitereEmulationenTests
             Schreibe(u, "auftraege.txt", "Kunde A;Weg 1;80331;Muenchen;Baustelle Nord;Ring 5;85748;Garching;Kies 16t;Zufahrt Tor 2" & vbCrLf &
                      "Kunde B;Weg 2;90402;Nuernberg;Baustelle Sued;Allee 9;91052;Erlangen;Beton C25;ab 7 Uhr" & vbCrLf)
             Schreibe(u, "kaputt.txt", "Kunde C;Weg 3;10115" & vbCrLf)
+            ' Die zweite Zeile ist zu kurz: die Datei geht trotz gesendeter erster Zeile den Fehlerweg.
+            Schreibe(u, "gemischt.txt", "Kunde D;Weg 4;20095;Hamburg;Lager;Kai 1;21129;Hamburg;Sand 8t;x" & vbCrLf & "Kunde E;Weg 5;10115" & vbCrLf)
             u.Lade("9", "TelematikLite")
             u.Starte("pus_Filewatcher")
 
-            Assert.True(u.Warte(Function() u.Dateien("Success").SequenceEqual({"auftraege.txt"}) AndAlso u.Dateien("ToGPS").SequenceEqual({"GPS_1_kaputt.txt"})))
-            Dim jobs = u.State()("jobs").ToList
+            Assert.True(u.Warte(Function() u.Dateien("Success").SequenceEqual({"auftraege.txt"}) AndAlso u.Dateien("ToGPS").SequenceEqual({"GPS_1_gemischt.txt", "GPS_1_kaputt.txt"})))
+            Dim jobs = u.State()("jobs").Where(Function(j) j("name").ToString <> "Sand 8t").ToList
             Assert.Equal({"Kies 16t job/save", "Beton C25 job/save"}, jobs.Select(Function(j) j("name").ToString & " " & j("action").ToString))
             Assert.Contains("<city>Garching</city><street>Ring 5</street>", jobs(0)("gpxpackage").ToString)
         End Using
