@@ -230,8 +230,8 @@ Public Class Dako
                 ' adds src, number and type before the single rtept, so the route point comes
                 ' last inside rte.
                 xmltext = header & footer & waypoint & finishtem
-                ' The post to the gateway is not URL-encoded, so an "&" is replaced, as in the
-                ' other emulations, instead of written as an entity.
+                ' An "&" is replaced, as in the other emulations, instead of written as an
+                ' entity.
                 xmltext = System.Text.RegularExpressions.Regex.Replace(xmltext, "&", " und ")
 
                 Dim result As Send = prf_Tour_Template_Send(xmltext, fi, cls_exp)

@@ -495,10 +495,9 @@ Public Class GlobalFunctions
             Dim WebReq As StreamWriter
             WebReq = New StreamWriter(request.GetRequestStream(), New System.Text.UTF8Encoding(False))
             For Each pair As KeyValuePair(Of String, String) In parameters
-                ' Each pair is written as "key=value&" without URL encoding, leaving a trailing
-                ' '&'. Values must not contain '&', '=' or '+', or the server reads different
-                ' fields.
-                WebReq.Write(pair.Key + "=" + pair.Value + "&")
+                ' Each pair is written as "key=value&" with the value URL-encoded, leaving a
+                ' trailing '&'. A value with '&', '=', '+' or '%' reaches the server unchanged.
+                WebReq.Write(pair.Key + "=" + WebUtility.UrlEncode(pair.Value) + "&")
             Next
 
 
@@ -1666,9 +1665,8 @@ Public Class GlobalFunctions
     End Function
 
     ''' <summary>
-    ''' A value with "<" or ">" goes into a CDATA section, others stay as they are. An entity such
-    ''' as "&lt;" would put an "&" into the form body, which prsf_GetData sends without URL
-    ''' encoding.
+    ''' A value with "<" or ">" goes into a CDATA section, others stay as they are, instead of an
+    ''' entity such as "&lt;".
     ''' </summary>
     Public Shared Function pusf_xml_cdata(ByVal _value As String) As String
         If _value Is Nothing OrElse _value.IndexOfAny("<>".ToCharArray) = -1 Then Return _value

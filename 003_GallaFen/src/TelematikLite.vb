@@ -293,9 +293,8 @@ Public Class TelematikLite
                 extension_head = "</rte><extensions><TourID>" & cls_exp.Dispoartikel & "</TourID></extensions></gpx>"
 
                 xml = head_1 & head_2 & rte & extension_head
-                ' Field values go into the markup unescaped, and the post to the gateway is not
-                ' URL-encoded, so every "&" becomes " und ", as in the other emulations. Angle
-                ' brackets were stripped when the file was read.
+                ' Field values go into the markup unescaped, so every "&" becomes " und ", as in
+                ' the other emulations. Angle brackets were stripped when the file was read.
                 xml = System.Text.RegularExpressions.Regex.Replace(xml, "&", " und ")
 
                 'send stream

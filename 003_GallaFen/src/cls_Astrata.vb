@@ -187,8 +187,7 @@ Imports System.Threading
                 Message_XML_txt_end = "</rte><extensions><TourID>" & cls_exp.Dispoartikel & "</TourID></extensions></gpx>"
 
                 Message_XML_txt = Message_XML_txt_start & Message_XML_txt_cmt & Message_XML_txt_rtept & Message_XML_txt_end
-                ' The post to the gateway is not URL-encoded, so every "&" becomes " und ", as in
-                ' the other emulations, instead of an entity.
+                ' Every "&" becomes " und ", as in the other emulations, instead of an entity.
                 Message_XML_txt = System.Text.RegularExpressions.Regex.Replace(Message_XML_txt, "&", " und ")
 
                 Dim cls_send As Send = prf_Tour_Template_Send(Message_XML_txt, fi, cls_exp)

@@ -12,7 +12,7 @@ Account: url_www = url_live = http://127.0.0.1:PORT/?   DriverCardURL = http://1
 Tests:   GET /_state returns the state as JSON; POST /_state with a JSON object merges its keys
          into the state (seed devices, files, ...).
 
-Form API: POST k=v&k=v (not URL-encoded) or multipart/form-data (dataoverip/send); the handler
+Form API: POST k=v&k=v (URL-encoded) or multipart/form-data (dataoverip/send); the handler
 is chosen by "module/action". Other POSTs (octet-stream, JSON) and the version service of the update
 (POST .../currentversion.php, .../currentversionset.php; state "version") by the URL path, e.g. "drivercard".
 Text replies are key:=value;... with return:=-1 on success.
@@ -375,8 +375,7 @@ class Handler(BaseHTTPRequestHandler):
                 if ctype.startswith("multipart/"):
                     f = parse_multipart(body, ctype)
                 else:
-                    f = dict(kv.split("=", 1) if "=" in kv else (kv, "")
-                             for kv in body.decode("utf-8-sig").split("&") if kv)
+                    f = dict(parse_qsl(body.decode("utf-8-sig"), keep_blank_values=True))
                 key = "%s/%s" % (f.get("module"), f.get("action"))
                 STATE["calls"] = (STATE["calls"] + [{k: v for k, v in f.items() if k not in ("pwd", "file")}])[-500:]
                 h = globals().get("h_" + key.replace("/", "_"))

@@ -19,7 +19,7 @@ Public Class EmulationTests
     <Fact>
     Public Sub CLogistic_Exportdateien_gehen_als_Nachricht_und_Tour_ans_Gateway()
         Using u As New Umgebung(Zwei & "}")
-            Schreibe(u, "Freitext_101.xml", "<Export><Freitext_zum_Fahrzeug><NachrichtID>101</NachrichtID><FahrzeugID>12</FahrzeugID><Text>Rampe 3</Text></Freitext_zum_Fahrzeug></Export>")
+            Schreibe(u, "Freitext_101.xml", "<Export><Freitext_zum_Fahrzeug><NachrichtID>101</NachrichtID><FahrzeugID>12</FahrzeugID><Text>Rampe 3 + 4 = 50%</Text></Freitext_zum_Fahrzeug></Export>")
             Schreibe(u, "Tour_T100.xml", "<Export><Tour><TourID>T100</TourID><Tournummer>100</Tournummer><FahrzeugID>11</FahrzeugID></Tour>" &
                      Station("S1", 1) & Station("S2", 2) & "<Sendpos><SendposID>P1</SendposID><LadeStationID>S1</LadeStationID></Sendpos></Export>")
             Schreibe(u, "Tour_ohne_Station.xml", "<Export><Tour><TourID>T300</TourID><FahrzeugID>11</FahrzeugID></Tour></Export>")
@@ -29,7 +29,7 @@ Public Class EmulationTests
             Assert.True(u.Warte(Function() u.Dateien("Success").Length = 2 AndAlso u.Dateien("ToGPS").Contains("GPS_1_Tour_ohne_Station.xml")))
             Assert.Equal({"Freitextmeldung_101.imp", "TourstatusT100.imp"}, u.Dateien("ToEmu"))
             Dim st = u.State()
-            Assert.Equal("Rampe 3", st("messages").Single(Function(m) m("deviceid").ToString = "12")("data").ToString)
+            Assert.Equal("Rampe 3 + 4 = 50%", st("messages").Single(Function(m) m("deviceid").ToString = "12")("data").ToString)
             Dim job = st("jobs").Single()
             Assert.Equal({"T100", "11"}, {job("uniqueid").ToString, job("deviceid").ToString})
             Assert.Contains("<StationID>S2</StationID>", job("gpxpackage").ToString)
