@@ -178,7 +178,8 @@ Public Class Winsped
         ''' <summary>
         ''' Asks for received messages in consecutive time windows. The first call covers the empty
         ''' span from Now to Now. Each later call covers the span since the end of the previous one,
-        ''' with at most 1000 messages per call.
+        ''' with at most 1000 messages per call; a full call is followed by one for the next 1000 of
+        ''' the same window, and a failed call is asked again as part of the next window.
         ''' </summary>
         Public Sub pus_From_Device() Implements IEmulation.pus_From_Device
             Dim _from As Date = Now
@@ -201,15 +202,20 @@ Public Class Winsped
                         GlobalFunctions.puss_log_data(cls_EMU, "Keine Textnachrichten vorhanden.", dir_debug,
                                                       False)
                     End If
+                    _receivedMessages.cSend.msgOffset = If(_receivedMessages.cResult.Count = 1000, _receivedMessages.cSend.msgOffset + 1000, 0)
 
                 Catch ex As Exception
                     GlobalFunctions.puss_log_data(cls_EMU, ex, dir_debug)
+                    If _receivedMessages.cSend.msgOffset = 0 Then _to = _from
                 Finally
                     Threading.Thread.Sleep(cls_EMU.Devicewatcher_interval)
-                    ' The window moves on in Finally, so it also advances after an exception, and
-                    ' a failed window is never asked again.
-                    _from = _to
-                    _to = Now
+                    ' The window moves on in Finally unless the next 1000 messages of the same
+                    ' window are asked for. After an exception it starts at the failed window's
+                    ' start.
+                    If _receivedMessages.cSend.msgOffset = 0 Then
+                        _from = _to
+                        _to = Now
+                    End If
                 End Try
             Loop
         End Sub
@@ -1626,8 +1632,9 @@ Public Class Winsped
                                 str = str & .Nummer & "|" & .Datum & "|" & .Zeit & "|" & .Fahrzeug_ID & "|" & .Nachrichten_Nummer & "|PosBreite=" & .PosBreite & "|PosLaenge=" & .PosLaenge & "|"
                             Case "25"
                                 ' A Fahrertext of Nothing throws here. The Catch logs it and no
-                                ' file is written.
-                                .Fahrertext = .Fahrertext.Trim(vbCrLf)
+                                ' file is written. Line breaks and "|" inside the text become " / ",
+                                ' so the record stays one line of fields.
+                                .Fahrertext = System.Text.RegularExpressions.Regex.Replace(.Fahrertext.Trim(vbCrLf), "\r\n|[\r\n|]", " / ")
                                 str = str & .Nummer & "|" & .Datum & "|" & .Zeit & "|" & .Fahrzeug_ID & "|" & .Nachrichten_Nummer & "|PosBreite=" & .PosBreite & "|PosLaenge=" & .PosLaenge & "|Fahrertext=" & .Fahrertext & "|"
                             Case "110", "115", "120", "125"
                                 str = str & .Nummer & "|" & .Datum & "|" & .Zeit & "|" & .Fahrzeug_ID & "|" & .Nachrichten_Nummer & "|"

@@ -241,7 +241,7 @@ def h_fms_getlive(st, f, b):
 def g_received(st, q):
     """GET .../dataoverip/message/list/received (account url_received): [meta, rows], a row being
     [id, "utf8" CRLF text, ts, read, deviceid] of the messages from the devices received (ts, UTC) in
-    from <= ts < to; a message without ts is taken as received now."""
+    from <= ts < to, limit rows from msgOffset on; a message without ts is taken as received now."""
     if q.get("user") != st["account"] or q.get("password") != st["key"]:
         return [{"error": "Benutzer oder Passwort falsch"}]
     devs = [d for d in (q.get("devices") or "").split(",") if d]
@@ -250,7 +250,7 @@ def g_received(st, q):
         m.setdefault("ts", time.strftime("%Y-%m-%d %H:%M:%S", time.gmtime()))
     rows = [[int(m["id"]), "utf8\r\n" + m.get("data", ""), m["ts"], m.get("read", "0") == "1", int(m["deviceid"])]
             for m in ms if q.get("from", "") <= m["ts"] < q.get("to", "9999")
-            and (q.get("newOnly") != "true" or m.get("read", "0") == "0")][:int(q.get("limit") or 1000)]
+            and (q.get("newOnly") != "true" or m.get("read", "0") == "0")][int(q.get("msgOffset") or 0):][:int(q.get("limit") or 1000)]
     return [{"count": len(rows)}, rows]
 
 

@@ -198,7 +198,7 @@ Public Class WeitereEmulationenTests
     <Fact>
     Public Sub Winsped_Satzdateien_Status_mit_Unterschrift_und_Nachrichten_vom_Geraet()
         Dim png = Convert.ToBase64String({137, 80, 78, 71, 13, 10, 26, 10})
-        Using u As New Umgebung(Zwei & ",""messages"":[{""id"":""5"",""deviceid"":""12"",""data"":""Bin da"",""dir"":""from"",""read"":""0""}]" &
+        Using u As New Umgebung(Zwei & ",""messages"":[{""id"":""5"",""deviceid"":""12"",""data"":""Bin da\r\nTor 2|Rampe 4"",""dir"":""from"",""read"":""0""}]" &
                 ",""jobs"":[{""jobid"":""9"",""deviceid"":""11"",""gpxpackage"":""<gpx><extensions><TourID>T100</TourID><ReferenzId>R-1</ReferenzId></extensions></gpx>""}]" &
                 ",""statuschanges"":[{""name"":""110"",""time"":""2026-12-15 09:10:00"",""jobid"":""9"",""deviceid"":""11"",""extensions"":{""jobstatusid"":""901"",""read"":""0"",""jobid"":""9""}}," &
                 "{""name"":""220"",""time"":""2026-12-15 09:15:00"",""jobid"":""9"",""deviceid"":""11"",""extensions"":{""jobstatusid"":""903"",""read"":""0"",""jobid"":""9"",""StationID"":""S-1"",""Typ"":""1""}}," &
@@ -223,8 +223,19 @@ Public Class WeitereEmulationenTests
             Assert.Equal({137, 80, 78, 71, 13, 10, 26, 10}, File.ReadAllBytes(Directory.GetFiles(Path.Combine(u.P("ToEmu"), "PIX"), "Sign_9_*.png").Single))
             Assert.Contains("|SIGNFILE=PIX\Sign_9_", File.ReadAllText(Directory.GetFiles(u.P("ToEmu"), "Sign_9_*.txt").Single))
             Dim antwort = Directory.GetFiles(u.P("ToEmu"), "Message_5_*.txt").Single
-            Assert.Contains("|Fahrertext=Bin da|", File.ReadAllText(antwort))
+            Assert.Contains("|Fahrertext=Bin da / Tor 2 / Rampe 4|", File.ReadAllText(antwort))
             Assert.Equal({"1", "1", "1"}, st("statuschanges").Select(Function(s) s("extensions")("read").ToString))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Winsped_mehr_als_1000_Nachrichten_eines_Fensters_kommen_alle_an()
+        Dim m = String.Join(",", Enumerable.Range(1, 1001).Select(Function(i) "{""id"":""" & i & """,""deviceid"":""12"",""data"":""N" & i & """,""dir"":""from"",""read"":""0""}"))
+        Using u As New Umgebung(Zwei & ",""messages"":[" & m & "]}")
+            u.Lade("5", "Winsped")
+            u.Starte("pus_From_Device")
+
+            Assert.True(u.Warte(Function() u.Dateien("ToEmu").Length = 1001, 500), u.Dateien("ToEmu").Length & " " & u.Protokoll())
         End Using
     End Sub
 
