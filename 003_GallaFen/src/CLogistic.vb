@@ -168,7 +168,15 @@ Imports System.Windows.Forms
                                     Dim SumPauseToday As Integer = 0
 
 
-                                    timesheet = pusf_get_timesheet(user, Nothing, Nothing, Appliancelist.Item(i).id(), "fms")
+                                    ' An appliance whose timesheet call fails or returns nothing gets no
+                                    ' balance file; the others still get theirs.
+                                    Try
+                                        timesheet = pusf_get_timesheet(user, Nothing, Nothing, Appliancelist.Item(i).id(), "fms")
+                                    Catch ex As Exception
+                                        timesheet = Nothing
+                                        puss_log_data(cls_EMU, ex, dir_debug)
+                                    End Try
+                                    If timesheet Is Nothing Then Continue For
                                     For Each timedetail As JsonGpsReturnClass.JSON_Return.TimesheetDetail In timesheet.TimesheetDetail
                                         Try
                                             ' A date that CDate cannot parse throws here and is
@@ -273,9 +281,9 @@ Imports System.Windows.Forms
 
                     End Try
 
-                    ' The daily deletion is rearmed during the hour after midnight and disarmed
-                    ' once it has run, so it runs once per day at the configured hour.
-                    If Hour(Now) < 1 Then
+                    ' The daily deletion is rearmed outside the configured hour and disarmed
+                    ' once it has run, so it runs once per day at that hour, also at hour 0.
+                    If Hour(Now) <> cls_EMU.AutomaticJobDeleteTime Then
                         AutomaticJobDeleted = True
                     End If
                     ' The hour is checked only once per pass, so the deletion runs only if a pass
@@ -1034,15 +1042,14 @@ Imports System.Windows.Forms
                 Else
                     With cls_Import.cls_Freitextbestaetigung
                         .Status = 2
+                        .NachrichtID = cls_Export.Freitext_zum_Fahrzeug.NachrichtID
                         .Fehlertext = sending.reason
                     End With
                     success = False
                     puss_log_data(cls_EMU, "Nachricht mit der Nachrichtennummer: " & cls_Export.Freitext_zum_Fahrzeug.NachrichtID & " konnte nicht an das Gerät (" & cls_Export.Freitext_zum_Fahrzeug.FahrzeugID & ") gesendet werden.", dir_debug, False)
                 End If
 
-                ' On failure NachrichtID is not set and keeps the Integer default 0. Every failed
-                ' confirmation is therefore written as Freitextmeldung_0.imp and replaces the
-                ' previous one.
+                ' The confirmation, sent or failed, carries the message's own NachrichtID.
                 pusf_default_Serialisieren(Path.Combine(cls_EMU.dir_to_emu, "Freitextmeldung_" & cls_Import.cls_Freitextbestaetigung.NachrichtID & ".imp"), cls_Import)
 
             Catch ex As Exception
@@ -1184,10 +1191,9 @@ Imports System.Windows.Forms
                 End If
 
             Catch ex As Exception
-                ' MessageBox.Show is modal and holds this polling thread until someone closes it.
                 ' counter is the 1-based position of the status change that failed. The changes
                 ' after it are still unread and come back on the next poll.
-                MessageBox.Show(counter.ToString + " - " + ex.Message)
+                puss_log_data(cls_EMU, counter.ToString + " - " + ex.Message, dir_debug, True)
                 puss_log_data(cls_EMU, ex, dir_debug)
             End Try
         End Sub

@@ -102,6 +102,31 @@ Public Class EmulationTests
     End Sub
 
     <Fact>
+    Public Sub CLogistic_abgelehnte_Nachricht_wird_mit_ihrer_Nummer_bestaetigt()
+        Using u As New Umgebung(Zwei & "}")
+            Schreibe(u, "Freitext_101.xml", "<Export><Freitext_zum_Fahrzeug><NachrichtID>101</NachrichtID><FahrzeugID>12</FahrzeugID><Text>Rampe 3</Text></Freitext_zum_Fahrzeug></Export>")
+            u.Lade("1", "CLogistic")
+            Call New Net.WebClient().UploadString(u.User.url_www.TrimEnd("?"c) & "_state", "{""fail"":""Konto gesperrt""}")
+            u.Starte("pus_Filewatcher")
+
+            Assert.True(u.Warte(Function() u.Dateien("ToEmu").Length = 1 AndAlso u.Dateien("ToGPS").Length = 1 AndAlso u.Dateien("ToGPS")(0) Like "GPS_?_Freitext_101.xml"), u.Protokoll())
+            Assert.Equal("Freitextmeldung_101.imp", u.Dateien("ToEmu").Single)
+            Assert.Contains("Konto gesperrt", File.ReadAllText(Path.Combine(u.P("ToEmu"), "Freitextmeldung_101.imp")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CLogistic_Zeitkonto_ohne_Antwort_eines_Geraets_haelt_die_anderen_nicht_auf()
+        Using u As New Umgebung(Zwei.Replace("""name"":""LKW 1""", """name"":""LKW 1"",""timesheet"":[{""work"":""x""},{""work"":""x""}]") & "}")
+            u.Lade("1", "CLogistic")
+            u.Starte("pus_Status")
+
+            Assert.True(u.Warte(Function() u.Dateien("ToEmu").Any(Function(f) f.StartsWith("Fahrerzeitkonto12_"))), u.Protokoll())
+            Assert.DoesNotContain(u.Dateien("ToEmu"), Function(f) f.StartsWith("Fahrerzeitkonto11_"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CLogistic_zwei_Nachrichten_einer_Abfrage_werden_zwei_Dateien()
         Dim m = Function(id As String, text As String) "{""id"":""" & id & """,""deviceid"":""12"",""data"":""" & text & """,""dir"":""from"",""read"":""0""}"
         Using u As New Umgebung(Zwei & ",""messages"":[" & m("7", "Stau") & "," & m("8", "Abfahrt") & "]}")
