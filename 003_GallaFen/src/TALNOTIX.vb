@@ -578,6 +578,7 @@ Partial Public Class TALNOTIX
                         'Die Datei prüfen ob zu groß
                         If _fileinfo.Length <= (user.MaxFileSize * 1024) Then
                             'Prüfen, ob das Gerät zur aktuellen Kategorie gehört
+                            Dim _uploaded As Boolean = True
                             For Each _appliance In appliancelist
                                 ' Every appliance whose catid equals the category gets its own
                                 ' upload of the same file.
@@ -586,13 +587,13 @@ Partial Public Class TALNOTIX
                                         RaiseEvent NewProtocolMessage(System.DateTime.Now, "TALNOTIX", "Die Datei wurde für das Gerät (" & _appliance.id & ") hochgeladen. (" & _fileinfo.FullName & ")", Nothing)
                                     End If
 
-                                    prs_TALNOTIX_upload(_fileinfo.FullName, _appliance.id)
+                                    _uploaded = prs_TALNOTIX_upload(_fileinfo.FullName, _appliance.id) AndAlso _uploaded
                                 End If
                             Next
-                            ' The file is deleted after the loop whatever the uploads did, also
-                            ' when no appliance is in the category. prs_TALNOTIX_upload logs its own
-                            ' errors and never rethrows.
-                            _fileinfo.Delete()
+                            ' The file is deleted after the loop when every upload worked, also
+                            ' when no appliance is in the category. After a failed upload it stays
+                            ' and is sent again on the next pass.
+                            If _uploaded Then _fileinfo.Delete()
                         Else
                             ' A file that is too large stays in place and is reported again on
                             ' every pass.
@@ -626,15 +627,16 @@ Partial Public Class TALNOTIX
                     'Die Datei prüfen ob zu groß
                     If _fileinfo.Length <= (user.MaxFileSize * 1024) Then
                         ' Sent to every appliance; with an empty list the file is deleted without
-                        ' any upload.
+                        ' any upload. After a failed upload it stays for the next pass.
+                        Dim _uploaded As Boolean = True
                         For x As Integer = 0 To appliancelist.Count - 1
                             If _debugMode Then
                                 RaiseEvent NewProtocolMessage(System.DateTime.Now, "TALNOTIX", "Die Datei wurde für das Gerät (" & appliancelist(x).id & ") hochgeladen. (" & _fileinfo.FullName & ")", Nothing)
                             End If
 
-                            prs_TALNOTIX_upload(_fileinfo.FullName, appliancelist(x).id)
+                            _uploaded = prs_TALNOTIX_upload(_fileinfo.FullName, appliancelist(x).id) AndAlso _uploaded
                         Next
-                        _fileinfo.Delete()
+                        If _uploaded Then _fileinfo.Delete()
                     Else
                         puss_log_data(_user, "Die Datei ist zu groß. (" & _fileinfo.FullName & ")", _dir_debug, True)
                         If _debugMode Then
@@ -664,9 +666,8 @@ Partial Public Class TALNOTIX
                                     RaiseEvent NewProtocolMessage(System.DateTime.Now, "TALNOTIX", "Die Datei wurde für das Gerät (" & appliancelist(x).id & ") hochgeladen. (" & _fileinfo.FullName & ")", Nothing)
                                 End If
 
-                                prs_TALNOTIX_upload(_fileinfo.FullName, appliancelist(x).id)
-                                ' Deleted right after the first matching upload.
-                                _fileinfo.Delete()
+                                ' Deleted right after the first matching upload that worked.
+                                If prs_TALNOTIX_upload(_fileinfo.FullName, appliancelist(x).id) Then _fileinfo.Delete()
                             End If
                         Next
                     Else
@@ -720,7 +721,8 @@ Partial Public Class TALNOTIX
 
             Dim TargetDirectory As String = Nothing
             Dim _File_new As String = Nothing
-            Dim _origFName As String = Nothing
+            ' Without a matching rule the file keeps its own name when it moves up into IN.
+            Dim _origFName As String = _file.Name
 
 
             'list sortieren
@@ -1415,9 +1417,8 @@ Partial Public Class TALNOTIX
     ''' 	19.04.2010	Created
     ''' </history>
     ''' -----------------------------------------------------------------------------------------------------
-    Private Sub prs_TALNOTIX_upload(_filename As String, _deviceID As String)
-        ' Errors are logged and never rethrown, so callers delete the file whether or not the
-        ' upload worked.
+    Private Function prs_TALNOTIX_upload(_filename As String, _deviceID As String) As Boolean
+        ' Errors are logged and never rethrown; False tells the callers to keep the file.
         Try
             Dim _send As New Send
 
@@ -1440,15 +1441,16 @@ Partial Public Class TALNOTIX
 
             ' The file is sent under the form field name "file".
             pusf_send_file(_send, "file", _filename, _user.url_www)
-
+            Return True
 
         Catch ex As Exception
             If _debugMode Then
                 RaiseEvent NewProtocolMessage(System.DateTime.Now, "TALNOTIX", Nothing, ex)
             End If
             puss_log_data(_user, ex, _dir_debug)
+            Return False
         End Try
-    End Sub
+    End Function
 
 
 #Region "Runthreads"

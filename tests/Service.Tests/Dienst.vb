@@ -45,6 +45,11 @@ Public Class Dienst
         File.Delete(P("svc.lock"))
     End Sub
 
+    ''' <summary>Beendet den Gateway-Stand-in; der Dienst erreicht das Gateway danach nicht mehr.</summary>
+    Public Sub GatewayStopp()
+        Beende(_gw)
+    End Sub
+
     Public Function Zustand() As JObject
         Return JObject.Parse(GatewayZustand(Url))
     End Function

@@ -12,9 +12,12 @@ Public Class DienstLauf
     Public Sub New()
         D = New Dienst("{""devices"":[{""id"":""101"",""name"":""LKW 1"",""catid"":7},{""id"":""102"",""name"":""LKW 2"",""catid"":7},{""id"":""103"",""name"":""LKW 3""}]," &
             """categories"":[{""catid"":7,""name"":""Nord""}],""files"":[{""id"":""1"",""deviceid"":""101"",""filename"":""bericht.txt.user_raw"",""data"":""Hallo vom Gerät 101""}," &
-            "{""id"":""2"",""deviceid"":""102"",""filename"":""auftrag.csv"",""data"":""a;b;c""},{""id"":""3"",""deviceid"":""101"",""filename"":""DFM_ALL#weiter.txt"",""data"":""an die anderen""}]}")
+            "{""id"":""2"",""deviceid"":""102"",""filename"":""auftrag.csv"",""data"":""a;b;c""},{""id"":""3"",""deviceid"":""101"",""filename"":""DFM_ALL#weiter.txt"",""data"":""an die anderen""}," &
+            "{""id"":""4"",""deviceid"":""103"",""filename"":""doppelt.txt"",""data"":""neu""}]}")
         T = D.P("data/TALNOTIX") & "/"
         Directory.CreateDirectory(T & "Alt (99)")
+        Directory.CreateDirectory(T & "LKW 3 (103)/IN")
+        File.WriteAllText(T & "LKW 3 (103)/IN/doppelt.txt", "alt")
         File.WriteAllText(D.P("card/C123.ddd"), "Karte")
         File.WriteAllText(D.P("edk/X_20240131_0930_01020304050607.edk"), "")
         D.Start("<DeviceGroups>1</DeviceGroups><Devicefilemove>1</Devicefilemove><dfm_start>DFM_</dfm_start><dfm_delimiter>#</dfm_delimiter><MaxFileSize>1</MaxFileSize>" &
@@ -83,6 +86,10 @@ Public Class ServiceJobTests
         Assert.Empty(Directory.GetFiles(T & "LKW 1 (101)/IN/TEMPIN"))
         Assert.Empty(Directory.GetFiles(T & "LKW 2 (102)/IN/TEMPIN"))
         Assert.False(File.Exists(T & "LKW 1 (101)/IN/weiter.txt"))
+        ' Eine Datei gleichen Namens in IN bleibt; die neue bekommt die Sekunden des Tages vor ihren Namen.
+        Assert.True(Dienst.Warte(Function() Directory.GetFiles(T & "LKW 3 (103)/IN").Length = 2))
+        Assert.Equal("alt", File.ReadAllText(T & "LKW 3 (103)/IN/doppelt.txt"))
+        Assert.Equal("neu", File.ReadAllText(Directory.GetFiles(T & "LKW 3 (103)/IN", "*_doppelt.txt").Single))
         Assert.All(L.D.Zustand()("files"), Sub(f) Assert.Equal("1", f("read").ToString))
     End Sub
 
@@ -123,6 +130,23 @@ Public Class ServiceRestartTests
             Assert.True(Dienst.Warte(Function() d.Zustand()("uploads").Any(Function(u) u("filename").ToString = "info.txt")), d.Ereignisse())
             Assert.Equal("101", d.Zustand()("uploads").Single()("deviceid").ToString)
             Assert.False(Directory.Exists(d.P("data/TALNOTIX/ARCHIVES/ GROUPOUT")))
+        End Using
+    End Sub
+End Class
+
+Public Class ServiceUploadErrorTests
+    <Fact>
+    Public Sub Upload_GatewayNichtErreichbar_DateiBleibtInOut()
+        Using d As New Dienst("{""devices"":[{""id"":""101"",""name"":""LKW 1""}]}")
+            Dim datei = d.P("data/TALNOTIX/LKW 1 (101)/OUT/einzel.txt")
+            Dim durchlaeufe = Function() Directory.GetFiles(d.P("data/TALNOTIX/LOG"), "TALNOTIX_Debug_*.xml").Sum(Function(f) Text.RegularExpressions.Regex.Matches(File.ReadAllText(f), "Filewatcher Start").Count)
+            d.Start("<debug>1</debug>", "")
+            Assert.True(Dienst.Warte(Function() Directory.Exists(Path.GetDirectoryName(datei)) AndAlso durchlaeufe() >= 1))
+            d.GatewayStopp()
+            File.WriteAllText(datei, "an 101")
+            Dim n = durchlaeufe()
+            Assert.True(Dienst.Warte(Function() durchlaeufe() >= n + 2))
+            Assert.True(File.Exists(datei))
         End Using
     End Sub
 End Class
