@@ -482,8 +482,9 @@ Public Class Database_Mssql
                     If ParamList Is Nothing Then
                         ParamList = New List(Of cls_item_value)
                     End If
-                    ' ParamList is ByRef, so the caller's list keeps this "id" entry after the
-                    ' call. Its value is overwritten for each changelog entry before the fetch.
+                    ' ParamList is ByRef, so this "id" entry is taken out of the caller's list
+                    ' again after the fetches. Its value is overwritten for each changelog entry
+                    ' before the fetch.
                     ParamList.Add(cl_IDList)
                     Dim lst_of_single_objects As New List(Of T)
 
@@ -497,6 +498,7 @@ Public Class Database_Mssql
                         lst_of_single_objects.Add(cls_sing)
 
                     Next
+                    ParamList.Remove(cl_IDList)
 
 
                     'create
@@ -723,7 +725,8 @@ Public Class Database_Mssql
 
     ''' <summary>
     ''' [new] applies to every item: all are inserted or all are updated, in one connection, without
-    ''' checking isNew or isChanged.
+    ''' checking isNew or isChanged. For an update the IDList values are taken from each item's own
+    ''' key properties, as in the cls_functions overloads below.
     ''' </summary>
     Public Sub pus_save_class(Of T)(ByRef lst As List(Of T), table As String, IgnoreList As List(Of String), IDList As List(Of cls_item_value), [new] As Boolean, Optional ORList As List(Of List(Of cls_item_value)) = Nothing, Optional logChanges As Boolean = False) Implements IDatabase.pus_save_class
         Try
@@ -734,6 +737,7 @@ Public Class Database_Mssql
                     If [new] Then
                         prs_create_insert(_conn, item, table, IgnoreList, logChanges, False)
                     ElseIf [new] = False Then
+                        prs_set_key_values(item, IDList)
                         prs_create_update(_conn, item, table, IgnoreList, IDList, ORList, logChanges)
                     End If
                 Next
@@ -1083,6 +1087,7 @@ Public Class Database_Mssql
                         prs_create_insert(_conn, item, table, IgnoreList, logChanges)
 
                     ElseIf [new] = False Then
+                        prs_set_key_values(item, IDList)
                         prs_create_update(_conn, item, table, IgnoreList, IDList, ORList, logChanges)
                     End If
                 Next
@@ -1091,6 +1096,19 @@ Public Class Database_Mssql
             Debug.WriteLine(ex.Message + vbNewLine + ex.StackTrace)
             Throw ex
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Overwrites the IDList values with the item's key properties, found by name ignoring case, so
+    ''' the update of a list item hits its own row. Without an IDList the update keys on "id".
+    ''' </summary>
+    Private Sub prs_set_key_values(Of T)(item As T, IDList As List(Of cls_item_value))
+        If IDList Is Nothing Then Return
+        For i As Integer = 0 To IDList.Count - 1
+            IDList.Item(i).value = item.GetType.GetProperty(IDList(i).item, System.Reflection.BindingFlags.Instance Or
+                                            System.Reflection.BindingFlags.Public Or
+                                            System.Reflection.BindingFlags.IgnoreCase).GetValue(item)
+        Next
     End Sub
 
     Public Sub pus_lock_function(id_user As Guid, id_data As Guid, formname As String, username As String) Implements IDatabase.pus_lock_function

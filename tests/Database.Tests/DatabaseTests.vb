@@ -59,6 +59,18 @@ Public Class DatabaseTests
     End Sub
 
     <Fact>
+    Public Sub SaveList_UpdatesEachItemByItsOwnKey()
+        Dim lst As New List(Of cls_fahrzeug) From {prf_add("Actros", 120), prf_add("Berlingo", 80)}
+        Dim IDList As New List(Of cls_item_value) From {prf_where("id", lst(0).id)}
+        lst.ForEach(Sub(f) f.Name += " 2")
+        db.pus_save_list(lst, "tbl_fahrzeug", Nothing, IDList, False)
+        Assert.Equal("Actros 2,Berlingo 2", prf_namen())
+        lst.ForEach(Sub(f) f.Name = f.Name.Replace("2", "3"))
+        db.pus_save_class(lst, "tbl_fahrzeug", Nothing, IDList, False)
+        Assert.Equal("Actros 3,Berlingo 3", prf_namen())
+    End Sub
+
+    <Fact>
     Public Sub SaveClass_ReportsFailureInResponse()
         Dim r = db.SaveClass(New cls_fahrzeug With {.id = Guid.NewGuid, .isNew = True}, "tbl_fehlt")
         Assert.False(r.Sucessful)
@@ -192,10 +204,17 @@ Public Class DatabaseTests
         dbB.pus_delete_class(a, "tbl_fahrzeug", New List(Of String) From {"id"}, True)
         prf_add("Eigener", 1, db, True)
         Threading.Thread.Sleep(20)
-        stamp = db.puf_fill_class(lst, "tbl_fahrzeug", timestamp:=stamp)
+        Dim filter As List(Of cls_item_value) = Nothing
+        stamp = db.puf_fill_class(lst, "tbl_fahrzeug", ParamList:=filter, timestamp:=stamp)
         Assert.Equal("Berlingo 95,Crafter 200", String.Join(",", lst.OrderBy(Function(f) f.Name).Select(Function(f) f.Name & " " & f.km)))
         Assert.Equal(4, CType(db, IDatabase).pus_Select_Count(Database_Mssql.tbl_sys_changelog, Nothing))
         Assert.True(stamp > Date.Now.AddMinutes(-1) AndAlso stamp < Date.Now.AddMinutes(1))
+        ' Der nächste Abgleich mit derselben Liste findet die nächste Änderung.
+        b.km = 90
+        dbB.pus_save_class(b, "tbl_fahrzeug", Nothing, Nothing, False, logChanges:=True)
+        Threading.Thread.Sleep(20)
+        db.puf_fill_class(lst, "tbl_fahrzeug", ParamList:=filter, timestamp:=stamp)
+        Assert.Equal(90, lst.Single(Function(f) f.Name = "Berlingo").km)
     End Sub
 
     <Fact>
