@@ -21,6 +21,8 @@ namespace StandIns
             public StandInTable Table;
             public string TypeName;
             public string Key;
+            /// <summary>The set whose entity type this one derives from (BaseType), or null.</summary>
+            public EntitySet Base;
         }
 
         /// <summary>A collection navigation: parent set, name, child set and the child's column holding the parent key.</summary>
@@ -136,9 +138,10 @@ namespace StandIns
             sb.Append("<Schema Namespace=\"" + Namespace + "\" xmlns=\"http://docs.oasis-open.org/odata/ns/edm\">");
             foreach (EntitySet set in Sets)
             {
-                sb.Append("<EntityType Name=\"" + set.TypeName + "\"><Key><PropertyRef Name=\"" + set.Key + "\"/></Key>");
+                sb.Append("<EntityType Name=\"" + set.TypeName + "\"" + (set.Base == null ? "><Key><PropertyRef Name=\"" + set.Key + "\"/></Key>" : " BaseType=\"" + Namespace + "." + set.Base.TypeName + "\">"));
                 for (int i = 0; i < set.Table.Columns.Length; i++)
                 {
+                    if (set.Base != null && set.Base.Table.Columns.Contains(set.Table.Columns[i])) continue;
                     sb.Append("<Property Name=\"" + set.Table.Columns[i] + "\" Type=\"" + EdmType(set.Table.Rows.Select(r => r[i]).FirstOrDefault(v => v != null)) + "\"/>");
                 }
                 foreach (Navigation nav in Navigations.Where(n => n.Parent == set.Table.Name))

@@ -165,6 +165,20 @@ namespace Reporting.Tests
         }
 
         [Fact]
+        public void OData_DerivedEntityTypeListedBeforeItsBaseType()
+        {
+            using (var od = new ODataServer())
+            {
+                var fahrzeuge = new ODataServer.EntitySet { Table = new StandInTable("Fahrzeuge", new[] { "Id", "Name" }, new object[] { 1, "Sprinter" }), TypeName = "Fahrzeug", Key = "Id" };
+                od.Sets.Add(new ODataServer.EntitySet { Table = new StandInTable("Lkws", new[] { "Id", "Name", "Achsen" }, new object[] { 2, "Actros", 3 }), TypeName = "Lkw", Key = "Id", Base = fahrzeuge });
+                od.Sets.Add(fahrzeuge);
+                IDataProvider p = new ODataDataProvider(od.BaseUrl + "odata", false);
+                Assert.Equal(new object[] { "Sprinter" }, Column(p.GetTable("Fahrzeuge"), "Name"));
+                Assert.Equal(new[] { "Id", "Name", "Achsen" }, p.GetTable("Lkws").SchemaRow.Columns.Select(c => c.ColumnName));
+            }
+        }
+
+        [Fact]
         public void SharePoint_ListsFieldsItemsAndLookupRelation()
         {
             using (var sp = new SharePointServer { RequiredCredential = new NetworkCredential("leser", "geheim") })

@@ -506,145 +506,167 @@ namespace evrilix.Reporting.DataProviders
 
             var enumTypes = this.GetEnumTypes(navigator);
 
-            var schemaIterator = navigator.Select("//*[local-name() = 'Schema']");
-            //Schema Level
-            while (schemaIterator.MoveNext())
+            // An entity type whose base type comes later in the metadata waits for a later pass.
+            // A pass that adds none ends the waiting, and one last pass reads what is left.
+            var added = new HashSet<string>();
+            bool waitForBase = true;
+            while (true)
             {
-                string schemaNamespace = this.GetAttributesValue(schemaIterator, "Namespace");                              
-                
-                var entityIterator = schemaIterator.Current.Select("*[local-name() = 'EntityType']");
-
-                while (entityIterator.MoveNext())
+                int addedBefore = added.Count;
+                var schemaIterator = navigator.Select("//*[local-name() = 'Schema']");
+                //Schema Level
+                while (schemaIterator.MoveNext())
                 {
-                    string entityName = this.GetAttributesValue(entityIterator, "Name");
-                    var keyIterator = entityIterator.Current.Select("descendant::*[local-name()='PropertyRef']/@Name");
-                    string[] keys = new string[keyIterator.Count];
+                    string schemaNamespace = this.GetAttributesValue(schemaIterator, "Namespace");                              
+                
+                    var entityIterator = schemaIterator.Current.Select("*[local-name() = 'EntityType']");
 
-                    for (int y = 0; y < keys.Length; y++)
+                    while (entityIterator.MoveNext())
                     {
-                        keyIterator.MoveNext();
-                        keys[y] = keyIterator.Current.Value;
-                    }
-
-                    string primaryKey = String.Join("\t", keys);
-
-                    TypeDescription typeDescription;
-
-                    string baseType = GetAttributesValue(entityIterator, "BaseType", true, schemaNamespace);
-                    string tablePath = null;
-
-                    Dictionary<string, string> columns = new Dictionary<string, string>();
-
-                    if (!String.IsNullOrEmpty(baseType))
-                    {
-                        tablePath = "/" + schemaNamespace + "." + entityName;
-                        tablePath = entityTypes[baseType].TablePath + tablePath;
-
-                        foreach (var column in entityTypes[baseType].Columns)
+                        string entityName = this.GetAttributesValue(entityIterator, "Name");
+                        if (added.Contains(schemaNamespace + "." + entityName))
                         {
-                            columns.Add(column.Key, column.Value);
+                            continue;
+                        }
+                        var keyIterator = entityIterator.Current.Select("descendant::*[local-name()='PropertyRef']/@Name");
+                        string[] keys = new string[keyIterator.Count];
+
+                        for (int y = 0; y < keys.Length; y++)
+                        {
+                            keyIterator.MoveNext();
+                            keys[y] = keyIterator.Current.Value;
                         }
 
-                        if (String.IsNullOrEmpty(primaryKey))
+                        string primaryKey = String.Join("\t", keys);
+
+                        TypeDescription typeDescription;
+
+                        string baseType = GetAttributesValue(entityIterator, "BaseType", true, schemaNamespace);
+                        if (waitForBase && !String.IsNullOrEmpty(baseType) && !entityTypes.ContainsKey(baseType))
                         {
-                            primaryKey = entityTypes[baseType].PrimaryKey;
+                            continue;
                         }
-                    }
+                        string tablePath = null;
 
-                    var propertyIterator = entityIterator.Current.Select("*[local-name() = 'Property']");
+                        Dictionary<string, string> columns = new Dictionary<string, string>();
 
-                    while (propertyIterator.MoveNext())
-                    {
-                        string propertyType = GetAttributesValue(propertyIterator, "Type");
-                        string propertyName = GetAttributesValue(propertyIterator, "Name");
+                        if (!String.IsNullOrEmpty(baseType))
+                        {
+                            tablePath = "/" + schemaNamespace + "." + entityName;
+                            tablePath = entityTypes[baseType].TablePath + tablePath;
 
-                        this.AddColumnsR(columns, enumTypes, propertyName, propertyType, string.Empty, null);
-                    }
+                            foreach (var column in entityTypes[baseType].Columns)
+                            {
+                                columns.Add(column.Key, column.Value);
+                            }
+
+                            if (String.IsNullOrEmpty(primaryKey))
+                            {
+                                primaryKey = entityTypes[baseType].PrimaryKey;
+                            }
+                        }
+
+                        var propertyIterator = entityIterator.Current.Select("*[local-name() = 'Property']");
+
+                        while (propertyIterator.MoveNext())
+                        {
+                            string propertyType = GetAttributesValue(propertyIterator, "Type");
+                            string propertyName = GetAttributesValue(propertyIterator, "Name");
+
+                            this.AddColumnsR(columns, enumTypes, propertyName, propertyType, string.Empty, null);
+                        }
                     
-                    typeDescription = new TypeDescription(entityName, primaryKey, columns, tablePath, baseType);
+                        typeDescription = new TypeDescription(entityName, primaryKey, columns, tablePath, baseType);
 
-                    string HasStream = GetAttributesValue(entityIterator, "HasStream");
+                        string HasStream = GetAttributesValue(entityIterator, "HasStream");
 
-                    if (!String.IsNullOrEmpty(HasStream) && HasStream.ToUpperInvariant() == "TRUE")
-                    {
-                        columns.Add(entityName + "Stream", "Edm.Stream");
-                        typeDescription.HasStreamColumnName = entityName + "Stream";
-                    }
-
-                    var navIterator = entityIterator.Current.Select("*[local-name() = 'NavigationProperty']");
-
-                    while (navIterator.MoveNext())
-                    {
-                        NavigationProperty navProperty;
-
-                        string navName = GetAttributesValue(navIterator, "Name");
-
-                        if (this.OdataVersion < 4)
+                        if (!String.IsNullOrEmpty(HasStream) && HasStream.ToUpperInvariant() == "TRUE")
                         {
-                            var relationship = this.GetNameFromFullName(GetAttributesValue(navIterator, "Relationship", true, schemaNamespace));
-                            string toRole = GetAttributesValue(navIterator, "ToRole");
-
-                            var association = navigator.SelectSingleNode(string.Format("//*[local-name() = 'Association' and @Name='{0}']", relationship));
-                            //Association -> End -> Type 
-
-                            var end = association.SelectSingleNode(string.Format("*[local-name() = 'End' and @Role='{0}']", toRole));
-
-                            string type = GetAttributesValue(end, "Type", true);
-
-                            bool collection = GetAttributesValue(end, "Multiplicity") == "*";
-
-                            if (this.LegacyMode)
-                            {
-                                navProperty = new NavigationProperty(navName, type, collection) { Relationship = relationship };
-
-                            }
-                            else
-                            {
-                                navProperty = new NavigationProperty(navName, type, collection) { Relationship = relationship, Name = navName };
-                            }
-                            
+                            columns.Add(entityName + "Stream", "Edm.Stream");
+                            typeDescription.HasStreamColumnName = entityName + "Stream";
                         }
-                        else
+
+                        var navIterator = entityIterator.Current.Select("*[local-name() = 'NavigationProperty']");
+
+                        while (navIterator.MoveNext())
                         {
-                            var navType = GetAttributesValue(navIterator, "Type", true, schemaNamespace);
+                            NavigationProperty navProperty;
 
-                            navIterator.Current.SelectSingleNode("*[local-name() = 'ReferentialConstraint']");
-                            var typeMatch = this._collectionMatcher.Match(navType);
+                            string navName = GetAttributesValue(navIterator, "Name");
 
-                            if (typeMatch.Success)
+                            if (this.OdataVersion < 4)
                             {
-                                navType = typeMatch.Groups[1].Value;
-                            }
+                                var relationship = this.GetNameFromFullName(GetAttributesValue(navIterator, "Relationship", true, schemaNamespace));
+                                string toRole = GetAttributesValue(navIterator, "ToRole");
 
-                            if (this.LegacyMode)
-                            {
-                                navProperty = new NavigationProperty(navName, navType, typeMatch.Success);
-                            }
-                            else
-                            {
-                                var containsTarget = GetAttributesValue(navIterator, "ContainsTarget", true, schemaNamespace);
-                                navProperty = new NavigationProperty(null, navType, typeMatch.Success)
+                                var association = navigator.SelectSingleNode(string.Format("//*[local-name() = 'Association' and @Name='{0}']", relationship));
+                                //Association -> End -> Type 
+
+                                var end = association.SelectSingleNode(string.Format("*[local-name() = 'End' and @Role='{0}']", toRole));
+
+                                string type = GetAttributesValue(end, "Type", true);
+
+                                bool collection = GetAttributesValue(end, "Multiplicity") == "*";
+
+                                if (this.LegacyMode)
                                 {
-                                    Name = navName,
-                                    ContainsTarget = Convert.ToBoolean(containsTarget ?? "false")
-                                };
+                                    navProperty = new NavigationProperty(navName, type, collection) { Relationship = relationship };
+
+                                }
+                                else
+                                {
+                                    navProperty = new NavigationProperty(navName, type, collection) { Relationship = relationship, Name = navName };
+                                }
+                            
+                            }
+                            else
+                            {
+                                var navType = GetAttributesValue(navIterator, "Type", true, schemaNamespace);
+
+                                navIterator.Current.SelectSingleNode("*[local-name() = 'ReferentialConstraint']");
+                                var typeMatch = this._collectionMatcher.Match(navType);
+
+                                if (typeMatch.Success)
+                                {
+                                    navType = typeMatch.Groups[1].Value;
+                                }
+
+                                if (this.LegacyMode)
+                                {
+                                    navProperty = new NavigationProperty(navName, navType, typeMatch.Success);
+                                }
+                                else
+                                {
+                                    var containsTarget = GetAttributesValue(navIterator, "ContainsTarget", true, schemaNamespace);
+                                    navProperty = new NavigationProperty(null, navType, typeMatch.Success)
+                                    {
+                                        Name = navName,
+                                        ContainsTarget = Convert.ToBoolean(containsTarget ?? "false")
+                                    };
+                                }
+                            }
+
+                            typeDescription.NavigationProperties.Add(navProperty);
+
+                        }
+
+                        if (!String.IsNullOrEmpty(baseType))
+                        {
+                            typeDescription.NavigationProperties.AddRange(entityTypes[baseType].NavigationProperties);
+                            if (String.IsNullOrEmpty(typeDescription.HasStreamColumnName))
+                            {
+                                typeDescription.HasStreamColumnName = entityTypes[baseType].HasStreamColumnName;
                             }
                         }
-
-                        typeDescription.NavigationProperties.Add(navProperty);
-
+                        entityTypes.Add(entityName, typeDescription);
+                        added.Add(schemaNamespace + "." + entityName);
                     }
-
-                    if (!String.IsNullOrEmpty(baseType))
-                    {
-                        typeDescription.NavigationProperties.AddRange(entityTypes[baseType].NavigationProperties);
-                        if (String.IsNullOrEmpty(typeDescription.HasStreamColumnName))
-                        {
-                            typeDescription.HasStreamColumnName = entityTypes[baseType].HasStreamColumnName;
-                        }
-                    }
-                    entityTypes.Add(entityName, typeDescription);
                 }
+                if (!waitForBase)
+                {
+                    break;
+                }
+                waitForBase = added.Count > addedBefore;
             }
 
             if (this.LegacyMode)
