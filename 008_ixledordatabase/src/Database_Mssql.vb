@@ -779,12 +779,8 @@ Public Class Database_Mssql
 
 
             For Each item As cls_functions In lst
-                For i As Integer = 0 To IDList.Count - 1
-                    ' Same as above, but the key property lookup ignores case.
-                    IDList.Item(i).value = item.GetType.GetProperty(IDList(i).item, System.Reflection.BindingFlags.Instance Or
-                                                    System.Reflection.BindingFlags.Public Or
-                                                    System.Reflection.BindingFlags.IgnoreCase).GetValue(item)
-                Next
+                ' Same as above, but the key property lookup ignores case.
+                prs_set_key_values(item, IDList)
                 prs_save_class(item, table, IgnoreList, IDList, ORList, logChanges)
             Next
         Catch ex As Exception
